@@ -1,0 +1,772 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Windows.Forms;
+using System.Xml;
+
+namespace CANopenNetWork_Utility
+{
+	/// <summary>
+	/// Holds every network loaded or created, keyed by network name, and tracks the one most
+	/// recently built, created or loaded in m_CurrentNetWork.
+	/// </summary>
+	public class CANopenNetWorkManger
+	{
+		public CanPortManger m_portManger;
+
+		/// <summary>
+		/// Keys are network names; a second network with the same name makes Hashtable.Add throw.
+		/// </summary>
+		public Hashtable m_CANopenNetworks = new Hashtable();
+
+		public CANopenNetwork m_CurrentNetWork;
+
+		public CanTreeNode m_CurrentNetworkNode;
+
+		public int delIndex;
+
+		public CanPort masterPort;
+
+		public CANopenNetWorkManger(CanPortManger portManger)
+		{
+			m_portManger = portManger;
+		}
+
+		/// <summary>
+		/// Returns null when no network has that name.
+		/// </summary>
+		public CANopenNetwork GetCANopenNetwork(string networkName)
+		{
+			if (m_CANopenNetworks.Contains(networkName))
+			{
+				return (CANopenNetwork)m_CANopenNetworks[networkName];
+			}
+			return null;
+		}
+
+		/// <summary>
+		/// Reads the network through the port attached to the tree node, so the node must already
+		/// carry a canPort.
+		/// </summary>
+		public CANopenNetwork GetCANopenNetwork(CanTreeNode canNode)
+		{
+			return canNode.canPort.m_CANopenNetWork;
+		}
+
+		/// <summary>
+		/// Builds the tree for a new network (network node, "Master Node" and "Slave Nodes") and
+		/// its master port. createType 0 makes a default master, 1 loads it from an EDS file, and 2
+		/// makes a master with the PDO, SDO, SYNC and node guard settings given in info.
+		/// </summary>
+		public CANopenNetwork CreateNetwork(int createType, NewNetWorkInfo info)
+		{
+			CANopenNetwork cANopenNetwork = new CANopenNetwork();
+			m_CurrentNetWork = cANopenNetwork;
+			CanTreeNode canTreeNode = new CanTreeNode();
+			canTreeNode.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem toolStripMenuItem = new ToolStripMenuItem("Run");
+			toolStripMenuItem.Click += m_portManger.mainForm.menuRun_Click;
+			ToolStripMenuItem toolStripMenuItem2 = new ToolStripMenuItem("Remove the network");
+			toolStripMenuItem2.Click += m_portManger.mainForm.menuRemoveNetwork_Click;
+			canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem);
+			canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem2);
+			canTreeNode.Text = info.m_netWorkName;
+			canTreeNode.nodeType = CanTreeNode.treeNodeType.Network;
+			CanTreeNode canTreeNode2 = new CanTreeNode("Master Node");
+			canTreeNode2.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem toolStripMenuItem3 = new ToolStripMenuItem();
+			toolStripMenuItem3.Text = "Import EDS File";
+			toolStripMenuItem3.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+			ToolStripMenuItem toolStripMenuItem4 = new ToolStripMenuItem();
+			toolStripMenuItem4.Text = "Export EDS File";
+			toolStripMenuItem4.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+			canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem3);
+			canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem4);
+			CanTreeNode canTreeNode3 = new CanTreeNode("Slave Nodes");
+			canTreeNode3.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem toolStripMenuItem5 = new ToolStripMenuItem();
+			toolStripMenuItem5.Text = "Add Slave Node";
+			toolStripMenuItem5.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
+			ToolStripMenuItem toolStripMenuItem6 = new ToolStripMenuItem();
+			toolStripMenuItem6.Text = "Add Slave Node From EDS File";
+			toolStripMenuItem6.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+			canTreeNode3.ContextMenuStrip.Items.Add(toolStripMenuItem5);
+			canTreeNode3.ContextMenuStrip.Items.Add(toolStripMenuItem6);
+			canTreeNode3.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
+			canTreeNode.Nodes.Add(canTreeNode2);
+			canTreeNode.Nodes.Add(canTreeNode3);
+			m_portManger.mainForm.treeViewConfiguretion.Nodes.Add(canTreeNode);
+			// Only types 0, 1 and 2 assign canPort; any other value leaves it null and the lines
+			// after the switch throw.
+			CanPort canPort = null;
+			switch (createType)
+			{
+			case 0:
+			{
+				NewPortInfo info2 = default(NewPortInfo);
+				info2.port_Name = "MasterNode";
+				info2.port_WhoAMI = Objdict.WhoAmI.Master;
+				info2.port_ID = info.m_masterNodeId;
+				info2.baudrate = info.m_baudRate;
+				canPort = m_portManger.CreateCanPort(canTreeNode2, info2);
+				canPort.m_Device = info.m_masterDevice;
+				// The master EDS path is built from the working directory, e.g. network "Line1"
+				// gives "<cwd>\EDSFiles\Line1_master.EDS".
+				canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + info.m_netWorkName + "_master.EDS";
+				break;
+			}
+			case 1:
+				canPort = m_portManger.CreateCanPort(canTreeNode2, info.m_EDSFileName);
+				canPort.m_baudRate = info.m_baudRate;
+				canPort.m_Device = info.m_masterDevice;
+				canPort.m_nodeID = info.m_masterNodeId;
+				break;
+			case 2:
+			{
+				NewPortInfo info2;
+				info2 = default(NewPortInfo);
+				info2.port_Name = "MasterNode";
+				info2.port_WhoAMI = Objdict.WhoAmI.Master;
+				info2.port_ID = info.m_masterNodeId;
+				info2.baudrate = info.m_baudRate;
+				info2.RPDOCount = info.m_receivePDOCount;
+				info2.TPDOCount = info.m_TransPDOCount;
+				info2.SDOClientCount = info.m_sdoClientCount;
+				info2.SDOServerCount = info.m_sdoServerCount;
+				info2.isGenSYNC = info.m_isGenSYNC;
+				if (info.m_isNodeGuard)
+				{
+					info2.netWorkManager = Objdict.NetWorkManger.NodeGuard;
+				}
+				// canPort is still null here; the assignment after the switch replaces it with the
+				// created port.
+				canTreeNode2.canPort = canPort;
+				canPort = m_portManger.CreateCanPort(canTreeNode2, info2);
+				canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + info.m_netWorkName + "_master.EDS";
+				canPort.m_Device = info.m_masterDevice;
+				m_CurrentNetWork = cANopenNetwork;
+				m_CurrentNetWork.m_NetWorkNode = canTreeNode;
+				m_CurrentNetWork.m_NetWorkNode.canPort = canPort;
+				canTreeNode2.canPort.m_CANopenNetWork = cANopenNetwork;
+				m_CurrentNetWork.MasterCanPort.m_rpdoCount = info.m_receivePDOCount;
+				m_CurrentNetWork.MasterCanPort.m_tpdoCount = info.m_TransPDOCount;
+				m_CurrentNetWork.MasterCanPort.sdoClientCount = info.m_sdoClientCount;
+				m_CurrentNetWork.MasterCanPort.sdoServerCount = info.m_sdoServerCount;
+				m_portManger.mainForm.treeViewConfiguretion.SelectedNode = canTreeNode;
+				break;
+			}
+			}
+			// These assignments run for every create type, so they overwrite the values set inside
+			// case 2.
+			canPort.whoAmI = Objdict.WhoAmI.Master;
+			m_portManger.m_MasterCanPort = canPort;
+			canPort.m_CANopenNetWork = m_CurrentNetWork;
+			canTreeNode2.canPort = canPort;
+			m_CurrentNetWork.m_MasterNode = canTreeNode2;
+			m_CurrentNetWork.m_NetWorkNode = canTreeNode;
+			m_CurrentNetWork.MasterCanPort = canPort;
+			m_CurrentNetWork.m_SlavesNode = canTreeNode3;
+			m_CurrentNetWork.m_NetWorkName = info.m_netWorkName;
+			m_CurrentNetWork.MasterCanPort.m_Device = info.m_masterDevice;
+			m_CurrentNetWork.MasterCanPort.m_nodeID = info.m_masterNodeId;
+			// The network node is replaced by the port's tree root, which is expected to be set by
+			// CreateCanPort.
+			m_CurrentNetWork.m_NetWorkNode = canPort.CanPortTreeRoot;
+			canTreeNode.canPort = canPort;
+			// Registers the master's node ID first, so slaves are checked against it later.
+			m_CurrentNetWork.UsedCanPortsHashtable.Add(canPort.m_nodeID, canPort);
+			// Throws if the name is already in use. The tree node has already been added to the
+			// view at that point.
+			m_CANopenNetworks.Add(info.m_netWorkName, m_CurrentNetWork);
+			return m_CurrentNetWork;
+		}
+
+		/// <summary>
+		/// Loads all networks from the project XML. Elements are read in document order: a
+		/// CANopenNetWork opens a network, a canport adds a port to the latest network, an index
+		/// adds an object to the latest port, and a subindex adds an entry to the latest index.
+		/// Returns false on any exception or on a duplicate port.
+		/// </summary>
+		public bool CreateNetWorks(string XMLFileName)
+		{
+			CanPort canPort = null;
+			CanTreeNode canTreeNode = null;
+			CANopenNetwork cANopenNetwork = null;
+			CanTreeNode canTreeNode2 = null;
+			XmlTextReader xmlTextReader = null;
+			try
+			{
+				xmlTextReader = new XmlTextReader(XMLFileName);
+				// A null resolver stops the reader from fetching external DTDs or entities.
+				xmlTextReader.XmlResolver = null;
+				while (xmlTextReader.Read())
+				{
+					switch (xmlTextReader.NodeType)
+					{
+					case XmlNodeType.Element:
+						if (xmlTextReader.Name == "CANopenNetWork")
+						{
+							cANopenNetwork = new CANopenNetwork();
+							cANopenNetwork.m_NetWorkName = xmlTextReader["name"];
+							cANopenNetwork.m_NetWorkNode = new CanTreeNode(cANopenNetwork.m_NetWorkName);
+							cANopenNetwork.m_NetWorkNode.nodeType = CanTreeNode.treeNodeType.Network;
+							m_CurrentNetWork = cANopenNetwork;
+							m_CurrentNetworkNode = cANopenNetwork.m_NetWorkNode;
+							// A repeated network name throws here, and the catch turns that into a
+							// false result.
+							m_CANopenNetworks.Add(cANopenNetwork.m_NetWorkName, cANopenNetwork);
+							m_CurrentNetWork.m_MasterNode = new CanTreeNode();
+							m_CurrentNetWork.m_MasterNode.Text = "Master ObjDict";
+							m_CurrentNetWork.m_MasterNode.nodeType = CanTreeNode.treeNodeType.portRoot;
+							m_CurrentNetWork.m_SlavesNode = new CanTreeNode();
+							m_CurrentNetWork.m_SlavesNode.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
+							m_CurrentNetWork.m_SlavesNode.Text = "Slave Nodes";
+							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip = new ContextMenuStrip();
+							ToolStripMenuItem toolStripMenuItem = new ToolStripMenuItem();
+							toolStripMenuItem.Text = "Add Slave Node";
+							toolStripMenuItem.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
+							ToolStripMenuItem toolStripMenuItem2 = new ToolStripMenuItem();
+							toolStripMenuItem2.Text = "Add Slave Node From EDS File";
+							toolStripMenuItem2.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem);
+							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem2);
+							m_CurrentNetWork.m_NetWorkNode.Nodes.Add(m_CurrentNetWork.m_MasterNode);
+							m_CurrentNetWork.m_NetWorkNode.Nodes.Add(m_CurrentNetWork.m_SlavesNode);
+							m_portManger.mainForm.treeViewConfiguretion.Nodes.Add(m_CurrentNetWork.m_NetWorkNode);
+						}
+						else if (xmlTextReader.Name == "canport")
+						{
+							canPort = new CanPort();
+							canPort.m_CANopenNetWork = m_CurrentNetWork;
+							canPort.m_Name = xmlTextReader["name"];
+							// Convert.ToByte throws when node_ID is missing from the element or
+							// above 255.
+							canPort.m_nodeID = Convert.ToByte(xmlTextReader["node_ID"]);
+							// Two ports with the same node ID in one network make Add throw, which
+							// ends the load with false.
+							m_CurrentNetWork.UsedCanPortsHashtable.Add(canPort.m_nodeID, canPort);
+							// Any value other than "Slave", including a missing attribute, is
+							// treated as the master.
+							if (xmlTextReader["who_am_I"] == "Slave")
+							{
+								canPort.whoAmI = Objdict.WhoAmI.Slave;
+								canTreeNode = new CanTreeNode(canPort.m_Name);
+								m_CurrentNetWork.m_SlavesNode.Nodes.Add(canTreeNode);
+								canTreeNode.ContextMenuStrip = new ContextMenuStrip();
+								ToolStripMenuItem toolStripMenuItem3 = new ToolStripMenuItem();
+								toolStripMenuItem3.Text = "Import EDS File";
+								toolStripMenuItem3.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+								ToolStripMenuItem toolStripMenuItem4 = new ToolStripMenuItem();
+								toolStripMenuItem4.Text = "Export EDS File";
+								toolStripMenuItem4.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+								ToolStripMenuItem toolStripMenuItem5 = new ToolStripMenuItem();
+								toolStripMenuItem5.Text = "Remove the selected CAN port";
+								toolStripMenuItem5.Click += m_portManger.mainForm.Menu_Remove_Node_Click;
+								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem3);
+								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem4);
+								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem5);
+							}
+							else
+							{
+								canPort.whoAmI = Objdict.WhoAmI.Master;
+								m_portManger.m_MasterCanPort = canPort;
+								canTreeNode = m_CurrentNetWork.m_MasterNode;
+								canPort.m_Device = xmlTextReader["device"];
+								canPort.m_baudRate = Convert.ToInt32(xmlTextReader["baudrate"]);
+								m_CurrentNetWork.MasterCanPort = canPort;
+								canTreeNode.ContextMenuStrip = new ContextMenuStrip();
+								ToolStripMenuItem toolStripMenuItem6 = new ToolStripMenuItem();
+								toolStripMenuItem6.Text = "Import EDS File";
+								toolStripMenuItem6.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+								ToolStripMenuItem toolStripMenuItem7 = new ToolStripMenuItem();
+								toolStripMenuItem7.Text = "Export EDS File";
+								toolStripMenuItem7.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem6);
+								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem7);
+							}
+							canTreeNode.canPort = canPort;
+							m_portManger.CreateObjDict(canTreeNode);
+							canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + canPort.m_Name + ".EDS";
+							canTreeNode.nodeType = CanTreeNode.treeNodeType.portRoot;
+							canTreeNode.Name = canPort.m_Name;
+							canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + canPort.m_Name + ".EDS";
+							canTreeNode.Text = canTreeNode.Name;
+							// Ports are keyed as name plus node ID, e.g. "Drive1-5". Finding that
+							// key ends the whole load, and the networks read before it stay in the
+							// tree.
+							if (m_portManger.m_ports.ContainsKey(canTreeNode.Name + "-" + canPort.m_nodeID))
+							{
+								MessageBox.Show("Invalid port name. The port " + canTreeNode.Name + " has been created", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1);
+								return false;
+							}
+							canTreeNode.m_NodeView = m_portManger.mainForm.port_ConfigView;
+							canPort.CanPortTreeRoot = canTreeNode;
+							m_portManger.current_CanPort = canPort;
+							canTreeNode2 = canTreeNode;
+							// Segment 4096 (0x1000) is cleared, so the indexes that follow fill it
+							// only from the file.
+							CanTreeNode segMenetNode = m_portManger.GetSegMenetNode(4096u);
+							segMenetNode.Nodes.Clear();
+						}
+						else if (xmlTextReader.Name == "index")
+						{
+							// Drops the two-character prefix and parses hex, e.g. "0x1400" gives
+							// 5120.
+							ushort num = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
+							canTreeNode2 = m_portManger.GetSegMenetNode(num);
+							canTreeNode = new CanTreeNode(xmlTextReader["name"]);
+							canTreeNode.nodeType = CanTreeNode.treeNodeType.main_index;
+							canTreeNode.var_Index = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
+							canTreeNode.var_Type = Convert.ToInt32(xmlTextReader["type"]);
+							canTreeNode2.Nodes.Add(canTreeNode);
+							canTreeNode2 = canTreeNode;
+							canTreeNode2.ContextMenuStrip = new ContextMenuStrip();
+							// 0x1400 to 0x1BFF is the CANopen PDO area. RPDO communication starts
+							// at 0x1400, RPDO mapping at 0x1600, TPDO communication at 0x1800 and
+							// TPDO mapping at 0x1A00.
+							if (canTreeNode2.var_Index >= 5120 && canTreeNode2.var_Index <= 7167)
+							{
+								// The limits are exclusive, so 0x15FF and 0x19FF fall into the
+								// mapping branch.
+								if (canTreeNode2.var_Index < 5631 || (canTreeNode2.var_Index > 6144 && canTreeNode2.var_Index < 6655))
+								{
+									ToolStripMenuItem toolStripMenuItem8 = new ToolStripMenuItem("PDO Parameter Configuration");
+									toolStripMenuItem8.Click += m_portManger.menu_ConfigPDOParameter_Click;
+									canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem8);
+								}
+								else
+								{
+									ToolStripMenuItem toolStripMenuItem9 = new ToolStripMenuItem("Add Mapping Variable");
+									toolStripMenuItem9.Click += m_portManger.menu_Add_SubIndex_Click;
+									canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem9);
+								}
+								ToolStripMenuItem toolStripMenuItem10 = new ToolStripMenuItem("Remove this PDO");
+								toolStripMenuItem10.Click += m_portManger.menu_Remove_Click;
+								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem10);
+							}
+							else if (canTreeNode2.var_Index >= 4608 && canTreeNode2.var_Index <= 4863)
+							{
+								ToolStripMenuItem toolStripMenuItem11 = new ToolStripMenuItem("Remove this SDO");
+								toolStripMenuItem11.Click += m_portManger.menu_Remove_Click;
+								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem11);
+							}
+							else if (canTreeNode2.var_Index >= 8192 && canTreeNode2.var_Index < 24576)
+							{
+								ToolStripMenuItem toolStripMenuItem12 = new ToolStripMenuItem("Remove this Mapping");
+								toolStripMenuItem12.Click += m_portManger.menu_Remove_Click;
+								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem12);
+								// A datatype is read only for type 9 entries in this area.
+								if (canTreeNode2.var_Type == 9)
+								{
+									canTreeNode2.var_DataType = Convert.ToInt32(xmlTextReader["datatype"]);
+								}
+							}
+							// ConfigPortInfor receives the same parsed index as var_Index.
+							m_portManger.ConfigPortInfor(Convert.ToInt32(xmlTextReader["value"].Substring(2), 16));
+						}
+						else if (xmlTextReader.Name == "subindex")
+						{
+							canTreeNode = new CanTreeNode(xmlTextReader["name"]);
+							canTreeNode.nodeType = CanTreeNode.treeNodeType.subindex;
+							canTreeNode.var_Index = canTreeNode2.var_Index;
+							// The subindex number is the count of children already under the
+							// index. The order in the file sets the numbering, e.g. the third
+							// subindex gets 2.
+							canTreeNode.var_SubIndex = (byte)canTreeNode2.Nodes.Count;
+							canTreeNode.Name = canTreeNode.var_SubIndex.ToString();
+							canTreeNode2.Nodes.Add(canTreeNode);
+							// Reads ahead until AccessType, so AccessType must be the last field
+							// of a subindex. If it is missing, the loop consumes the rest of the
+							// document.
+							while (xmlTextReader.Read())
+							{
+								if (xmlTextReader.NodeType == XmlNodeType.Element)
+								{
+									if (xmlTextReader.Name == "DataType")
+									{
+										xmlTextReader.Read();
+										canTreeNode.var_DataType = Convert.ToInt32(xmlTextReader.Value);
+									}
+									// Uses "if" and not "else if", so after a DataType element the
+									// same pass still checks for DataValue.
+									if (xmlTextReader.Name == "DataValue")
+									{
+										xmlTextReader.Read();
+										canTreeNode.var_Value = Convert.ToInt64(xmlTextReader.Value);
+									}
+									else if (xmlTextReader.Name == "AccessType")
+									{
+										xmlTextReader.Read();
+										canTreeNode.var_Access = (Objdict.Access)Convert.ToInt32(xmlTextReader.Value);
+										break;
+									}
+								}
+							}
+						}
+						break;
+					case XmlNodeType.Attribute:
+					case XmlNodeType.Text:
+					case XmlNodeType.ProcessingInstruction:
+					case XmlNodeType.Comment:
+					case XmlNodeType.Document:
+					case XmlNodeType.DocumentType:
+					case XmlNodeType.DocumentFragment:
+					case XmlNodeType.Notation:
+					case XmlNodeType.Whitespace:
+					case XmlNodeType.SignificantWhitespace:
+					case XmlNodeType.EndElement:
+					case XmlNodeType.EndEntity:
+					case XmlNodeType.XmlDeclaration:
+						break;
+					}
+				}
+				xmlTextReader.Close();
+				// After a load, the current tree node falls back to the last loaded network when
+				// none is set.
+				if (m_portManger.CurrentTreeNode == null)
+				{
+					m_portManger.CurrentTreeNode = m_CurrentNetWork.m_NetWorkNode;
+				}
+			}
+			catch
+			{
+				// If the XmlTextReader constructor threw, xmlTextReader is still null at this
+				// point.
+				xmlTextReader.Close();
+				return false;
+			}
+			return true;
+		}
+
+		public void OnPostPDO(uint hNode)
+		{
+		}
+
+		public void OnPostSYNC(uint hNode)
+		{
+		}
+
+		public void OnPreOperational(uint hNode, IntPtr pvArg)
+		{
+			m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Pre-Operation mode!");
+		}
+
+		public void OnOperational(uint hNode, IntPtr pvArg)
+		{
+			m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Operation mode!");
+		}
+
+		public void OnStop(uint hNode, IntPtr pvArg)
+		{
+			m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Stop mode!");
+		}
+
+		/// <summary>
+		/// Adds each slave's node ID to UsedCanPortsHashtable and returns false on the first one
+		/// already present, including a clash with the master.
+		/// </summary>
+		public bool CheckNetWorkSetting(CANopenNetwork n)
+		{
+			foreach (CanTreeNode node in n.m_SlavesNode.Nodes)
+			{
+				if (n.UsedCanPortsHashtable.ContainsKey(node.canPort.m_nodeID))
+				{
+					m_portManger.mainForm.txtInfor.Items.Add("Error: Port " + node.canPort.m_Name + "'s nodeis is same with" + n.UsedCanPortsHashtable[node.canPort]);
+					return false;
+				}
+				n.UsedCanPortsHashtable.Add(node.canPort.m_nodeID, node.canPort);
+			}
+			return true;
+		}
+
+		/// <summary>
+		/// Counts each received PDO on the master and on the sending slave. The low 7 bits of a
+		/// COB-ID carry the node ID, e.g. 0x185 &amp; 0x7F gives node 5.
+		/// </summary>
+		public void OnRecvPDOEvent(uint hNode, int rpdoIndex, uint cobId, byte bRTR, byte size, IntPtr pData, IntPtr pvArg)
+		{
+			try
+			{
+				m_portManger.m_MasterCanPort.PDOMsgCount++;
+				m_CurrentNetWork.bPDOActive = true;
+				// The cast to byte matches the key type that CreateNetWorks used when adding
+				// ports.
+				if (m_CurrentNetWork.UsedCanPortsHashtable.Contains((byte)(cobId & 0x7F)))
+				{
+					CanPort canPort = (CanPort)m_CurrentNetWork.UsedCanPortsHashtable[(byte)(cobId & 0x7F)];
+					canPort.PDOMsgCount++;
+				}
+			}
+			catch
+			{
+			}
+		}
+
+		public void OnHearbeatErrorCallBack(uint hNode, byte NodeId, IntPtr pvArg)
+		{
+			m_portManger.mainForm.txtInfor.Items.Add("Waring: Heartbeat Error Event occur caused by Node " + NodeId + "!");
+		}
+
+		private void OnEmcyEvent(uint hNode, byte NodeID, ushort errCode, byte errReg, IntPtr errManufacField, IntPtr pvArg)
+		{
+			m_portManger.mainForm.txtInfor.Items.Add("EMCY: Receive EMCY message from Node " + NodeID + ", the error code is 0x" + Convert.ToString(errCode, 16));
+		}
+
+		/// <summary>
+		/// Starts each node as soon as it reports boot-up. It uses the current network's handle,
+		/// not the one named by hNode.
+		/// </summary>
+		public void OnBootupCallBack(uint hNode, byte NodeId, IntPtr pvArg)
+		{
+			uint num = 0u;
+			uint hNetwork = m_CurrentNetWork.m_hNetwork;
+			m_portManger.mainForm.txtInfor.Items.Add("Receive boot up message from Node " + NodeId + "!");
+			num = acoapi.acoStartRemoteNode(hNetwork, NodeId);
+			if (num != 0)
+			{
+				// Assumes every nonzero return code is a key in ErrorCode_Hashtable; otherwise the
+				// message shows an empty text.
+				m_portManger.mainForm.txtInfor.Items.Add("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
+				MessageBox.Show("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+			}
+		}
+
+		/// <summary>
+		/// Locks the file and project menus, builds every network, and puts each run-time master
+		/// node at the top of the network view. The first build failure returns with the menus left
+		/// locked.
+		/// </summary>
+		public bool EnterRunMode()
+		{
+			m_portManger.mainForm.panelMainView.Enabled = true;
+			m_portManger.mainForm.menuFile.Enabled = false;
+			m_portManger.mainForm.menuProject.Enabled = false;
+			m_portManger.mainForm.menuShowControlView.Enabled = true;
+			m_portManger.mainForm.menuShowNodeStateView.Enabled = true;
+			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			{
+				if (!buildnetwork(value))
+				{
+					return false;
+				}
+				if (!m_portManger.mainForm.treeViewNetwork.Nodes.Contains(value.m_rMasterNode))
+				{
+					m_portManger.mainForm.treeViewNetwork.Nodes.Insert(0, value.m_rMasterNode);
+				}
+			}
+			m_portManger.mainForm.toolTabControl.Controls.Clear();
+			m_portManger.mainForm.toolTabControl.Controls.Add(m_portManger.mainForm.pageNetwork);
+			m_portManger.mainForm.picRunMode.BringToFront();
+			m_portManger.CurrentTreeNode = m_CurrentNetWork.m_MasterNode;
+			m_portManger.mainForm.treeViewNetwork.SelectedNode = m_CurrentNetWork.m_MasterNode;
+			return true;
+		}
+
+		/// <summary>
+		/// Opens the CAN device for the master with its baud rate. isNetOpen reflects the result.
+		/// </summary>
+		public bool opennetwork(CANopenNetwork n)
+		{
+			uint num = 0u;
+			string device = n.MasterCanPort.m_Device;
+			num = acoapi.acoOpenCANPort(n.m_hMaster, device, n.MasterCanPort.m_baudRate);
+			if (num != 0)
+			{
+				n.isNetOpen = false;
+				m_portManger.mainForm.txtInfor.Items.Add("Error: Open the " + n.m_NetWorkName + " master node failed");
+				return false;
+			}
+			n.isNetOpen = true;
+			return true;
+		}
+
+		/// <summary>
+		/// Builds a network only once, while m_rMasterNode is null: it exports the master's EDS,
+		/// creates the master node from it, registers events, and adds each slave with its exported
+		/// EDS.
+		/// </summary>
+		public bool buildnetwork(CANopenNetwork n)
+		{
+			if (n.m_rMasterNode == null)
+			{
+				m_CurrentNetWork = n;
+				// The run-time master node is a clone with its children removed. Slave clones are
+				// added below it.
+				m_CurrentNetWork.m_rMasterNode = (CanTreeNode)n.m_MasterNode.Clone();
+				m_CurrentNetWork.m_rMasterNode.Nodes.Clear();
+				m_CurrentNetWork.m_rMasterNode.Text = n.m_NetWorkName;
+				string text = Application.ExecutablePath;
+				DirectoryInfo directoryInfo = new DirectoryInfo(text.Substring(0, text.LastIndexOf("\\")) + "\\EDSFiles");
+				if (!directoryInfo.Exists)
+				{
+					directoryInfo = Directory.CreateDirectory(directoryInfo.ToString());
+				}
+				// EDS file name example: network "Line1" with master ID 1 gives
+				// "...\EDSFiles\Line1_1.eds", next to the executable.
+				string text2 = directoryInfo.FullName + "\\" + m_CurrentNetWork.m_NetWorkName + "_" + m_CurrentNetWork.MasterCanPort.m_nodeID + ".eds";
+				if (!m_portManger.ExportEDSFile(m_CurrentNetWork.MasterCanPort, text2))
+				{
+					return false;
+				}
+				// Event registration runs only for a positive handle. A zero handle skips straight
+				// to mapping and slaves without the network handle being created.
+				m_CurrentNetWork.m_hMaster = acoapi.acoCreateNode("");
+				if (m_CurrentNetWork.m_hMaster > 0)
+				{
+					// Passed by ref, so the import can change the master's node ID.
+					uint num = acoapi.acoNodeImportEDS(m_CurrentNetWork.m_hMaster, text2, ref m_CurrentNetWork.MasterCanPort.m_nodeID);
+					if (num == 0)
+					{
+						m_CurrentNetWork.MasterCanPort.PDOMsgCount = 0u;
+						m_CurrentNetWork.m_hNetwork = acoapi.acoCreateNetwork(m_CurrentNetWork.m_hMaster);
+						// Each callback is stored on the network so the delegate stays reachable
+						// for as long as it is registered.
+						m_CurrentNetWork.HearbeatErrorCallback = OnHearbeatErrorCallBack;
+						acoapi.acoRegHeartbeatErrorEvent(m_CurrentNetWork.m_hMaster, m_CurrentNetWork.HearbeatErrorCallback, IntPtr.Zero);
+						m_CurrentNetWork.BootupCallback = OnBootupCallBack;
+						acoapi.acoRegBootupEvent(m_CurrentNetWork.m_hNetwork, m_CurrentNetWork.BootupCallback, IntPtr.Zero);
+						m_CurrentNetWork.EMCYCallback = OnEmcyEvent;
+						m_CurrentNetWork.RecvPDOEvent = OnRecvPDOEvent;
+						acoapi.acoRegEmcyEvent(m_CurrentNetWork.m_hMaster, m_CurrentNetWork.EMCYCallback, IntPtr.Zero);
+						acoapi.acoRegRecvPDOEvent(m_CurrentNetWork.m_hMaster, m_CurrentNetWork.RecvPDOEvent, IntPtr.Zero);
+						m_CurrentNetWork.PreoperationalCallback = OnPreOperational;
+						m_CurrentNetWork.OperationalCallback = OnOperational;
+						m_CurrentNetWork.StopCallback = OnStop;
+						acoapi.acoRegGeneralEvent(m_CurrentNetWork.m_hMaster, acoapi.e_GeneralEventType.et_STATE_PREOPERATIONAL, m_CurrentNetWork.PreoperationalCallback, IntPtr.Zero);
+						acoapi.acoRegGeneralEvent(m_CurrentNetWork.m_hMaster, acoapi.e_GeneralEventType.et_STATE_OPERATIONAL, m_CurrentNetWork.OperationalCallback, IntPtr.Zero);
+						acoapi.acoRegGeneralEvent(m_CurrentNetWork.m_hMaster, acoapi.e_GeneralEventType.et_STATE_STOPPED, m_CurrentNetWork.StopCallback, IntPtr.Zero);
+					}
+					else
+					{
+						if (num != 0)
+						{
+							m_portManger.mainForm.txtInfor.Items.Add("Error: Import EDS file failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
+							MessageBox.Show("Error: Import EDS file failed!\nError code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+						}
+						return false;
+					}
+				}
+				m_portManger.buildMappingTable(m_CurrentNetWork.m_MasterNode.canPort);
+				CanTreeNode canTreeNode = null;
+				foreach (CanTreeNode node in n.m_SlavesNode.Nodes)
+				{
+					// Each slave node is cloned, so the configuration tree keeps its own nodes.
+					canTreeNode = (CanTreeNode)node.Clone();
+					m_CurrentNetWork.m_rMasterNode.Nodes.Add(canTreeNode);
+					m_portManger.buildMappingTable(canTreeNode.canPort);
+					canTreeNode.canPort.PDOMsgCount = 0u;
+					text2 = text.Substring(0, text.LastIndexOf("\\")) + "\\EDSFiles\\" + n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds";
+					m_portManger.ExportEDSFile(node.canPort, text2);
+					acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, text2);
+				}
+			}
+			return true;
+		}
+
+		/// <summary>
+		/// Starts only when the slave IDs are unique and the network is not already operational. On
+		/// a failed start the network handle is freed.
+		/// </summary>
+		public bool StartNetWork(CANopenNetwork netWork)
+		{
+			uint num = 0u;
+			// CheckNetWorkSetting adds the slave IDs to the used table, so each call depends on
+			// what earlier calls put in that table.
+			if (CheckNetWorkSetting(netWork) && netWork.netState != acoapi.e_acoNodeState.ns_Operational)
+			{
+				num = acoapi.acoStartNetwork(netWork.m_hNetwork);
+				if (num == 0)
+				{
+					m_portManger.mainForm.treeViewNetwork.SelectedNode = netWork.m_rMasterNode;
+					netWork.netState = acoapi.e_acoNodeState.ns_Operational;
+					m_portManger.mainForm.txtInfor.Items.Add("Success: the network " + netWork.m_NetWorkName + " start successfully");
+					return true;
+				}
+				acoapi.acoFreeNetwork(netWork.m_hNetwork);
+				if (num != 0)
+				{
+					m_portManger.mainForm.txtInfor.Items.Add("Error: Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
+					MessageBox.Show("Error: Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+				}
+				return false;
+			}
+			return false;
+		}
+
+		/// <summary>
+		/// Opens and starts each network in turn. The results of opennetwork and StartNetWork do
+		/// not affect the returned value.
+		/// </summary>
+		public bool StartAllNetWork()
+		{
+			bool result = true;
+			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			{
+				opennetwork(value);
+				StartNetWork(value);
+				if (!result)
+				{
+					result = false;
+				}
+			}
+			return result;
+		}
+
+		/// <summary>
+		/// Removes the run-time tree, stops the master and closes its CAN port. Any exception
+		/// returns false.
+		/// </summary>
+		public bool CloseNetWork(CANopenNetwork netWork)
+		{
+			try
+			{
+				netWork.m_rMasterNode.Nodes.Clear();
+				netWork.m_rMasterNode.Remove();
+				netWork.m_rMasterNode = null;
+				// State is set to Stopped before the Operational check that follows.
+				netWork.netState = acoapi.e_acoNodeState.ns_Stopped;
+				acoapi.acoStopNode(netWork.m_hMaster);
+				netWork.isNetOpen = false;
+				if (netWork.netState == acoapi.e_acoNodeState.ns_Operational)
+				{
+					acoapi.acoStopNetwork(netWork.m_hNetwork);
+					acoapi.acoFreeNetwork(netWork.m_hNetwork);
+				}
+				acoapi.acoCloseCANPort(netWork.m_hMaster);
+			}
+			catch
+			{
+				return false;
+			}
+			return true;
+		}
+
+		/// <summary>
+		/// Closes every network and returns false whatever the outcome.
+		/// </summary>
+		public bool CloseAllNetWork()
+		{
+			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			{
+				CloseNetWork(value);
+			}
+			return false;
+		}
+
+		/// <summary>
+		/// Stops every network not already marked Stopped and returns false whatever the outcome.
+		/// </summary>
+		public bool StopAllNetWork()
+		{
+			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			{
+				if (value.netState != acoapi.e_acoNodeState.ns_Stopped)
+				{
+					acoapi.acoStopNetwork(value.m_hNetwork);
+					value.netState = acoapi.e_acoNodeState.ns_Stopped;
+				}
+			}
+			return false;
+		}
+	}
+}
