@@ -184,6 +184,23 @@ public class acoapi
    UnknownRole = 15
   }
 
+  public enum e_ODvalueType : byte {
+   vt_UNSIGNED8 = ACODT_UINT8
+  }
+
+  public enum e_acoDataType : byte {
+   dt_OS8 = ACODT_INT8,
+   dt_SInt16 = ACODT_INT16,
+   dt_SInt32 = ACODT_INT32,
+   dt_Unit8 = ACODT_UINT8,
+   dt_Unit16 = ACODT_UINT16,
+   dt_Unit32 = ACODT_UINT32,
+   dt_Real32 = ACODT_REAL32,
+   dt_Real64 = ACODT_REAL64,
+   dt_SInt64 = ACODT_INT64,
+   dt_Unit64 = ACODT_UINT64
+  }
+
   /// <summary>
   /// No explicit values, so these number from 0 in declaration order; reordering members changes
   /// what the native side receives.
