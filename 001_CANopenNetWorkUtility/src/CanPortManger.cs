@@ -910,10 +910,6 @@ namespace CANopenNetWork_Utility
         public void CreateObjDict(CanTreeNode ObjDictNode,NewPortInfo infor)
         {
             CreateObjDict(ObjDictNode);
-            if (infor == null)
-            {
-                return;
-            }
            
             if (infor.netWorkManager == Objdict.NetWorkManger.NodeGuard)
             {

@@ -1,5 +1,3 @@
-using Objdict;
-
 namespace CANopenNetWork_Utility
 {
     public struct NewPortInfo

@@ -45,6 +45,14 @@ namespace CANopenNetWork_Utility
             None
         };
 
+        //object codes of the tree nodes, compared with var_Type
+        public enum TreeNodeType
+        {
+            variable = VAR,
+            array = ARRAY,
+            record = RECORD
+        };
+
         //types of Objects' value
         public enum ComType
         {
