@@ -448,17 +448,17 @@ namespace CANopenNetWork_Utility
 
 		public void OnPreOperational(uint hNode, IntPtr pvArg)
 		{
-			m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Pre-Operation mode!");
+			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Pre-Operation mode!"); });
 		}
 
 		public void OnOperational(uint hNode, IntPtr pvArg)
 		{
-			m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Operation mode!");
+			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Operation mode!"); });
 		}
 
 		public void OnStop(uint hNode, IntPtr pvArg)
 		{
-			m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Stop mode!");
+			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Notes: Master node enter Stop mode!"); });
 		}
 
 		/// <summary>
@@ -504,12 +504,12 @@ namespace CANopenNetWork_Utility
 
 		public void OnHearbeatErrorCallBack(uint hNode, byte NodeId, IntPtr pvArg)
 		{
-			m_portManger.mainForm.txtInfor.Items.Add("Waring: Heartbeat Error Event occur caused by Node " + NodeId + "!");
+			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Waring: Heartbeat Error Event occur caused by Node " + NodeId + "!"); });
 		}
 
 		private void OnEmcyEvent(uint hNode, byte NodeID, ushort errCode, byte errReg, IntPtr errManufacField, IntPtr pvArg)
 		{
-			m_portManger.mainForm.txtInfor.Items.Add("EMCY: Receive EMCY message from Node " + NodeID + ", the error code is 0x" + Convert.ToString(errCode, 16));
+			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("EMCY: Receive EMCY message from Node " + NodeID + ", the error code is 0x" + Convert.ToString(errCode, 16)); });
 		}
 
 		/// <summary>
@@ -520,13 +520,13 @@ namespace CANopenNetWork_Utility
 		{
 			uint num = 0u;
 			uint hNetwork = m_CurrentNetWork.m_hNetwork;
-			m_portManger.mainForm.txtInfor.Items.Add("Receive boot up message from Node " + NodeId + "!");
+			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Receive boot up message from Node " + NodeId + "!"); });
 			num = acoapi.acoStartRemoteNode(hNetwork, NodeId);
 			if (num != 0)
 			{
 				// Assumes every nonzero return code is a key in ErrorCode_Hashtable; otherwise the
 				// message shows an empty text.
-				m_portManger.mainForm.txtInfor.Items.Add("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
+				m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]); });
 				MessageBox.Show("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 			}
 		}

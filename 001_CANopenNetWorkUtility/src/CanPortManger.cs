@@ -3018,13 +3018,19 @@ namespace CANopenNetWork_Utility
             // pvArg points to the row number that freshdata stored before the asynchronous SDO
             // read. The callback uses it to find the row to update.
             Marshal.Copy(pvArg, tmpindex, 0, 1);
-            m_canPort.mappingTable.Rows[tmpindex[0]]["Value"] = Objdict.formatValue(pData, dataType, dataLen);
-            m_canPort.mappingTable.Rows[tmpindex[0]].AcceptChanges();
+            // pData is readable only during the callback; the grid's table is changed on the window's thread.
+            string value = Objdict.formatValue(pData, dataType, dataLen);
+            DataTable table = m_canPort.mappingTable;
+            mainForm.UIInvoke(delegate
+            {
+                table.Rows[tmpindex[0]]["Value"] = value;
+                table.Rows[tmpindex[0]].AcceptChanges();
+                mainForm.monitorView.Refresh();
+            });
 
             // This releases the port mutex that the SDO read path holds. Each callback must be
             // matched by one acquire.
             CanPort.portchangeMutex.ReleaseMutex();
-            mainForm.monitorView.Refresh();
         }
 
         //(CanOpen) OD Data Changed event--add the address of the function that will be called when there is change to the OD data (by the data link layer)  NO.1
