@@ -148,6 +148,7 @@ namespace CANopenNetWork_Utility
 				m_CurrentNetWork.m_NetWorkNode = canTreeNode;
 				m_CurrentNetWork.m_NetWorkNode.canPort = canPort;
 				canTreeNode2.canPort.m_CANopenNetWork = cANopenNetwork;
+				m_CurrentNetWork.MasterCanPort = canPort;
 				m_CurrentNetWork.MasterCanPort.m_rpdoCount = info.m_receivePDOCount;
 				m_CurrentNetWork.MasterCanPort.m_tpdoCount = info.m_TransPDOCount;
 				m_CurrentNetWork.MasterCanPort.sdoClientCount = info.m_sdoClientCount;

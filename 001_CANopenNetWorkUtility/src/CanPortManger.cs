@@ -1057,10 +1057,9 @@ namespace CANopenNetWork_Utility
 		        mainForm.toolStripProgressBar1.Visible=true;
                 mainForm.toolStripProgressBar1.Value=10;
 
-            // The port name is the file name without folder and without its last four characters,
-            // which strips a ".EDS" or ".eds" extension. For example "C:\cfg\Motor.EDS" gives
-            // "Motor".
-            ObjDictNode.Text = edsFileName.Substring(edsFileName.LastIndexOf("\\") + 1, edsFileName.Length - edsFileName.LastIndexOf("\\") - 5);
+            // The port name is the file name without folder and extension. For example
+            // "C:\cfg\Motor.EDS" gives "Motor".
+            ObjDictNode.Text = Path.GetFileNameWithoutExtension(edsFileName);
 
             current_CanPort.m_Name = ObjDictNode.Text;
 

@@ -253,7 +253,7 @@ namespace CANopenNetWork_Utility
                 datatype = Convert.ToString((Objdict.DataType)this.var_DataType);
                 if ((sValue.StartsWith("0x") || sValue.StartsWith("0X")))
                 {
-                    if (CanPortManger.Is16Jinz(sValue) == false)
+                    if (CanPortManger.Is16Jinz(sValue.Substring(2)) == false)
                     {
                         return false;
                     }

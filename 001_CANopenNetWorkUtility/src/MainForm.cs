@@ -93,9 +93,14 @@ namespace CANopenNetWork_Utility
         private void menuNewNetwork_Click(object sender, EventArgs e)
         {
             Dlg_NewNetwork dlg = new Dlg_NewNetwork();
-            if (dlg.ShowDialog() == DialogResult.OK && NewNetwork(dlg.createType, dlg.info) == null)
+            if (dlg.ShowDialog() != DialogResult.OK)
             {
-                MessageBox.Show("The network name " + dlg.info.m_netWorkName + " is used!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return;
+            }
+            NewNetWorkInfo info = dlg.info;
+            if (NewNetwork(dlg.createType, info) == null)
+            {
+                MessageBox.Show("The network name " + info.m_netWorkName + " is used!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 

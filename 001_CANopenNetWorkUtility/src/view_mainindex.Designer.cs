@@ -259,11 +259,13 @@ namespace CANopenNetWork_Utility
             if (current_Node.var_Type != this.varTpye)
             {
                 current_Node.Nodes.Clear();
+                current_Node.var_Type = this.varTpye;
                 CanTreeNode child = new CanTreeNode("000-Number of Entries");
                 child.var_Index = this.current_Node.var_Index;
                 child.nodeType = CanTreeNode.treeNodeType.subindex;
                 child.var_DataType = 5;
                 child.var_SubIndex = 0;
+                current_Node.Nodes.Add(child);
                 if (current_Node.var_Type == 8)
                 {
                     child.var_Name = "000-Number of Entries";
