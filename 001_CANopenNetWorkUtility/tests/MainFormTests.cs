@@ -204,9 +204,10 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Equal(Objdict.VAR, index.var_Type);
                 Assert.Single(index.Nodes);
                 // Showing the next index writes nothing into it.
-                CanTreeNode identity = f.portManager.GetIndexNode(n.MasterCanPort, 0x1018);
-                Select(f, identity);
-                Assert.Equal(new[] { 0x23, 7 }, new[] { identity.var_DataType, ((CanTreeNode)identity.Nodes[1]).var_DataType });
+                v.cmTpye.SelectedIndex = 1;
+                CanTreeNode deviceType = f.portManager.GetIndexNode(n.MasterCanPort, 0x1000);
+                Select(f, deviceType);
+                Assert.Equal(7, deviceType.var_DataType);
             }
         }
 
