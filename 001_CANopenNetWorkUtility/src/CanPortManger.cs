@@ -917,7 +917,7 @@ namespace CANopenNetWork_Utility
                 guardTime.nodeType = CanTreeNode.treeNodeType.main_index;
                 guardTime.var_Index = 0x100C;
                 guardTime.var_Name = "Guard Time";
-                guardTime.Text = guardTime.var_Name.ToString();
+                guardTime.Text = string.Format("{0:X4}-", guardTime.var_Index) + guardTime.var_Name;
                 // The guard entries are placed before the last communication entry (Identity), so
                 // 0x1018 stays at the end.
                 node_ComParam.Nodes.Insert(node_ComParam.Nodes.Count - 1, guardTime);
@@ -936,8 +936,8 @@ namespace CANopenNetWork_Utility
                 guardTime = new CanTreeNode();
                 guardTime.nodeType = CanTreeNode.treeNodeType.main_index;
                 guardTime.var_Index = 0x100D;
-                guardTime.var_Name = "100D--Life Time Factor";
-                guardTime.Text = guardTime.var_Name.ToString();
+                guardTime.var_Name = "Life Time Factor";
+                guardTime.Text = string.Format("{0:X4}-", guardTime.var_Index) + guardTime.var_Name;
                 node_ComParam.Nodes.Insert(node_ComParam.Nodes.Count - 1, guardTime);
 
                 guardTime_0 = new CanTreeNode("000" + "-" + "Life Time Factor");
@@ -955,8 +955,8 @@ namespace CANopenNetWork_Utility
                 CanTreeNode sync = new CanTreeNode();
                 sync.nodeType = CanTreeNode.treeNodeType.main_index;
                 sync.var_Index = 0x1005;
-                sync.var_Name = "1005-SYNC Cob ID";
-                sync.Text = sync.var_Name.ToString();
+                sync.var_Name = "SYNC Cob ID";
+                sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
                 // The SYNC entries go at fixed positions 2 to 4, right after Device Type and Error
                 // Register.
                 node_ComParam.Nodes.Insert(2, sync);
@@ -975,8 +975,8 @@ namespace CANopenNetWork_Utility
                 sync = new CanTreeNode();
                 sync.nodeType = CanTreeNode.treeNodeType.main_index;
                 sync.var_Index = 0x1006;
-                sync.var_Name = "1006-Communication Cycle Period";
-                sync.Text = sync.var_Name.ToString();
+                sync.var_Name = "Communication Cycle Period";
+                sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
                 node_ComParam.Nodes.Insert(3, sync);
                 sync_0 = new CanTreeNode("000" + "-" + "Communication Cycle Period");
                 sync_0.nodeType = CanTreeNode.treeNodeType.subindex;
@@ -993,8 +993,8 @@ namespace CANopenNetWork_Utility
                 sync = new CanTreeNode();
                 sync.nodeType = CanTreeNode.treeNodeType.main_index;
                 sync.var_Index = 0x1007;
-                sync.var_Name = "1007-Synchronous Window Length";
-                sync.Text = sync.var_Name.ToString();
+                sync.var_Name = "Synchronous Window Length";
+                sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
                 node_ComParam.Nodes.Insert(4, sync);
                 sync_0 = new CanTreeNode("000" + "-" + "Synchronous Window Length");
                 sync_0.nodeType = CanTreeNode.treeNodeType.subindex;

@@ -115,7 +115,7 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Equal(2, n2.MasterCanPort.rPDOCount);
                 string[] com = Seg(n2, "Communication_Parameters").Nodes.Cast<TreeNode>().Select(t => t.Text).ToArray();
                 Assert.Contains("1005-SYNC Cob ID", com);
-                Assert.Contains("Guard Time", com);
+                Assert.Contains("100C-Guard Time", com);
                 Assert.Equal(3, f.netWorkManager.m_CANopenNetworks.Count);
             }
         }
