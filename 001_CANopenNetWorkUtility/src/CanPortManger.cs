@@ -910,10 +910,6 @@ namespace CANopenNetWork_Utility
         public void CreateObjDict(CanTreeNode ObjDictNode,NewPortInfo infor)
         {
             CreateObjDict(ObjDictNode);
-            if (infor == null)
-            {
-                return;
-            }
            
             if (infor.netWorkManager == Objdict.NetWorkManger.NodeGuard)
             {
@@ -921,7 +917,7 @@ namespace CANopenNetWork_Utility
                 guardTime.nodeType = CanTreeNode.treeNodeType.main_index;
                 guardTime.var_Index = 0x100C;
                 guardTime.var_Name = "Guard Time";
-                guardTime.Text = guardTime.var_Name.ToString();
+                guardTime.Text = string.Format("{0:X4}-", guardTime.var_Index) + guardTime.var_Name;
                 // The guard entries are placed before the last communication entry (Identity), so
                 // 0x1018 stays at the end.
                 node_ComParam.Nodes.Insert(node_ComParam.Nodes.Count - 1, guardTime);
@@ -940,8 +936,8 @@ namespace CANopenNetWork_Utility
                 guardTime = new CanTreeNode();
                 guardTime.nodeType = CanTreeNode.treeNodeType.main_index;
                 guardTime.var_Index = 0x100D;
-                guardTime.var_Name = "100D--Life Time Factor";
-                guardTime.Text = guardTime.var_Name.ToString();
+                guardTime.var_Name = "Life Time Factor";
+                guardTime.Text = string.Format("{0:X4}-", guardTime.var_Index) + guardTime.var_Name;
                 node_ComParam.Nodes.Insert(node_ComParam.Nodes.Count - 1, guardTime);
 
                 guardTime_0 = new CanTreeNode("000" + "-" + "Life Time Factor");
@@ -959,8 +955,8 @@ namespace CANopenNetWork_Utility
                 CanTreeNode sync = new CanTreeNode();
                 sync.nodeType = CanTreeNode.treeNodeType.main_index;
                 sync.var_Index = 0x1005;
-                sync.var_Name = "1005-SYNC Cob ID";
-                sync.Text = sync.var_Name.ToString();
+                sync.var_Name = "SYNC Cob ID";
+                sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
                 // The SYNC entries go at fixed positions 2 to 4, right after Device Type and Error
                 // Register.
                 node_ComParam.Nodes.Insert(2, sync);
@@ -979,8 +975,8 @@ namespace CANopenNetWork_Utility
                 sync = new CanTreeNode();
                 sync.nodeType = CanTreeNode.treeNodeType.main_index;
                 sync.var_Index = 0x1006;
-                sync.var_Name = "1006-Communication Cycle Period";
-                sync.Text = sync.var_Name.ToString();
+                sync.var_Name = "Communication Cycle Period";
+                sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
                 node_ComParam.Nodes.Insert(3, sync);
                 sync_0 = new CanTreeNode("000" + "-" + "Communication Cycle Period");
                 sync_0.nodeType = CanTreeNode.treeNodeType.subindex;
@@ -997,8 +993,8 @@ namespace CANopenNetWork_Utility
                 sync = new CanTreeNode();
                 sync.nodeType = CanTreeNode.treeNodeType.main_index;
                 sync.var_Index = 0x1007;
-                sync.var_Name = "1007-Synchronous Window Length";
-                sync.Text = sync.var_Name.ToString();
+                sync.var_Name = "Synchronous Window Length";
+                sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
                 node_ComParam.Nodes.Insert(4, sync);
                 sync_0 = new CanTreeNode("000" + "-" + "Synchronous Window Length");
                 sync_0.nodeType = CanTreeNode.treeNodeType.subindex;
@@ -1061,10 +1057,9 @@ namespace CANopenNetWork_Utility
 		        mainForm.toolStripProgressBar1.Visible=true;
                 mainForm.toolStripProgressBar1.Value=10;
 
-            // The port name is the file name without folder and without its last four characters,
-            // which strips a ".EDS" or ".eds" extension. For example "C:\cfg\Motor.EDS" gives
-            // "Motor".
-            ObjDictNode.Text = edsFileName.Substring(edsFileName.LastIndexOf("\\") + 1, edsFileName.Length - edsFileName.LastIndexOf("\\") - 5);
+            // The port name is the file name without folder and extension. For example
+            // "C:\cfg\Motor.EDS" gives "Motor".
+            ObjDictNode.Text = Path.GetFileNameWithoutExtension(edsFileName);
 
             current_CanPort.m_Name = ObjDictNode.Text;
 
@@ -3022,13 +3017,19 @@ namespace CANopenNetWork_Utility
             // pvArg points to the row number that freshdata stored before the asynchronous SDO
             // read. The callback uses it to find the row to update.
             Marshal.Copy(pvArg, tmpindex, 0, 1);
-            m_canPort.mappingTable.Rows[tmpindex[0]]["Value"] = Objdict.formatValue(pData, dataType, dataLen);
-            m_canPort.mappingTable.Rows[tmpindex[0]].AcceptChanges();
+            // pData is readable only during the callback; the grid's table is changed on the window's thread.
+            string value = Objdict.formatValue(pData, dataType, dataLen);
+            DataTable table = m_canPort.mappingTable;
+            mainForm.UIInvoke(delegate
+            {
+                table.Rows[tmpindex[0]]["Value"] = value;
+                table.Rows[tmpindex[0]].AcceptChanges();
+                mainForm.monitorView.Refresh();
+            });
 
             // This releases the port mutex that the SDO read path holds. Each callback must be
             // matched by one acquire.
             CanPort.portchangeMutex.ReleaseMutex();
-            mainForm.monitorView.Refresh();
         }
 
         //(CanOpen) OD Data Changed event--add the address of the function that will be called when there is change to the OD data (by the data link layer)  NO.1
