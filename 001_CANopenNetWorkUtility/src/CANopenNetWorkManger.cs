@@ -463,19 +463,19 @@ namespace CANopenNetWork_Utility
 		}
 
 		/// <summary>
-		/// Adds each slave's node ID to UsedCanPortsHashtable and returns false on the first one
-		/// already present, including a clash with the master.
+		/// Puts each slave's node ID in UsedCanPortsHashtable and returns false on the first one
+		/// held by another port, including a clash with the master.
 		/// </summary>
 		public bool CheckNetWorkSetting(CANopenNetwork n)
 		{
 			foreach (CanTreeNode node in n.m_SlavesNode.Nodes)
 			{
-				if (n.UsedCanPortsHashtable.ContainsKey(node.canPort.m_nodeID))
+				if (n.UsedCanPortsHashtable.ContainsKey(node.canPort.m_nodeID) && n.UsedCanPortsHashtable[node.canPort.m_nodeID] != node.canPort)
 				{
-					m_portManger.mainForm.txtInfor.Items.Add("Error: Port " + node.canPort.m_Name + "'s nodeis is same with" + n.UsedCanPortsHashtable[node.canPort]);
+					m_portManger.mainForm.txtInfor.Items.Add("Error: Port " + node.canPort.m_Name + "'s nodeis is same with" + ((CanPort)n.UsedCanPortsHashtable[node.canPort.m_nodeID]).m_Name);
 					return false;
 				}
-				n.UsedCanPortsHashtable.Add(node.canPort.m_nodeID, node.canPort);
+				n.UsedCanPortsHashtable[node.canPort.m_nodeID] = node.canPort;
 			}
 			return true;
 		}
@@ -597,14 +597,14 @@ namespace CANopenNetWork_Utility
 				m_CurrentNetWork.m_rMasterNode.Nodes.Clear();
 				m_CurrentNetWork.m_rMasterNode.Text = n.m_NetWorkName;
 				string text = Application.ExecutablePath;
-				DirectoryInfo directoryInfo = new DirectoryInfo(text.Substring(0, text.LastIndexOf("\\")) + "\\EDSFiles");
+				DirectoryInfo directoryInfo = new DirectoryInfo(Path.Combine(Path.GetDirectoryName(text), "EDSFiles"));
 				if (!directoryInfo.Exists)
 				{
 					directoryInfo = Directory.CreateDirectory(directoryInfo.ToString());
 				}
 				// EDS file name example: network "Line1" with master ID 1 gives
 				// "...\EDSFiles\Line1_1.eds", next to the executable.
-				string text2 = directoryInfo.FullName + "\\" + m_CurrentNetWork.m_NetWorkName + "_" + m_CurrentNetWork.MasterCanPort.m_nodeID + ".eds";
+				string text2 = Path.Combine(directoryInfo.FullName, m_CurrentNetWork.m_NetWorkName + "_" + m_CurrentNetWork.MasterCanPort.m_nodeID + ".eds");
 				if (!m_portManger.ExportEDSFile(m_CurrentNetWork.MasterCanPort, text2))
 				{
 					return false;
@@ -656,7 +656,7 @@ namespace CANopenNetWork_Utility
 					m_CurrentNetWork.m_rMasterNode.Nodes.Add(canTreeNode);
 					m_portManger.buildMappingTable(canTreeNode.canPort);
 					canTreeNode.canPort.PDOMsgCount = 0u;
-					text2 = text.Substring(0, text.LastIndexOf("\\")) + "\\EDSFiles\\" + n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds";
+					text2 = Path.Combine(directoryInfo.FullName, n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds");
 					m_portManger.ExportEDSFile(node.canPort, text2);
 					acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, text2);
 				}
@@ -671,8 +671,8 @@ namespace CANopenNetWork_Utility
 		public bool StartNetWork(CANopenNetwork netWork)
 		{
 			uint num = 0u;
-			// CheckNetWorkSetting adds the slave IDs to the used table, so each call depends on
-			// what earlier calls put in that table.
+			// CheckNetWorkSetting puts the slave IDs in the used table, where OnRecvPDOEvent finds
+			// the sending slave.
 			if (CheckNetWorkSetting(netWork) && netWork.netState != acoapi.e_acoNodeState.ns_Operational)
 			{
 				num = acoapi.acoStartNetwork(netWork.m_hNetwork);
@@ -695,8 +695,7 @@ namespace CANopenNetWork_Utility
 		}
 
 		/// <summary>
-		/// Opens and starts each network in turn. The results of opennetwork and StartNetWork do
-		/// not affect the returned value.
+		/// Opens and starts each network in turn; false when one of them did not start.
 		/// </summary>
 		public bool StartAllNetWork()
 		{
@@ -704,8 +703,7 @@ namespace CANopenNetWork_Utility
 			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
 			{
 				opennetwork(value);
-				StartNetWork(value);
-				if (!result)
+				if (!StartNetWork(value))
 				{
 					result = false;
 				}

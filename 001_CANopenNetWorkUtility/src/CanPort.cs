@@ -1,6 +1,5 @@
 using System;
 using System.Data;
-using System.Threading;
 
 namespace CANopenNetWork_Utility
 {
@@ -10,11 +9,6 @@ namespace CANopenNetWork_Utility
     /// </summary>
     public class CanPort
     {
-        /// <summary>
-        /// Held while a port's dictionary is read over SDO; OnSDOResult releases it.
-        /// </summary>
-        public static Mutex portchangeMutex = new Mutex();
-
         public string m_Name;
         public byte m_nodeID;
         /// <summary>

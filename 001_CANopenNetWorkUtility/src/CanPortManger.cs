@@ -3017,6 +3017,11 @@ namespace CANopenNetWork_Utility
             // pvArg points to the row number that freshdata stored before the asynchronous SDO
             // read. The callback uses it to find the row to update.
             Marshal.Copy(pvArg, tmpindex, 0, 1);
+            // An aborted read (the slave gone, say) carries no value; the row keeps its last one.
+            if (abortCode != 0)
+            {
+                return;
+            }
             // pData is readable only during the callback; the grid's table is changed on the window's thread.
             string value = Objdict.formatValue(pData, dataType, dataLen);
             DataTable table = m_canPort.mappingTable;
@@ -3026,10 +3031,6 @@ namespace CANopenNetWork_Utility
                 table.Rows[tmpindex[0]].AcceptChanges();
                 mainForm.monitorView.Refresh();
             });
-
-            // This releases the port mutex that the SDO read path holds. Each callback must be
-            // matched by one acquire.
-            CanPort.portchangeMutex.ReleaseMutex();
         }
 
         //(CanOpen) OD Data Changed event--add the address of the function that will be called when there is change to the OD data (by the data link layer)  NO.1
@@ -3057,6 +3058,8 @@ namespace CANopenNetWork_Utility
                     try
                     {
                         hnode = acoapi.acoGetRemoteNode(p.m_CANopenNetWork.m_hNetwork, p.m_nodeID);
+                        // Guarding keeps the slave's state current; a slave gone silent turns unknown.
+                        acoapi.acoReqNodeGuard(p.m_CANopenNetWork.m_hNetwork, p.m_nodeID);
                     }
                     catch
                     {

@@ -33,6 +33,8 @@ namespace CANopenNetWork_Utility
             this.menuView = new System.Windows.Forms.ToolStripMenuItem();
             this.menuShowControlView = new System.Windows.Forms.ToolStripMenuItem();
             this.menuShowNodeStateView = new System.Windows.Forms.ToolStripMenuItem();
+            this.menuStop = new System.Windows.Forms.ToolStripMenuItem();
+            this.timerMonitor = new System.Windows.Forms.Timer(this.components);
             this.statusStrip1 = new System.Windows.Forms.StatusStrip();
             this.toolStripProgressBar1 = new System.Windows.Forms.ToolStripProgressBar();
             this.imageList1 = new System.Windows.Forms.ImageList(this.components);
@@ -73,7 +75,8 @@ namespace CANopenNetWork_Utility
             this.menuStrip1.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
             this.menuFile,
             this.menuProject,
-            this.menuView});
+            this.menuView,
+            this.menuStop});
             this.menuStrip1.Location = new System.Drawing.Point(0, 0);
             this.menuStrip1.Name = "menuStrip1";
             this.menuStrip1.Size = new System.Drawing.Size(984, 24);
@@ -125,12 +128,26 @@ namespace CANopenNetWork_Utility
             this.menuShowControlView.Enabled = false;
             this.menuShowControlView.Name = "menuShowControlView";
             this.menuShowControlView.Text = "&Monitor View";
+            this.menuShowControlView.Click += new System.EventHandler(this.menuShowControlView_Click);
             // 
             // menuShowNodeStateView
             // 
             this.menuShowNodeStateView.Enabled = false;
             this.menuShowNodeStateView.Name = "menuShowNodeStateView";
             this.menuShowNodeStateView.Text = "Node &State View";
+            this.menuShowNodeStateView.Click += new System.EventHandler(this.menuShowNodeStateView_Click);
+            // 
+            // menuStop
+            // 
+            this.menuStop.Enabled = false;
+            this.menuStop.Name = "menuStop";
+            this.menuStop.Text = "S&top";
+            this.menuStop.Click += new System.EventHandler(this.menuStop_Click);
+            // 
+            // timerMonitor
+            // 
+            this.timerMonitor.Interval = 1000;
+            this.timerMonitor.Tick += new System.EventHandler(this.timerMonitor_Tick);
             // 
             // statusStrip1
             // 
@@ -200,6 +217,7 @@ namespace CANopenNetWork_Utility
             this.treeViewNetwork.ImageList = this.imageList1;
             this.treeViewNetwork.Name = "treeViewNetwork";
             this.treeViewNetwork.TabIndex = 0;
+            this.treeViewNetwork.AfterSelect += new System.Windows.Forms.TreeViewEventHandler(this.treeViewNetwork_AfterSelect);
             // 
             // splitContainer2
             // 
@@ -332,6 +350,8 @@ namespace CANopenNetWork_Utility
         private System.Windows.Forms.ToolStripMenuItem menuView;
         public System.Windows.Forms.ToolStripMenuItem menuShowControlView;
         public System.Windows.Forms.ToolStripMenuItem menuShowNodeStateView;
+        public System.Windows.Forms.ToolStripMenuItem menuStop;
+        public System.Windows.Forms.Timer timerMonitor;
         private System.Windows.Forms.StatusStrip statusStrip1;
         public System.Windows.Forms.ToolStripProgressBar toolStripProgressBar1;
         private System.Windows.Forms.ImageList imageList1;

@@ -123,9 +123,69 @@ namespace CANopenNetWork_Utility
             }
         }
 
-        // Run mode (issue 7).
+        /// <summary>
+        /// Builds, opens and starts every network; the monitor refreshes the selected run-time
+        /// node until Stop. A network that fails leaves run mode again.
+        /// </summary>
         public void menuRun_Click(object sender, EventArgs e)
         {
+            if (netWorkManager.EnterRunMode() && netWorkManager.StartAllNetWork())
+            {
+                portManager.b_Run = true;
+                menuStop.Enabled = true;
+                timerMonitor.Start();
+            }
+            else
+            {
+                menuStop_Click(sender, e);
+            }
+        }
+
+        /// <summary>
+        /// Leaves run mode: the networks stop and close, the menus unlock and the configuration
+        /// tree is back.
+        /// </summary>
+        public void menuStop_Click(object sender, EventArgs e)
+        {
+            timerMonitor.Stop();
+            portManager.b_Run = false;
+            netWorkManager.StopAllNetWork();
+            netWorkManager.CloseAllNetWork();
+            menuStop.Enabled = false;
+            menuFile.Enabled = true;
+            menuProject.Enabled = true;
+            menuShowControlView.Enabled = false;
+            menuShowNodeStateView.Enabled = false;
+            listViewNetworkState.Visible = false;
+            toolTabControl.Controls.Clear();
+            toolTabControl.Controls.Add(pageConfig);
+            CANopen_pic.BringToFront();
+        }
+
+        public void menuShowControlView_Click(object sender, EventArgs e)
+        {
+            portManager.ShowMonitorView();
+        }
+
+        public void menuShowNodeStateView_Click(object sender, EventArgs e)
+        {
+            listViewNetworkState.Visible = true;
+        }
+
+        // A node selected in the run-time tree is the one the monitor and the node state show.
+        private void treeViewNetwork_AfterSelect(object sender, TreeViewEventArgs e)
+        {
+            portManager.CurrentTreeNode = (CanTreeNode)e.Node;
+            portManager.current_CanPort = portManager.CurrentTreeNode.canPort;
+            portManager.ShowMonitorView();
+        }
+
+        private void timerMonitor_Tick(object sender, EventArgs e)
+        {
+            if (portManager.b_Run && portManager.current_CanPort != null)
+            {
+                portManager.freshdata(portManager.current_CanPort);
+            }
         }
 
         // Removing a network (issue 6).
