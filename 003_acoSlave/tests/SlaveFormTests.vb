@@ -88,6 +88,28 @@ Public Class SlaveFormTests
         End Using
     End Sub
 
+    Private Shared emcy As String
+    Private Shared ReadOnly OnEmcy As New TCOnPostEmcyEvent(
+        Sub(h, id, code, reg, p, arg) emcy = String.Format("{0} {1:X} {2} {3}", id, code, reg, Runtime.InteropServices.Marshal.PtrToStringAnsi(p, 5)))
+
+    <Fact> Sub ProduceEmcyPutsEmcyFrameOnBus()
+        ' A second node on the bus hears the EMCY frame of node 2.
+        Dim h = acoCreateNode(Nothing)
+        acoOpenCANPort(h, "CAN1", 125)
+        acoRegEmcyEvent(h, OnEmcy, IntPtr.Zero)
+        Using f = Started()
+            Click(f, "btnEMCY")
+            Assert.EndsWith("SendEmcy success", Log(f))
+            Dim t = Date.Now.AddSeconds(2)
+            While emcy Is Nothing AndAlso Date.Now < t
+                Threading.Thread.Sleep(10)
+            End While
+            Assert.Equal("2 4200 8 ERROR", emcy)
+            Click(f, "btnStop")
+        End Using
+        acoFreeNode(h)
+    End Sub
+
     <Fact> Sub ChosenDeviceAndBaudRateAreUsedAtStart()
         Using f As New SlaveForm()
             f.Show()
