@@ -231,6 +231,9 @@ namespace CANopenNetWork_Utility
 							toolStripMenuItem2.Click += m_portManger.mainForm.menuImportEDSFile_Click;
 							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem);
 							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem2);
+							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip = new ContextMenuStrip();
+							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip.Items.Add("Run", null, m_portManger.mainForm.menuRun_Click);
+							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip.Items.Add("Remove the network", null, m_portManger.mainForm.menuRemoveNetwork_Click);
 							m_CurrentNetWork.m_NetWorkNode.Nodes.Add(m_CurrentNetWork.m_MasterNode);
 							m_CurrentNetWork.m_NetWorkNode.Nodes.Add(m_CurrentNetWork.m_SlavesNode);
 							m_portManger.mainForm.treeViewConfiguretion.Nodes.Add(m_CurrentNetWork.m_NetWorkNode);
@@ -431,12 +434,92 @@ namespace CANopenNetWork_Utility
 			}
 			catch
 			{
-				// If the XmlTextReader constructor threw, xmlTextReader is still null at this
-				// point.
-				xmlTextReader.Close();
+				if (xmlTextReader != null)
+				{
+					xmlTextReader.Close();
+				}
 				return false;
 			}
 			return true;
+		}
+
+		/// <summary>
+		/// Writes every network, in the order of the tree, in the form CreateNetWorks reads. The
+		/// built-in data types (below 0x40) are left out, as CreateObjDict makes them again.
+		/// Returns false on any exception.
+		/// </summary>
+		public bool SaveNetWorks(string XMLFileName)
+		{
+			XmlTextWriter xmlTextWriter = null;
+			try
+			{
+				xmlTextWriter = new XmlTextWriter(XMLFileName, System.Text.Encoding.UTF8);
+				xmlTextWriter.Formatting = Formatting.Indented;
+				xmlTextWriter.WriteStartElement("CANopenNetWorks");
+				foreach (TreeNode networkNode in m_portManger.mainForm.treeViewConfiguretion.Nodes)
+				{
+					CANopenNetwork cANopenNetwork = GetCANopenNetwork(networkNode.Text);
+					xmlTextWriter.WriteStartElement("CANopenNetWork");
+					xmlTextWriter.WriteAttributeString("name", cANopenNetwork.m_NetWorkName);
+					WriteCanPort(xmlTextWriter, cANopenNetwork.MasterCanPort);
+					foreach (CanTreeNode slave in cANopenNetwork.m_SlavesNode.Nodes)
+					{
+						WriteCanPort(xmlTextWriter, slave.canPort);
+					}
+					xmlTextWriter.WriteEndElement();
+				}
+				xmlTextWriter.WriteEndElement();
+				xmlTextWriter.Close();
+			}
+			catch
+			{
+				if (xmlTextWriter != null)
+				{
+					xmlTextWriter.Close();
+				}
+				return false;
+			}
+			return true;
+		}
+
+		/// <summary>
+		/// One canport element with its indexes; in a subindex AccessType comes last, as
+		/// CreateNetWorks reads up to it.
+		/// </summary>
+		private void WriteCanPort(XmlTextWriter w, CanPort p)
+		{
+			w.WriteStartElement("canport");
+			w.WriteAttributeString("name", p.m_Name);
+			w.WriteAttributeString("node_ID", p.m_nodeID.ToString());
+			w.WriteAttributeString("who_am_I", p.whoAmI.ToString());
+			w.WriteAttributeString("device", p.m_Device);
+			w.WriteAttributeString("baudrate", p.m_baudRate.ToString());
+			foreach (CanTreeNode segment in p.CanPortTreeRoot.Nodes)
+			{
+				foreach (CanTreeNode index in segment.Nodes)
+				{
+					if (segment.Name == "Data_Type" && index.var_Index < 0x40)
+					{
+						continue;
+					}
+					w.WriteStartElement("index");
+					w.WriteAttributeString("value", "0x" + index.var_Index.ToString("X4"));
+					w.WriteAttributeString("name", index.Text);
+					w.WriteAttributeString("type", index.var_Type.ToString());
+					w.WriteAttributeString("datatype", index.var_DataType.ToString());
+					foreach (CanTreeNode subindex in index.Nodes)
+					{
+						w.WriteStartElement("subindex");
+						w.WriteAttributeString("name", subindex.Text);
+						w.WriteElementString("DataType", subindex.var_DataType.ToString());
+						w.WriteElementString("DataValue", Convert.ToInt64(subindex.var_Value).ToString());
+						w.WriteElementString("AccessType", ((int)subindex.var_Access).ToString());
+						w.WriteEndElement();
+					}
+					w.WriteEndElement();
+				}
+			}
+			w.WriteEndElement();
 		}
 
 		public void OnPostPDO(uint hNode)

@@ -27,6 +27,8 @@ namespace CANopenNetWork_Utility
             this.menuStrip1 = new System.Windows.Forms.MenuStrip();
             this.menuFile = new System.Windows.Forms.ToolStripMenuItem();
             this.menuNewNetwork = new System.Windows.Forms.ToolStripMenuItem();
+            this.menuOpen = new System.Windows.Forms.ToolStripMenuItem();
+            this.menuSave = new System.Windows.Forms.ToolStripMenuItem();
             this.menuExit = new System.Windows.Forms.ToolStripMenuItem();
             this.menuProject = new System.Windows.Forms.ToolStripMenuItem();
             this.menuRun = new System.Windows.Forms.ToolStripMenuItem();
@@ -83,6 +85,8 @@ namespace CANopenNetWork_Utility
             // 
             this.menuFile.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
             this.menuNewNetwork,
+            this.menuOpen,
+            this.menuSave,
             this.menuExit});
             this.menuFile.Name = "menuFile";
             this.menuFile.Text = "&File";
@@ -92,6 +96,18 @@ namespace CANopenNetWork_Utility
             this.menuNewNetwork.Name = "menuNewNetwork";
             this.menuNewNetwork.Text = "&New Network...";
             this.menuNewNetwork.Click += new System.EventHandler(this.menuNewNetwork_Click);
+            // 
+            // menuOpen
+            // 
+            this.menuOpen.Name = "menuOpen";
+            this.menuOpen.Text = "&Open Project...";
+            this.menuOpen.Click += new System.EventHandler(this.menuOpen_Click);
+            // 
+            // menuSave
+            // 
+            this.menuSave.Name = "menuSave";
+            this.menuSave.Text = "&Save Project...";
+            this.menuSave.Click += new System.EventHandler(this.menuSave_Click);
             // 
             // menuExit
             // 
@@ -326,6 +342,8 @@ namespace CANopenNetWork_Utility
         private System.Windows.Forms.MenuStrip menuStrip1;
         public System.Windows.Forms.ToolStripMenuItem menuFile;
         private System.Windows.Forms.ToolStripMenuItem menuNewNetwork;
+        private System.Windows.Forms.ToolStripMenuItem menuOpen;
+        private System.Windows.Forms.ToolStripMenuItem menuSave;
         private System.Windows.Forms.ToolStripMenuItem menuExit;
         public System.Windows.Forms.ToolStripMenuItem menuProject;
         private System.Windows.Forms.ToolStripMenuItem menuRun;

@@ -20,6 +20,13 @@ namespace CANopenNetWork_Utility
         /// </summary>
         public bool checkNodeID = true;
 
+        const string ProjectFilter = "Project files (*.xml)|*.xml|All files (*.*)|*.*";
+
+        /// <summary>
+        /// The project file last opened or saved; the save dialog starts with it.
+        /// </summary>
+        private string projectFileName = "";
+
         static MainForm()
         {
             Objdict.init_DataType_Hashtable();
@@ -90,8 +97,115 @@ namespace CANopenNetWork_Utility
             }
         }
 
+        /// <summary>
+        /// Replaces the networks with those of the project file. A file that cannot be read is
+        /// told in txtInfor and leaves no network; the result is false then.
+        /// </summary>
+        public bool OpenProject(string fileName)
+        {
+            CloseProject();
+            if (!netWorkManager.CreateNetWorks(fileName))
+            {
+                CloseProject();
+                txtInfor.Items.Add("Error: The project file " + fileName + " cannot be read!");
+                return false;
+            }
+            foreach (TreeNode node in treeViewConfiguretion.Nodes)
+            {
+                node.Expand();
+            }
+            projectFileName = fileName;
+            return true;
+        }
+
+        /// <summary>
+        /// Writes every network to the project file and clears Objdict.dirty; false, with a line
+        /// in txtInfor, when the file cannot be written.
+        /// </summary>
+        public bool SaveProject(string fileName)
+        {
+            if (!netWorkManager.SaveNetWorks(fileName))
+            {
+                txtInfor.Items.Add("Error: The project file " + fileName + " cannot be written!");
+                return false;
+            }
+            projectFileName = fileName;
+            Objdict.dirty = false;
+            return true;
+        }
+
+        // Leaves no network in the manager, the tree or the view.
+        private void CloseProject()
+        {
+            netWorkManager.m_CANopenNetworks.Clear();
+            treeViewConfiguretion.Nodes.Clear();
+            portManager.CurrentTreeNode = null;
+            CANopen_pic.BringToFront();
+            Objdict.dirty = false;
+        }
+
+        /// <summary>
+        /// While Objdict.dirty, asks whether to save first: Yes saves, No goes on, Cancel (or a
+        /// save not done) stays; the result tells whether to go on.
+        /// </summary>
+        public bool AskSave()
+        {
+            if (!Objdict.dirty)
+            {
+                return true;
+            }
+            DialogResult result = MessageBox.Show("The project has been changed. Save it?", "Advantech CANopen Utility", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
+            return result == DialogResult.No || (result == DialogResult.Yes && Save());
+        }
+
+        private bool Save()
+        {
+            SaveFileDialog dlg = new SaveFileDialog();
+            dlg.Filter = ProjectFilter;
+            dlg.FileName = projectFileName;
+            if (dlg.ShowDialog() != DialogResult.OK)
+            {
+                return false;
+            }
+            if (!SaveProject(dlg.FileName))
+            {
+                MessageBox.Show("The project file " + dlg.FileName + " cannot be written!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return false;
+            }
+            return true;
+        }
+
+        private void menuOpen_Click(object sender, EventArgs e)
+        {
+            if (!AskSave())
+            {
+                return;
+            }
+            OpenFileDialog dlg = new OpenFileDialog();
+            dlg.Filter = ProjectFilter;
+            if (dlg.ShowDialog() == DialogResult.OK && !OpenProject(dlg.FileName))
+            {
+                MessageBox.Show("The project file " + dlg.FileName + " cannot be read!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+        }
+
+        private void menuSave_Click(object sender, EventArgs e)
+        {
+            Save();
+        }
+
+        protected override void OnFormClosing(FormClosingEventArgs e)
+        {
+            e.Cancel = !AskSave();
+            base.OnFormClosing(e);
+        }
+
         private void menuNewNetwork_Click(object sender, EventArgs e)
         {
+            if (!AskSave())
+            {
+                return;
+            }
             Dlg_NewNetwork dlg = new Dlg_NewNetwork();
             if (dlg.ShowDialog() != DialogResult.OK)
             {
@@ -128,9 +242,14 @@ namespace CANopenNetWork_Utility
         {
         }
 
-        // Removing a network (issue 6).
+        // Removes the network whose node was right-clicked from the networks and the tree.
         public void menuRemoveNetwork_Click(object sender, EventArgs e)
         {
+            CANopenNetwork network = netWorkManager.GetCANopenNetwork(portManager.CurrentTreeNode.Text);
+            netWorkManager.m_CANopenNetworks.Remove(network.m_NetWorkName);
+            network.m_MasterNode.Parent.Remove();
+            CANopen_pic.BringToFront();
+            Objdict.dirty = true;
         }
 
         // EDS import on a port or "Slave Nodes" (issue 5).
