@@ -134,10 +134,11 @@ namespace CANopenNetWork_Utility
             return true;
         }
 
-        // Leaves no network in the manager, the tree or the view.
+        // Leaves no network in the manager, the tree or the view, as at the start.
         private void CloseProject()
         {
             netWorkManager.m_CANopenNetworks.Clear();
+            netWorkManager.m_CurrentNetWork = null;
             treeViewConfiguretion.Nodes.Clear();
             portManager.CurrentTreeNode = null;
             CANopen_pic.BringToFront();
