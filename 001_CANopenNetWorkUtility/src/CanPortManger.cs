@@ -918,6 +918,7 @@ namespace CANopenNetWork_Utility
                 guardTime.var_Index = 0x100C;
                 guardTime.var_Name = "Guard Time";
                 guardTime.Text = string.Format("{0:X4}-", guardTime.var_Index) + guardTime.var_Name;
+                guardTime.Name = guardTime.var_Index.ToString();
                 // The guard entries are placed before the last communication entry (Identity), so
                 // 0x1018 stays at the end.
                 node_ComParam.Nodes.Insert(node_ComParam.Nodes.Count - 1, guardTime);
@@ -938,6 +939,7 @@ namespace CANopenNetWork_Utility
                 guardTime.var_Index = 0x100D;
                 guardTime.var_Name = "Life Time Factor";
                 guardTime.Text = string.Format("{0:X4}-", guardTime.var_Index) + guardTime.var_Name;
+                guardTime.Name = guardTime.var_Index.ToString();
                 node_ComParam.Nodes.Insert(node_ComParam.Nodes.Count - 1, guardTime);
 
                 guardTime_0 = new CanTreeNode("000" + "-" + "Life Time Factor");
@@ -957,6 +959,7 @@ namespace CANopenNetWork_Utility
                 sync.var_Index = 0x1005;
                 sync.var_Name = "SYNC Cob ID";
                 sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
+                sync.Name = sync.var_Index.ToString();
                 // The SYNC entries go at fixed positions 2 to 4, right after Device Type and Error
                 // Register.
                 node_ComParam.Nodes.Insert(2, sync);
@@ -977,6 +980,7 @@ namespace CANopenNetWork_Utility
                 sync.var_Index = 0x1006;
                 sync.var_Name = "Communication Cycle Period";
                 sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
+                sync.Name = sync.var_Index.ToString();
                 node_ComParam.Nodes.Insert(3, sync);
                 sync_0 = new CanTreeNode("000" + "-" + "Communication Cycle Period");
                 sync_0.nodeType = CanTreeNode.treeNodeType.subindex;
@@ -995,6 +999,7 @@ namespace CANopenNetWork_Utility
                 sync.var_Index = 0x1007;
                 sync.var_Name = "Synchronous Window Length";
                 sync.Text = string.Format("{0:X4}-", sync.var_Index) + sync.var_Name;
+                sync.Name = sync.var_Index.ToString();
                 node_ComParam.Nodes.Insert(4, sync);
                 sync_0 = new CanTreeNode("000" + "-" + "Synchronous Window Length");
                 sync_0.nodeType = CanTreeNode.treeNodeType.subindex;
@@ -1352,7 +1357,7 @@ namespace CANopenNetWork_Utility
                                 // Only the parameter ranges get the PDO parameter menu. A mapping
                                 // index (0x1600-0x17FF or 0x1A00-0x1BFF) gets "Add Mapping
                                 // Variable" instead.
-                                if (CurrentTreeNode.var_Index < 0x15ff || (CurrentTreeNode.var_Index > 0x1800 && CurrentTreeNode.var_Index < 0x19ff))
+                                if (CurrentTreeNode.var_Index < 0x15ff || (CurrentTreeNode.var_Index >= 0x1800 && CurrentTreeNode.var_Index < 0x19ff))
                                 {
                                     ToolStripMenuItem menuConfigPDOPara = new ToolStripMenuItem("PDO Parameter Configuration");
                                     menuConfigPDOPara.Click += new EventHandler(menu_ConfigPDOParameter_Click);
@@ -1612,7 +1617,7 @@ namespace CANopenNetWork_Utility
         }
 
         //(CanOpen)create a new data type on the tree
-        private void Create_NewDataTpye_Click(object sender, System.EventArgs e)
+        public void Create_NewDataTpye_Click(object sender, System.EventArgs e)
         {
             ushort index = 0;
             index = 0x0040;
@@ -2384,7 +2389,7 @@ namespace CANopenNetWork_Utility
         public void menu_Remove_Click(object sender, System.EventArgs e)
         {
             CanTreeNode rootNode = GetSegMenetNode(CurrentTreeNode.var_Index).GetChildNodeByName(CurrentTreeNode.var_Index.ToString());
-            if (CurrentTreeNode.Nodes.Count == 0)
+            if (CurrentTreeNode.Nodes.Count == 0 && CurrentTreeNode.nodeType != CanTreeNode.treeNodeType.subindex)
             {
                 CurrentTreeNode.Remove();
                 return;
@@ -2393,7 +2398,9 @@ namespace CANopenNetWork_Utility
             ((CanTreeNode)rootNode.Nodes[0]).var_Value = Convert.ToInt32((rootNode.Nodes[0] as CanTreeNode).var_Value) - 1;
             for (int j = CurrentTreeNode.var_SubIndex + 1; j < rootNode.Nodes.Count; j++)
             {
-                rootNode.GetChildNodeByName(j.ToString()).var_SubIndex -= 1;
+                CanTreeNode sibling = rootNode.GetChildNodeByName(j.ToString());
+                sibling.var_SubIndex -= 1;
+                sibling.Text = string.Format("{0:X3}", sibling.var_SubIndex) + sibling.Text.Substring(3);
             }
             CanTreeNode node;
             CanTreeNode node1;
@@ -2411,7 +2418,7 @@ namespace CANopenNetWork_Utility
                     node1 = GetIndexNode((ushort)(CurrentTreeNode.var_Index - 0x200));
                     node1.Remove();
                 }
-                if (CurrentTreeNode.var_Index >= 0x1400 && CurrentTreeNode.var_Index <= 0x15ff)
+                if (CurrentTreeNode.var_Index >= 0x1400 && CurrentTreeNode.var_Index <= 0x17ff)
                 {
                     CurrentTreeNode.canPort.rPDOCount--;
                 }
@@ -2778,6 +2785,63 @@ namespace CANopenNetWork_Utility
             }
 
 
+        }
+
+        //(CanOpen)add the generic I/O objects of CiA 401 to the device profile segment. Each is an
+        //array with its count and one entry; the entry's Tag is the text format that
+        //menu_Add_SubIndex_Click fills for the entries added later.
+        public void Add_DS401()
+        {
+            Add_DS401Object(0x6000, "Read Input 8-bit", "Read Inputs 0x{0:X} to 0x{1:X}", (int)Objdict.DataType.UNSIGNED8, Objdict.Access.Read_Only);
+            Add_DS401Object(0x6200, "Write Output 8-bit", "Write Outputs 0x{0:X} to 0x{1:X}", (int)Objdict.DataType.UNSIGNED8, Objdict.Access.Read_Write);
+            Add_DS401Object(0x6401, "Read Analogue Input 16-bit", "Analogue Input {0:d}", (int)Objdict.DataType.INTEGER16, Objdict.Access.Read_Only);
+            Add_DS401Object(0x6411, "Write Analogue Output 16-bit", "Analogue Output {0:d}", (int)Objdict.DataType.INTEGER16, Objdict.Access.Read_Write);
+        }
+
+        private void Add_DS401Object(ushort index, string name, string entryFormat, int dataType, Objdict.Access access)
+        {
+            CanTreeNode segment = current_CanPort.CanPortTreeRoot.GetChildNodeByName("Device_Profile_Segment");
+            if (segment.GetChildNodeByName(index.ToString()) != null)
+            {
+                mainForm.txtInfor.Items.Add("Error: the object 0x" + string.Format("{0:X4}", index) + " is already exist!");
+                return;
+            }
+            CanTreeNode indexNode = new CanTreeNode(string.Format("{0:X4}", index) + "-" + name);
+            indexNode.nodeType = CanTreeNode.treeNodeType.main_index;
+            indexNode.var_Index = index;
+            indexNode.var_Type = Objdict.ARRAY;
+            indexNode.var_DataType = dataType;
+            // Entries added later copy the index's data, access and PDO mapping among them.
+            indexNode.var_Access = access;
+            indexNode.var_PdoMapping = 1;
+            indexNode.ContextMenu = Menu_Add_SubIndex;
+
+            CanTreeNode number = new CanTreeNode("000-Number of Entries");
+            number.nodeType = CanTreeNode.treeNodeType.subindex;
+            number.var_Index = index;
+            number.var_SubIndex = 0;
+            number.var_DataType = (int)Objdict.DataType.UNSIGNED8;
+            number.var_Access = Objdict.Access.Read_Only;
+            number.var_Value = 1;
+
+            CanTreeNode entry = new CanTreeNode("001-" + string.Format(entryFormat, 1, 8));
+            entry.nodeType = CanTreeNode.treeNodeType.subindex;
+            entry.var_Index = index;
+            entry.var_SubIndex = 1;
+            entry.var_DataType = dataType;
+            entry.var_Access = access;
+            entry.var_PdoMapping = 1;
+            entry.Tag = entryFormat;
+
+            indexNode.Nodes.Add(number);
+            indexNode.Nodes.Add(entry);
+            // The segment stays sorted by index.
+            int i = 0;
+            while (i < segment.Nodes.Count && ((CanTreeNode)segment.Nodes[i]).var_Index < index)
+            {
+                i++;
+            }
+            segment.Nodes.Insert(i, indexNode);
         }
 
         //@ build the mapping table(a DataTable) for data exchange
@@ -3300,6 +3364,7 @@ namespace CANopenNetWork_Utility
                     break;
                 
                 case CanTreeNode.treeNodeType.subindex:
+                    SetConfigTreeMenu(CurrentTreeNode);
                     mainForm.panelMainView.Enabled = true;
                     mainForm.sub_IndexView.Enabled = true;
                     mainForm.sub_IndexView.portManager = this;

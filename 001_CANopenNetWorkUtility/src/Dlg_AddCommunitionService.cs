@@ -401,7 +401,7 @@ namespace CANopenNetWork_Utility
 				#region Communition Service 1001 -------------  error register
 
 				case 0x1001:
-					item1 = new CanTreeNode("Error Register");
+					item1 = new CanTreeNode("000-Error Register");
 					item1.nodeType = CanTreeNode.treeNodeType.subindex;
                     item1.var_Access = Objdict.Access.Read_Only;
                     item1.var_Name = "Error Register";
@@ -581,7 +581,7 @@ namespace CANopenNetWork_Utility
 
 				#region Communition Service 1014 ----------------- COB ID EMCY
 				case 0x1014:
-					item1 = new CanTreeNode("COB-ID EMCY");
+					item1 = new CanTreeNode("000-COB-ID EMCY");
 					item1.nodeType = CanTreeNode.treeNodeType.subindex;
                     item1.var_Access = Objdict.Access.Read_Only;
                     item1.var_Name = "COB-ID EMCY";

@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.IO;
 using System.Windows.Forms;
 
 namespace CANopenNetWork_Utility
@@ -120,6 +121,8 @@ namespace CANopenNetWork_Utility
             if (e.Button == MouseButtons.Right)
             {
                 treeViewConfiguretion.SelectedNode = e.Node;
+                // The workers move CurrentTreeNode; the node clicked is current again for its menu.
+                ShowNode((CanTreeNode)e.Node);
             }
         }
 
@@ -133,34 +136,144 @@ namespace CANopenNetWork_Utility
         {
         }
 
-        // EDS import on a port or "Slave Nodes" (issue 5).
+        /// <summary>
+        /// Imports an EDS file on a port, whose dictionary is rebuilt from it, or on "Slave Nodes"
+        /// as a new slave port. A file that is not an EDS is refused with a line in txtInfor and null.
+        /// </summary>
+        public CanPort ImportEDSFile(CanTreeNode node, string fileName)
+        {
+            CanPort port = null;
+            try
+            {
+                if (File.ReadAllText(fileName).Contains("[FileInfo]"))
+                {
+                    // A trial on a detached port first, so that a file the import can't read changes no port.
+                    portManager.CreateCanPort(null, fileName);
+                    port = node.nodeType == CanTreeNode.treeNodeType.SlaveNodes ? AddSlaveNode(node, fileName) : portManager.CreateCanPort(node, fileName);
+                }
+            }
+            catch (Exception)
+            {
+            }
+            ShowNode(node);
+            if (port == null)
+            {
+                txtInfor.Items.Add("Error: " + fileName + " is not a valid EDS file!");
+            }
+            return port;
+        }
+
+        /// <summary>
+        /// Adds a slave port with the first free node ID of the network under "Slave Nodes": an
+        /// empty one, or one built from an EDS file.
+        /// </summary>
+        public CanPort AddSlaveNode(CanTreeNode slavesNode, string edsFileName)
+        {
+            CANopenNetwork network = null;
+            foreach (CANopenNetwork n in netWorkManager.m_CANopenNetworks.Values)
+            {
+                if (n.m_SlavesNode == slavesNode)
+                {
+                    network = n;
+                }
+            }
+            byte id = 1;
+            while (network.UsedCanPortsHashtable.ContainsKey(id))
+            {
+                id++;
+            }
+            CanTreeNode node = new CanTreeNode();
+            CanPort port;
+            if (edsFileName == null)
+            {
+                NewPortInfo info = new NewPortInfo();
+                info.port_Name = "SlaveNode" + id;
+                info.port_ID = id;
+                info.port_WhoAMI = Objdict.WhoAmI.Slave;
+                info.baudrate = network.MasterCanPort.m_baudRate;
+                port = portManager.CreateCanPort(node, info);
+                port.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + port.m_Name + ".EDS";
+                node.Text = port.m_Name;
+                node.ContextMenuStrip = new ContextMenuStrip();
+                node.ContextMenuStrip.Items.Add("Import EDS File", null, menuImportEDSFile_Click);
+                node.ContextMenuStrip.Items.Add("Export EDS File", null, menuExportEDSFile_Click);
+                node.ContextMenuStrip.Items.Add("Remove the selected CAN port", null, Menu_Remove_Node_Click);
+            }
+            else
+            {
+                // The port gets its node ID before the import resolves the file's $NODEID values.
+                node.canPort = new CanPort();
+                node.canPort.m_nodeID = id;
+                port = portManager.CreateCanPort(node, edsFileName);
+            }
+            port.m_CANopenNetWork = network;
+            network.UsedCanPortsHashtable.Add(id, port);
+            slavesNode.Nodes.Add(node);
+            slavesNode.Expand();
+            Objdict.dirty = true;
+            return port;
+        }
+
         public void menuImportEDSFile_Click(object sender, EventArgs e)
         {
+            OpenFileDialog dlg = new OpenFileDialog();
+            dlg.Filter = "EDS files (*.eds)|*.eds";
+            if (dlg.ShowDialog() == DialogResult.OK && ImportEDSFile(portManager.CurrentTreeNode, dlg.FileName) == null)
+            {
+                MessageBox.Show(dlg.FileName + " is not a valid EDS file!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
         }
 
-        // EDS export (issue 5).
         public void menuExportEDSFile_Click(object sender, EventArgs e)
         {
+            CanPort port = portManager.current_CanPort;
+            SaveFileDialog dlg = new SaveFileDialog();
+            dlg.Filter = "EDS files (*.eds)|*.eds";
+            Directory.CreateDirectory(Path.GetDirectoryName(port.m_EDSFileInfor.EDSFilePath));
+            dlg.InitialDirectory = Path.GetDirectoryName(port.m_EDSFileInfor.EDSFilePath);
+            dlg.FileName = Path.GetFileName(port.m_EDSFileInfor.EDSFilePath);
+            if (dlg.ShowDialog() == DialogResult.OK && !portManager.ExportEDSFile(port, dlg.FileName))
+            {
+                MessageBox.Show("Export EDS file failed!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
         }
 
-        // New empty slave port (issue 5).
         public void menuAddSlaveNode_Click(object sender, EventArgs e)
         {
+            AddSlaveNode(portManager.CurrentTreeNode, null);
         }
 
-        // Removing a port, index or sub-index (issue 5).
+        // A slave port goes with its node ID; an index or sub-index is removed by menu_Remove_Click.
         public void Menu_Remove_Node_Click(object sender, EventArgs e)
         {
+            CanTreeNode node = portManager.CurrentTreeNode;
+            if (node.nodeType != CanTreeNode.treeNodeType.portRoot)
+            {
+                portManager.menu_Remove_Click(sender, e);
+            }
+            else if (node.canPort.whoAmI == Objdict.WhoAmI.Slave)
+            {
+                node.canPort.m_CANopenNetWork.UsedCanPortsHashtable.Remove(node.canPort.m_nodeID);
+                node.Remove();
+            }
+            else
+            {
+                txtInfor.Items.Add("Error: The master port can not be removed!");
+            }
+            Objdict.dirty = true;
         }
 
-        // New record data type (issue 5).
         public void menuNewDataType(object sender, EventArgs e)
         {
+            portManager.Create_NewDataTpye_Click(sender, e);
         }
 
-        // Communication objects dialog (issue 5).
         public void menuAddCommunition_Click(object sender, EventArgs e)
         {
+            Dlg_AddCommunitionService dlg = new Dlg_AddCommunitionService();
+            dlg.m_PortManger = portManager;
+            dlg.m_CommuNode = portManager.GetSegMenetNode(portManager.current_CanPort, 0x1000);
+            dlg.ShowDialog();
         }
 
         public void menuAddSSDO_Click(object sender, EventArgs e)
@@ -183,14 +296,21 @@ namespace CANopenNetWork_Utility
             portManager.Add_PDO(1);
         }
 
-        // Mapping variable dialog (issue 5).
         public void menuAddMapping_Click(object sender, EventArgs e)
         {
+            Dlg_AddPDOMapping dlg = new Dlg_AddPDOMapping();
+            dlg.m_PortManger = portManager;
+            dlg.Left = Left + (Width - dlg.Width) / 2;
+            dlg.Top = Top + (Height - dlg.Height) / 2;
+            if (dlg.ShowDialog() == DialogResult.OK)
+            {
+                portManager.Add_Mapping(dlg.varInfor);
+            }
         }
 
-        // DS-401 objects (issue 5).
         public void menuImport401_Click(object sender, EventArgs e)
         {
+            portManager.Add_DS401();
         }
     }
 }
