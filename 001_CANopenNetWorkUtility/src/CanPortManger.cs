@@ -1624,7 +1624,7 @@ namespace CANopenNetWork_Utility
             // The dialog is offered the first free user type index from 0x40 upward.
             for (; index < 0x0FFF; index++)
             {
-                if (node_DateType.GetChildNodeByName(index.ToString()) == null)
+                if (GetSegMenetNode(0u).GetChildNodeByName(index.ToString()) == null)
                 {
                     break;
                 }

@@ -186,6 +186,7 @@ namespace CANopenNetWork_Utility
             this.treeViewConfiguretion.TabIndex = 0;
             this.treeViewConfiguretion.AfterSelect += new System.Windows.Forms.TreeViewEventHandler(this.treeViewConfiguretion_AfterSelect);
             this.treeViewConfiguretion.NodeMouseClick += new System.Windows.Forms.TreeNodeMouseClickEventHandler(this.treeViewConfiguretion_NodeMouseClick);
+            this.treeViewConfiguretion.BeforeExpand += new System.Windows.Forms.TreeViewCancelEventHandler(this.treeViewConfiguretion_BeforeExpand);
             // 
             // pageNetwork
             // 

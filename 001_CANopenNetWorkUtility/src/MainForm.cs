@@ -126,6 +126,18 @@ namespace CANopenNetWork_Utility
             }
         }
 
+        // Sub-indexes get their menus before they can be right-clicked.
+        private void treeViewConfiguretion_BeforeExpand(object sender, TreeViewCancelEventArgs e)
+        {
+            foreach (CanTreeNode node in e.Node.Nodes)
+            {
+                if (node.nodeType == CanTreeNode.treeNodeType.subindex)
+                {
+                    portManager.SetConfigTreeMenu(node);
+                }
+            }
+        }
+
         // Run mode (issue 7).
         public void menuRun_Click(object sender, EventArgs e)
         {

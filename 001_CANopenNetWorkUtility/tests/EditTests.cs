@@ -333,15 +333,24 @@ namespace CANopenNetWork_Utility.Tests
         {
             using (MainForm f = Start())
             {
-                CanPort port = Net(f, 0, 0).MasterCanPort;
+                CANopenNetwork n = Net(f, 0, 0);
+                CanPort port = n.MasterCanPort;
                 f.portManager.Add_NewDataType(0x40, "Pair");
+                f.AddSlaveNode(n.m_SlavesNode, null);
                 string offered = null;
                 OnModal(d =>
                 {
                     Dlg_NewDataType p = (Dlg_NewDataType)d;
                     offered = p.txtIndex.Text;
                     p.txtName.Text = "Triple";
-                    p.AcceptButton.PerformClick();
+                    if (offered == "0041")
+                    {
+                        p.AcceptButton.PerformClick();
+                    }
+                    else
+                    {
+                        p.Close();
+                    }
                 });
                 Click(f, Seg(port, "Data_Type"), "Create New Data Type");
                 Assert.Equal("0041", offered);
@@ -403,6 +412,8 @@ namespace CANopenNetWork_Utility.Tests
                 CanPort port = Net(f, 0, 0).MasterCanPort;
                 f.portManager.Add_Mapping(Var(Objdict.ARRAY, 5, 3));
                 CanTreeNode array = f.portManager.GetIndexNode(port, 0x2000);
+                array.Expand();
+                Assert.Equal("Remove this Mapping Variable", array.Nodes[3].ContextMenu.MenuItems[0].Text);
                 Click(f, array.Nodes[1], "Remove this Mapping Variable");
                 Assert.Equal(new[] { "000-Number of Entries", "001-Speed1", "002-Speed2" }, Texts(array));
                 Assert.Equal(new object[] { 2, (byte)2, "2" }, new object[] { ((CanTreeNode)array.Nodes[0]).var_Value, ((CanTreeNode)array.Nodes[2]).var_SubIndex, array.Nodes[2].Name });
