@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.IO;
 using System.Windows.Forms;
 
 namespace CANopenNetWork_Utility
@@ -19,6 +20,13 @@ namespace CANopenNetWork_Utility
         /// runs only while it is true.
         /// </summary>
         public bool checkNodeID = true;
+
+        const string ProjectFilter = "Project files (*.xml)|*.xml|All files (*.*)|*.*";
+
+        /// <summary>
+        /// The project file last opened or saved; the save dialog starts with it.
+        /// </summary>
+        private string projectFileName = "";
 
         static MainForm()
         {
@@ -90,8 +98,116 @@ namespace CANopenNetWork_Utility
             }
         }
 
+        /// <summary>
+        /// Replaces the networks with those of the project file. A file that cannot be read is
+        /// told in txtInfor and leaves no network; the result is false then.
+        /// </summary>
+        public bool OpenProject(string fileName)
+        {
+            CloseProject();
+            if (!netWorkManager.CreateNetWorks(fileName))
+            {
+                CloseProject();
+                txtInfor.Items.Add("Error: The project file " + fileName + " cannot be read!");
+                return false;
+            }
+            foreach (TreeNode node in treeViewConfiguretion.Nodes)
+            {
+                node.Expand();
+            }
+            projectFileName = fileName;
+            return true;
+        }
+
+        /// <summary>
+        /// Writes every network to the project file and clears Objdict.dirty; false, with a line
+        /// in txtInfor, when the file cannot be written.
+        /// </summary>
+        public bool SaveProject(string fileName)
+        {
+            if (!netWorkManager.SaveNetWorks(fileName))
+            {
+                txtInfor.Items.Add("Error: The project file " + fileName + " cannot be written!");
+                return false;
+            }
+            projectFileName = fileName;
+            Objdict.dirty = false;
+            return true;
+        }
+
+        // Leaves no network in the manager, the tree or the view, as at the start.
+        private void CloseProject()
+        {
+            netWorkManager.m_CANopenNetworks.Clear();
+            netWorkManager.m_CurrentNetWork = null;
+            treeViewConfiguretion.Nodes.Clear();
+            portManager.CurrentTreeNode = null;
+            CANopen_pic.BringToFront();
+            Objdict.dirty = false;
+        }
+
+        /// <summary>
+        /// While Objdict.dirty, asks whether to save first: Yes saves, No goes on, Cancel (or a
+        /// save not done) stays; the result tells whether to go on.
+        /// </summary>
+        public bool AskSave()
+        {
+            if (!Objdict.dirty)
+            {
+                return true;
+            }
+            DialogResult result = MessageBox.Show("The project has been changed. Save it?", "Advantech CANopen Utility", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
+            return result == DialogResult.No || (result == DialogResult.Yes && Save());
+        }
+
+        private bool Save()
+        {
+            SaveFileDialog dlg = new SaveFileDialog();
+            dlg.Filter = ProjectFilter;
+            dlg.FileName = projectFileName;
+            if (dlg.ShowDialog() != DialogResult.OK)
+            {
+                return false;
+            }
+            if (!SaveProject(dlg.FileName))
+            {
+                MessageBox.Show("The project file " + dlg.FileName + " cannot be written!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return false;
+            }
+            return true;
+        }
+
+        private void menuOpen_Click(object sender, EventArgs e)
+        {
+            if (!AskSave())
+            {
+                return;
+            }
+            OpenFileDialog dlg = new OpenFileDialog();
+            dlg.Filter = ProjectFilter;
+            if (dlg.ShowDialog() == DialogResult.OK && !OpenProject(dlg.FileName))
+            {
+                MessageBox.Show("The project file " + dlg.FileName + " cannot be read!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+        }
+
+        private void menuSave_Click(object sender, EventArgs e)
+        {
+            Save();
+        }
+
+        protected override void OnFormClosing(FormClosingEventArgs e)
+        {
+            e.Cancel = !AskSave();
+            base.OnFormClosing(e);
+        }
+
         private void menuNewNetwork_Click(object sender, EventArgs e)
         {
+            if (!AskSave())
+            {
+                return;
+            }
             Dlg_NewNetwork dlg = new Dlg_NewNetwork();
             if (dlg.ShowDialog() != DialogResult.OK)
             {
@@ -120,6 +236,20 @@ namespace CANopenNetWork_Utility
             if (e.Button == MouseButtons.Right)
             {
                 treeViewConfiguretion.SelectedNode = e.Node;
+                // The workers move CurrentTreeNode; the node clicked is current again for its menu.
+                ShowNode((CanTreeNode)e.Node);
+            }
+        }
+
+        // Sub-indexes get their menus before they can be right-clicked.
+        private void treeViewConfiguretion_BeforeExpand(object sender, TreeViewCancelEventArgs e)
+        {
+            foreach (CanTreeNode node in e.Node.Nodes)
+            {
+                if (node.nodeType == CanTreeNode.treeNodeType.subindex)
+                {
+                    portManager.SetConfigTreeMenu(node);
+                }
             }
         }
 
@@ -188,39 +318,154 @@ namespace CANopenNetWork_Utility
             }
         }
 
-        // Removing a network (issue 6).
+        // Removes the network whose node was right-clicked from the networks and the tree.
         public void menuRemoveNetwork_Click(object sender, EventArgs e)
         {
+            CANopenNetwork network = netWorkManager.GetCANopenNetwork(portManager.CurrentTreeNode.Text);
+            netWorkManager.m_CANopenNetworks.Remove(network.m_NetWorkName);
+            network.m_MasterNode.Parent.Remove();
+            CANopen_pic.BringToFront();
+            Objdict.dirty = true;
         }
 
-        // EDS import on a port or "Slave Nodes" (issue 5).
+        /// <summary>
+        /// Imports an EDS file on a port, whose dictionary is rebuilt from it, or on "Slave Nodes"
+        /// as a new slave port. A file that is not an EDS is refused with a line in txtInfor and null.
+        /// </summary>
+        public CanPort ImportEDSFile(CanTreeNode node, string fileName)
+        {
+            CanPort port = null;
+            try
+            {
+                if (File.ReadAllText(fileName).Contains("[FileInfo]"))
+                {
+                    // A trial on a detached port first, so that a file the import can't read changes no port.
+                    portManager.CreateCanPort(null, fileName);
+                    port = node.nodeType == CanTreeNode.treeNodeType.SlaveNodes ? AddSlaveNode(node, fileName) : portManager.CreateCanPort(node, fileName);
+                }
+            }
+            catch (Exception)
+            {
+            }
+            ShowNode(node);
+            if (port == null)
+            {
+                txtInfor.Items.Add("Error: " + fileName + " is not a valid EDS file!");
+            }
+            return port;
+        }
+
+        /// <summary>
+        /// Adds a slave port with the first free node ID of the network under "Slave Nodes": an
+        /// empty one, or one built from an EDS file.
+        /// </summary>
+        public CanPort AddSlaveNode(CanTreeNode slavesNode, string edsFileName)
+        {
+            CANopenNetwork network = null;
+            foreach (CANopenNetwork n in netWorkManager.m_CANopenNetworks.Values)
+            {
+                if (n.m_SlavesNode == slavesNode)
+                {
+                    network = n;
+                }
+            }
+            byte id = 1;
+            while (network.UsedCanPortsHashtable.ContainsKey(id))
+            {
+                id++;
+            }
+            CanTreeNode node = new CanTreeNode();
+            CanPort port;
+            if (edsFileName == null)
+            {
+                NewPortInfo info = new NewPortInfo();
+                info.port_Name = "SlaveNode" + id;
+                info.port_ID = id;
+                info.port_WhoAMI = Objdict.WhoAmI.Slave;
+                info.baudrate = network.MasterCanPort.m_baudRate;
+                port = portManager.CreateCanPort(node, info);
+                port.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + port.m_Name + ".EDS";
+                node.Text = port.m_Name;
+                node.ContextMenuStrip = new ContextMenuStrip();
+                node.ContextMenuStrip.Items.Add("Import EDS File", null, menuImportEDSFile_Click);
+                node.ContextMenuStrip.Items.Add("Export EDS File", null, menuExportEDSFile_Click);
+                node.ContextMenuStrip.Items.Add("Remove the selected CAN port", null, Menu_Remove_Node_Click);
+            }
+            else
+            {
+                // The port gets its node ID before the import resolves the file's $NODEID values.
+                node.canPort = new CanPort();
+                node.canPort.m_nodeID = id;
+                port = portManager.CreateCanPort(node, edsFileName);
+            }
+            port.m_CANopenNetWork = network;
+            network.UsedCanPortsHashtable.Add(id, port);
+            slavesNode.Nodes.Add(node);
+            slavesNode.Expand();
+            Objdict.dirty = true;
+            return port;
+        }
+
         public void menuImportEDSFile_Click(object sender, EventArgs e)
         {
+            OpenFileDialog dlg = new OpenFileDialog();
+            dlg.Filter = "EDS files (*.eds)|*.eds";
+            if (dlg.ShowDialog() == DialogResult.OK && ImportEDSFile(portManager.CurrentTreeNode, dlg.FileName) == null)
+            {
+                MessageBox.Show(dlg.FileName + " is not a valid EDS file!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
         }
 
-        // EDS export (issue 5).
         public void menuExportEDSFile_Click(object sender, EventArgs e)
         {
+            CanPort port = portManager.current_CanPort;
+            SaveFileDialog dlg = new SaveFileDialog();
+            dlg.Filter = "EDS files (*.eds)|*.eds";
+            Directory.CreateDirectory(Path.GetDirectoryName(port.m_EDSFileInfor.EDSFilePath));
+            dlg.InitialDirectory = Path.GetDirectoryName(port.m_EDSFileInfor.EDSFilePath);
+            dlg.FileName = Path.GetFileName(port.m_EDSFileInfor.EDSFilePath);
+            if (dlg.ShowDialog() == DialogResult.OK && !portManager.ExportEDSFile(port, dlg.FileName))
+            {
+                MessageBox.Show("Export EDS file failed!", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
         }
 
-        // New empty slave port (issue 5).
         public void menuAddSlaveNode_Click(object sender, EventArgs e)
         {
+            AddSlaveNode(portManager.CurrentTreeNode, null);
         }
 
-        // Removing a port, index or sub-index (issue 5).
+        // A slave port goes with its node ID; an index or sub-index is removed by menu_Remove_Click.
         public void Menu_Remove_Node_Click(object sender, EventArgs e)
         {
+            CanTreeNode node = portManager.CurrentTreeNode;
+            if (node.nodeType != CanTreeNode.treeNodeType.portRoot)
+            {
+                portManager.menu_Remove_Click(sender, e);
+            }
+            else if (node.canPort.whoAmI == Objdict.WhoAmI.Slave)
+            {
+                node.canPort.m_CANopenNetWork.UsedCanPortsHashtable.Remove(node.canPort.m_nodeID);
+                node.Remove();
+            }
+            else
+            {
+                txtInfor.Items.Add("Error: The master port can not be removed!");
+            }
+            Objdict.dirty = true;
         }
 
-        // New record data type (issue 5).
         public void menuNewDataType(object sender, EventArgs e)
         {
+            portManager.Create_NewDataTpye_Click(sender, e);
         }
 
-        // Communication objects dialog (issue 5).
         public void menuAddCommunition_Click(object sender, EventArgs e)
         {
+            Dlg_AddCommunitionService dlg = new Dlg_AddCommunitionService();
+            dlg.m_PortManger = portManager;
+            dlg.m_CommuNode = portManager.GetSegMenetNode(portManager.current_CanPort, 0x1000);
+            dlg.ShowDialog();
         }
 
         public void menuAddSSDO_Click(object sender, EventArgs e)
@@ -243,14 +488,21 @@ namespace CANopenNetWork_Utility
             portManager.Add_PDO(1);
         }
 
-        // Mapping variable dialog (issue 5).
         public void menuAddMapping_Click(object sender, EventArgs e)
         {
+            Dlg_AddPDOMapping dlg = new Dlg_AddPDOMapping();
+            dlg.m_PortManger = portManager;
+            dlg.Left = Left + (Width - dlg.Width) / 2;
+            dlg.Top = Top + (Height - dlg.Height) / 2;
+            if (dlg.ShowDialog() == DialogResult.OK)
+            {
+                portManager.Add_Mapping(dlg.varInfor);
+            }
         }
 
-        // DS-401 objects (issue 5).
         public void menuImport401_Click(object sender, EventArgs e)
         {
+            portManager.Add_DS401();
         }
     }
 }

@@ -47,13 +47,8 @@ namespace CANopenNetWork_Utility.Tests
             info.m_baudRate = 125;
             info.m_EDSFileName = eds;
             n = f.NewNetwork(1, info);
-            // A slave port from the slave program's EDS, as Add Slave Node From EDS File makes it.
-            CanTreeNode slave = new CanTreeNode();
-            n.m_SlavesNode.Nodes.Add(slave);
-            CanPort port = f.portManager.CreateCanPort(slave, SlaveEDS);
-            port.whoAmI = Objdict.WhoAmI.Slave;
-            port.m_nodeID = 2;
-            port.m_CANopenNetWork = n;
+            // Slave Nodes > Add Slave Node From EDS File: node 2, the first free ID.
+            Assert.Equal(2, f.ImportEDSFile(n.m_SlavesNode, SlaveEDS).m_nodeID);
         }
 
         public void Dispose()
