@@ -629,7 +629,7 @@ namespace acoMaster
                 return;
             Marshal.Copy(data, 0, pValue, (int)dataLen);            
 
-            if (ckIsAsyncRead.Checked && (acoGetNodeRole(nodeId) == e_nodeRole.MasterNode))
+            if (ckIsAsyncRead.Checked && (acoGetNodeRole(nodeId) == e_nodeRole.Master))
             {
                 acoWriteSDO(hMaster, Convert.ToByte(treeViewNetwork.SelectedNode.Name), index, subIndex, writedatetype, dataLen, pValue, WriteSDOResult, IntPtr.Zero);
                 return;
