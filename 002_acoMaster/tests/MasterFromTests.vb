@@ -41,8 +41,15 @@ Public Class MasterFromTests
         Return String.Join("|", CType(C("m_list"), ListBox).Items.Cast(Of String)())
     End Function
 
+    ''' <summary>Clicks a button as a user does: its tab page is brought to front first.</summary>
     Sub Click(ByVal name As String)
-        CType(C(name), Button).PerformClick()
+        Dim b As Button = C(name)
+        Dim p = b.Parent
+        While p IsNot Nothing AndAlso Not TypeOf p Is TabPage
+            p = p.Parent
+        End While
+        If p IsNot Nothing Then CType(p.Parent, TabControl).SelectedTab = p
+        b.PerformClick()
     End Sub
 
     Function Wait(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 4000) As Boolean
@@ -84,7 +91,7 @@ Public Class MasterFromTests
         AddSlave()
         Click("btnStart")
         hSlave = acoCreateNode("")
-        Dim id As Byte
+        Dim id As Byte = 2
         Assert.Equal(0UI, acoNodeImportEDS(hSlave, Path.Combine(Here, "../../../../003_acoSlave/src/EDS/SlaveDict-1-OK.EDS"), id))
         acoOpenCANPort(hSlave, "CAN2", 125)
         acoStartNode(hSlave)
