@@ -506,11 +506,10 @@ Public Class MasterFrom
         Dim lengh As Integer = cmlength.SelectedIndex
         Dim data As IntPtr = IntPtr.Zero
 
-        data = Runtime.InteropServices.Marshal.AllocHGlobal(lengh)
-
-        ' Any parse failure below, in the COB ID or in a data byte, jumps to the "Invalid input!"
+        ' Any failure below, in the length, the COB ID or a data byte, jumps to the "Invalid input!"
         ' message.
         On Error GoTo L0
+        data = Runtime.InteropServices.Marshal.AllocHGlobal(lengh)
         cobId = Convert.ToUInt32(txtCobID.Text, 16)
 
         Dim t As Integer

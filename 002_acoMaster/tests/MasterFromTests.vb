@@ -201,6 +201,15 @@ Public Class MasterFromTests
         C("txtCobID").Text = "zz"
         Click("btnSend")
         Assert.Equal("Invalid input!", shown)
+        shown = Nothing
+        OnDialog(Sub(d)
+                     shown = d.GetType().GetField("msgbox_text", Flags).GetValue(d)
+                     d.Close()
+                 End Sub)
+        C("txtCobID").Text = "0"
+        CType(C("cmlength"), ComboBox).SelectedIndex = -1
+        Click("btnSend")
+        Assert.Equal("Invalid input!", shown)
     End Sub
 
     <Fact> Sub Job7_SlaveEmcyIsLogged()
