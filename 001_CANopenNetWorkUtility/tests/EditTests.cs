@@ -4,6 +4,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
+using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
@@ -16,51 +17,13 @@ namespace CANopenNetWork_Utility.Tests
             + "[1800sub0]\nParameterName=Number of Entries\nObjectType=0x7\nDataType=0x0005\nAccessType=ro\nDefaultValue=1\n\n"
             + "[1800sub1]\nParameterName=COB-ID\nObjectType=0x7\nDataType=0x0007\nAccessType=rw\nDefaultValue=$NODEID+0x180\n";
 
-        static string Temp(string name, string text)
-        {
-            string dir = Path.Combine(Path.GetTempPath(), "EditTests");
-            Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, name);
-            File.WriteAllText(file, text);
-            return file;
-        }
-
-        static MainForm Start()
-        {
-            MainForm f = new MainForm();
-            f.Show();
-            return f;
-        }
-
         static CANopenNetwork Net(MainForm f, int kind, int pdos)
         {
-            NewNetWorkInfo info = new NewNetWorkInfo();
-            info.m_netWorkName = "Net";
-            info.m_masterNodeId = 1;
-            info.m_masterDevice = "CAN1";
-            info.m_baudRate = 125;
+            NewNetWorkInfo info = Info("Net");
             info.m_receivePDOCount = pdos;
             info.m_TransPDOCount = pdos;
             info.m_isGenSYNC = true;
             return f.NewNetwork(kind, info);
-        }
-
-        static DataInfor Var(int type, int dataType, int number)
-        {
-            DataInfor d = new DataInfor();
-            d.var_Index = 0x2000;
-            d.var_Name = "Speed";
-            d.var_Type = type;
-            d.var_DataType = dataType;
-            d.var_Number = number;
-            d.var_Access = Objdict.Access.Read_Write;
-            d.var_Value = 0;
-            return d;
-        }
-
-        static CanTreeNode Seg(CanPort p, string name)
-        {
-            return p.CanPortTreeRoot.GetChildNodeByName(name);
         }
 
         static string[] Texts(TreeNode node)
@@ -86,24 +49,6 @@ namespace CANopenNetWork_Utility.Tests
             {
                 node.ContextMenu.MenuItems.Cast<MenuItem>().First(i => i.Text == item).PerformClick();
             }
-        }
-
-        // Runs act on the next modal form (dialog or message box) of this thread from a timer ticking in its loop.
-        static void OnModal(Action<Form> act)
-        {
-            Form[] before = Application.OpenForms.Cast<Form>().ToArray();
-            Timer t = new Timer();
-            t.Interval = 50;
-            t.Tick += delegate
-            {
-                Form m = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x.Modal && !x.InvokeRequired && !before.Contains(x));
-                if (m != null)
-                {
-                    t.Dispose();
-                    act(m);
-                }
-            };
-            t.Start();
         }
 
         static T Field<T>(object o, string name)
@@ -186,7 +131,7 @@ namespace CANopenNetWork_Utility.Tests
                 CanPort port = n.MasterCanPort;
                 f.portManager.Add_SDO(0);
                 f.portManager.Add_SDO(1);
-                f.portManager.Add_Mapping(Var(Objdict.ARRAY, 6, 2));
+                f.portManager.Add_Mapping(Var(0x2000, Objdict.ARRAY, 6, 2));
                 f.portManager.Add_DS401();
                 f.portManager.GetSubIndexNode(port, 0x1A00, 1).var_Value = 0x20000110L;
                 string file = Temp("Export.eds", "");
@@ -289,7 +234,7 @@ namespace CANopenNetWork_Utility.Tests
             using (MainForm f = Start())
             {
                 CanPort port = Net(f, 2, 1).MasterCanPort;
-                f.portManager.Add_Mapping(Var(Objdict.VAR, 5, 0));
+                f.portManager.Add_Mapping(Var(0x2000, Objdict.VAR, 5, 0));
                 CanTreeNode map = f.portManager.GetIndexNode(port, 0x1600);
                 Click(f, map, "Add New Mapping Variable");
                 CanTreeNode entry = (CanTreeNode)map.Nodes[2];
@@ -410,7 +355,7 @@ namespace CANopenNetWork_Utility.Tests
             using (MainForm f = Start())
             {
                 CanPort port = Net(f, 0, 0).MasterCanPort;
-                f.portManager.Add_Mapping(Var(Objdict.ARRAY, 5, 3));
+                f.portManager.Add_Mapping(Var(0x2000, Objdict.ARRAY, 5, 3));
                 CanTreeNode array = f.portManager.GetIndexNode(port, 0x2000);
                 array.Expand();
                 Assert.Equal("Remove this Mapping Variable", array.Nodes[3].ContextMenu.MenuItems[0].Text);

@@ -1,9 +1,9 @@
 using System;
-using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
+using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
@@ -13,41 +13,6 @@ namespace CANopenNetWork_Utility.Tests
         const string MasterEDS = "[FileInfo]\nFileName=UtilMaster.eds\n\n[DeviceInfo]\nVendorName=Test\n\n"
             + "[1000]\nParameterName=Device Type\nObjectType=0x7\nDataType=0x0007\nAccessType=ro\nDefaultValue=0x191\n\n"
             + "[2000]\nParameterName=Test Dict\nObjectType=0x7\nDataType=0x0005\nAccessType=rw\nDefaultValue=7\nPDOMapping=1\n\n";
-
-        static MainForm Start()
-        {
-            MainForm f = new MainForm();
-            f.Show();
-            return f;
-        }
-
-        static NewNetWorkInfo Info(string name)
-        {
-            NewNetWorkInfo info = new NewNetWorkInfo();
-            info.m_netWorkName = name;
-            info.m_masterNodeId = 1;
-            info.m_masterDevice = "CAN1";
-            info.m_baudRate = 125;
-            return info;
-        }
-
-        static DataInfor Var(ushort index, int type, int dataType, int number)
-        {
-            DataInfor d = new DataInfor();
-            d.var_Index = index;
-            d.var_Name = "Speed";
-            d.var_Type = type;
-            d.var_DataType = dataType;
-            d.var_Number = number;
-            d.var_Access = Objdict.Access.Read_Write;
-            d.var_Value = 0;
-            return d;
-        }
-
-        static CanTreeNode Seg(CANopenNetwork n, string name)
-        {
-            return n.MasterCanPort.CanPortTreeRoot.GetChildNodeByName(name);
-        }
 
         static void Select(MainForm f, TreeNode node)
         {
@@ -91,8 +56,7 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Equal(9, n0.m_MasterNode.Nodes.Count);
                 Assert.Same(n0.MasterCanPort, n0.UsedCanPortsHashtable[(byte)1]);
 
-                string eds = Path.Combine(Path.GetTempPath(), "UtilMaster.eds");
-                File.WriteAllText(eds, MasterEDS);
+                string eds = Temp("UtilMaster.eds", MasterEDS);
                 NewNetWorkInfo i1 = Info("Net1");
                 i1.m_EDSFileName = eds;
                 i1.m_masterNodeId = 3;
@@ -109,11 +73,11 @@ namespace CANopenNetWork_Utility.Tests
                 i2.m_isGenSYNC = true;
                 i2.m_isNodeGuard = true;
                 CANopenNetwork n2 = f.NewNetwork(2, i2);
-                Assert.Equal(2, Seg(n2, "RPDO_Parameters").Nodes.Count);
-                Assert.Equal(1, Seg(n2, "TPDO_Mapping").Nodes.Count);
-                Assert.Equal(2, Seg(n2, "SDO_Parameters").Nodes.Count);
+                Assert.Equal(2, Seg(n2.MasterCanPort, "RPDO_Parameters").Nodes.Count);
+                Assert.Equal(1, Seg(n2.MasterCanPort, "TPDO_Mapping").Nodes.Count);
+                Assert.Equal(2, Seg(n2.MasterCanPort, "SDO_Parameters").Nodes.Count);
                 Assert.Equal(2, n2.MasterCanPort.rPDOCount);
-                string[] com = Seg(n2, "Communication_Parameters").Nodes.Cast<TreeNode>().Select(t => t.Text).ToArray();
+                string[] com = Seg(n2.MasterCanPort, "Communication_Parameters").Nodes.Cast<TreeNode>().Select(t => t.Text).ToArray();
                 Assert.Contains("1005-SYNC Cob ID", com);
                 Assert.Contains("100C-Guard Time", com);
                 Assert.Equal(3, f.netWorkManager.m_CANopenNetworks.Count);
@@ -148,7 +112,7 @@ namespace CANopenNetWork_Utility.Tests
                 Select(f, index.Nodes[1]);
                 Assert.Same(f.sub_IndexView, Front(f));
                 Assert.Equal("Vendor ID", f.sub_IndexView.txtVarName.Text);
-                Select(f, Seg(n, "RPDO_Parameters"));
+                Select(f, Seg(n.MasterCanPort, "RPDO_Parameters"));
                 Assert.Same(f.CANopen_pic, Front(f));
             }
         }

@@ -4,49 +4,13 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Xunit;
+using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
     // Open and save the project file, ask to save, remove a network (issue 6).
     public class ProjectFileTests
     {
-        static MainForm Start()
-        {
-            MainForm f = new MainForm();
-            f.Show();
-            return f;
-        }
-
-        static NewNetWorkInfo Info(string name)
-        {
-            NewNetWorkInfo info = new NewNetWorkInfo();
-            info.m_netWorkName = name;
-            info.m_masterNodeId = 1;
-            info.m_masterDevice = "CAN1";
-            info.m_baudRate = 125;
-            return info;
-        }
-
-        static DataInfor Var(ushort index, int type, int dataType, int number)
-        {
-            DataInfor d = new DataInfor();
-            d.var_Index = index;
-            d.var_Name = "Speed";
-            d.var_Type = type;
-            d.var_DataType = dataType;
-            d.var_Number = number;
-            d.var_Access = Objdict.Access.Read_Write;
-            d.var_Value = 0;
-            return d;
-        }
-
-        static string TempFile(string text)
-        {
-            string file = Path.GetTempFileName();
-            File.WriteAllText(file, text);
-            return file;
-        }
-
         // Every network as lines: its menu, its ports, their indexes and sub-indexes with values.
         static List<string> Dump(MainForm f)
         {
@@ -133,7 +97,7 @@ namespace CANopenNetWork_Utility.Tests
             using (MainForm f = Start())
             {
                 f.NewNetwork(0, Info("Old"));
-                string bad = TempFile("<CANopenNetWorks><CANopenNetWork name=\"A\"><canport name=\"M\" node_ID=\"300\" who_am_I=\"Master\"/></CANopenNetWork></CANopenNetWorks>");
+                string bad = Temp("Bad.xml", "<CANopenNetWorks><CANopenNetWork name=\"A\"><canport name=\"M\" node_ID=\"300\" who_am_I=\"Master\"/></CANopenNetWork></CANopenNetWorks>");
                 foreach (string file in new[] { bad, bad + ".none", "" })
                 {
                     Assert.False(f.OpenProject(file));
@@ -164,33 +128,16 @@ namespace CANopenNetWork_Utility.Tests
             }
         }
 
-        // Answers the next message box on the window's thread with the given button.
-        static void Answer(DialogResult result)
-        {
-            Timer timer = new Timer();
-            timer.Interval = 200;
-            timer.Tick += delegate
-            {
-                Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(b => !(b is MainForm));
-                if (box != null)
-                {
-                    timer.Dispose();
-                    box.DialogResult = result;
-                }
-            };
-            timer.Start();
-        }
-
         [Fact]
         public void Exit_WithChanges_AsksToSave()
         {
             MainForm f = Start();
             f.NewNetwork(0, Info("Net"));
-            Answer(DialogResult.Cancel);
+            OnModal(m => m.DialogResult = DialogResult.Cancel);
             f.Close();
             Assert.False(f.IsDisposed);
             Assert.True(Objdict.dirty);
-            Answer(DialogResult.No);
+            OnModal(m => m.DialogResult = DialogResult.No);
             f.Close();
             Assert.True(f.IsDisposed);
         }

@@ -6,6 +6,7 @@ using System.Net;
 using System.Net.Sockets;
 using System.Windows.Forms;
 using Xunit;
+using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
@@ -36,16 +37,9 @@ namespace CANopenNetWork_Utility.Tests
         public RunModeTests()
         {
             Environment.SetEnvironmentVariable("ACOAPI_BUS_PORT", BusPort.ToString());
-            f = new MainForm();
-            f.Show();
-            string eds = Path.Combine(Path.GetTempPath(), "RunMaster.eds");
-            File.WriteAllText(eds, MasterEDS);
-            NewNetWorkInfo info = new NewNetWorkInfo();
-            info.m_netWorkName = "Line";
-            info.m_masterNodeId = 1;
-            info.m_masterDevice = "CAN1";
-            info.m_baudRate = 125;
-            info.m_EDSFileName = eds;
+            f = Start();
+            NewNetWorkInfo info = Info("Line");
+            info.m_EDSFileName = Temp("RunMaster.eds", MasterEDS);
             n = f.NewNetwork(1, info);
             // Slave Nodes > Add Slave Node From EDS File: node 2, the first free ID.
             Assert.Equal(2, f.ImportEDSFile(n.m_SlavesNode, SlaveEDS).m_nodeID);
