@@ -163,10 +163,7 @@ static void post(int k, void *fn, void *arg, u32 h, u32 a, u32 b, u32 c, u32 d, 
 static void runCalls(Call *c) {
   while (c) {
     Call *n = c->next;
-    pthread_mutex_lock(&L);
-    int alive = find(c->h, -1) != NULL;
-    pthread_mutex_unlock(&L);
-    if (alive) switch (c->k) {
+    switch (c->k) { /* also for a handle freed since: the event happened before */
       case C_GEN: ((void (*)(u32, void *))c->fn)(c->h, c->arg); break;
       case C_DATA: ((u32(*)(u32, u16, u8, u8, u32, void *, void *))c->fn)(c->h, c->a, c->b, c->c, c->d, c->p, c->arg); break;
       case C_BOOT:
