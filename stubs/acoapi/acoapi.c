@@ -532,7 +532,7 @@ static void sdoClient(Obj *n, const u8 *d) {
   Job *j = n->jobs;
   u8 cs = d[0] >> 5, t = (d[0] >> 4) & 1, f[8] = {0};
   if (cs == 4) { j->seg = 0; jobDone(n, d[4] | d[5] << 8 | d[6] << 16 | (u32)d[7] << 24); return; }
-  if ((j->seg && t != j->tog && (cs == 0 || cs == 1))) { jobDone(n, ACOSDOABT_TOGGLE_NOT_ALTERNED); return; }
+  if (j->seg && t != j->tog && cs <= 1) { jobDone(n, ACOSDOABT_TOGGLE_NOT_ALTERNED); return; }
   if (j->up && cs == 2 && !j->seg) { /* initiate upload answer */
     if (d[0] & 2) { jobDone(n, append(j, d + 4, (d[0] & 1) ? 4 - ((d[0] >> 2) & 3) : 4) ? 0 : ACOSDOABT_GENERAL_ERROR); return; }
     j->seg = 1;
