@@ -116,6 +116,9 @@ namespace CANopenNetWork_Utility
 				break;
 			}
 			case 1:
+				// The port gets its node ID before the import resolves the file's $NODEID values.
+				canTreeNode2.canPort = new CanPort();
+				canTreeNode2.canPort.m_nodeID = info.m_masterNodeId;
 				canPort = m_portManger.CreateCanPort(canTreeNode2, info.m_EDSFileName);
 				canPort.m_baudRate = info.m_baudRate;
 				canPort.m_Device = info.m_masterDevice;
@@ -622,6 +625,10 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool EnterRunMode()
 		{
+			if (m_CANopenNetworks.Count == 0)
+			{
+				return false;
+			}
 			m_portManger.mainForm.panelMainView.Enabled = true;
 			m_portManger.mainForm.menuFile.Enabled = false;
 			m_portManger.mainForm.menuProject.Enabled = false;

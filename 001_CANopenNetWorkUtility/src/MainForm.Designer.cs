@@ -218,7 +218,7 @@ namespace CANopenNetWork_Utility
             this.treeViewConfiguretion.Name = "treeViewConfiguretion";
             this.treeViewConfiguretion.TabIndex = 0;
             this.treeViewConfiguretion.AfterSelect += new System.Windows.Forms.TreeViewEventHandler(this.treeViewConfiguretion_AfterSelect);
-            this.treeViewConfiguretion.NodeMouseClick += new System.Windows.Forms.TreeNodeMouseClickEventHandler(this.treeViewConfiguretion_NodeMouseClick);
+            this.treeViewConfiguretion.MouseDown += new System.Windows.Forms.MouseEventHandler(this.treeViewConfiguretion_MouseDown);
             this.treeViewConfiguretion.BeforeExpand += new System.Windows.Forms.TreeViewCancelEventHandler(this.treeViewConfiguretion_BeforeExpand);
             // 
             // pageNetwork

@@ -230,14 +230,16 @@ namespace CANopenNetWork_Utility
             ShowNode((CanTreeNode)e.Node);
         }
 
-        // A right click selects the node first, so its context menu works on it.
-        private void treeViewConfiguretion_NodeMouseClick(object sender, TreeNodeMouseClickEventArgs e)
+        // A right click selects the node first, so its context menu works on it: MouseDown comes
+        // before any menu opens (under Mono NodeMouseClick comes after an old-style menu's item).
+        private void treeViewConfiguretion_MouseDown(object sender, MouseEventArgs e)
         {
-            if (e.Button == MouseButtons.Right)
+            TreeNode node = treeViewConfiguretion.GetNodeAt(e.Location);
+            if (e.Button == MouseButtons.Right && node != null)
             {
-                treeViewConfiguretion.SelectedNode = e.Node;
+                treeViewConfiguretion.SelectedNode = node;
                 // The workers move CurrentTreeNode; the node clicked is current again for its menu.
-                ShowNode((CanTreeNode)e.Node);
+                ShowNode((CanTreeNode)node);
             }
         }
 

@@ -36,11 +36,12 @@ namespace CANopenNetWork_Utility.Tests
             return node.ContextMenuStrip.Items.Cast<ToolStripItem>().Select(i => i.Text).ToArray();
         }
 
-        // Right-clicks node and chooses the item of its menu.
+        // Right-clicks node (the tree's MouseDown, which comes first under Mono) and chooses the item of its menu.
         static void Click(MainForm f, TreeNode node, string item)
         {
-            typeof(MainForm).GetMethod("treeViewConfiguretion_NodeMouseClick", BindingFlags.NonPublic | BindingFlags.Instance)
-                .Invoke(f, new object[] { null, new TreeNodeMouseClickEventArgs(node, MouseButtons.Right, 1, 0, 0) });
+            node.EnsureVisible();
+            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(f.treeViewConfiguretion, new object[] { new MouseEventArgs(MouseButtons.Right, 1, node.Bounds.X + 2, node.Bounds.Y + 2, 0) });
             if (node.ContextMenuStrip != null)
             {
                 node.ContextMenuStrip.Items.Cast<ToolStripItem>().First(i => i.Text == item).PerformClick();
@@ -359,6 +360,7 @@ namespace CANopenNetWork_Utility.Tests
                 CanTreeNode array = f.portManager.GetIndexNode(port, 0x2000);
                 array.Expand();
                 Assert.Equal("Remove this Mapping Variable", array.Nodes[3].ContextMenu.MenuItems[0].Text);
+                f.treeViewConfiguretion.SelectedNode = array.Nodes[3];
                 Click(f, array.Nodes[1], "Remove this Mapping Variable");
                 Assert.Equal(new[] { "000-Number of Entries", "001-Speed1", "002-Speed2" }, Texts(array));
                 Assert.Equal(new object[] { 2, (byte)2, "2" }, new object[] { ((CanTreeNode)array.Nodes[0]).var_Value, ((CanTreeNode)array.Nodes[2]).var_SubIndex, array.Nodes[2].Name });

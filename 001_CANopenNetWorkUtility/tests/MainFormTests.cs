@@ -12,7 +12,8 @@ namespace CANopenNetWork_Utility.Tests
     {
         const string MasterEDS = "[FileInfo]\nFileName=UtilMaster.eds\n\n[DeviceInfo]\nVendorName=Test\n\n"
             + "[1000]\nParameterName=Device Type\nObjectType=0x7\nDataType=0x0007\nAccessType=ro\nDefaultValue=0x191\n\n"
-            + "[2000]\nParameterName=Test Dict\nObjectType=0x7\nDataType=0x0005\nAccessType=rw\nDefaultValue=7\nPDOMapping=1\n\n";
+            + "[2000]\nParameterName=Test Dict\nObjectType=0x7\nDataType=0x0005\nAccessType=rw\nDefaultValue=7\nPDOMapping=1\n\n"
+            + "[2001]\nParameterName=COB-ID\nObjectType=0x7\nDataType=0x0007\nAccessType=rw\nDefaultValue=$NODEID+0x180\n\n";
 
         static void Select(MainForm f, TreeNode node)
         {
@@ -64,6 +65,7 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Equal("UtilMaster", n1.MasterCanPort.m_Name);
                 Assert.Equal(3, n1.MasterCanPort.m_nodeID);
                 Assert.Equal(7L, f.portManager.GetSubIndexNode(n1.MasterCanPort, 0x2000, 0).var_Value);
+                Assert.Equal(0x183UL, f.portManager.GetSubIndexNode(n1.MasterCanPort, 0x2001, 0).var_Value);
 
                 NewNetWorkInfo i2 = Info("Net2");
                 i2.m_receivePDOCount = 2;
@@ -81,6 +83,21 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Contains("1005-SYNC Cob ID", com);
                 Assert.Contains("100C-Guard Time", com);
                 Assert.Equal(3, f.netWorkManager.m_CANopenNetworks.Count);
+            }
+        }
+
+        [Fact]
+        public void Run_WithNoNetwork_StaysInTheConfiguration()
+        {
+            using (MainForm f = Start())
+            {
+                f.menuRun_Click(null, EventArgs.Empty);
+                f.treeViewConfiguretion.SelectedNode = f.NewNetwork(0, Info("Net")).m_MasterNode.Parent;
+                f.menuRemoveNetwork_Click(null, EventArgs.Empty);
+                f.menuRun_Click(null, EventArgs.Empty);
+                Assert.True(f.menuFile.Enabled && f.menuProject.Enabled && !f.menuStop.Enabled);
+                Assert.Empty(f.treeViewNetwork.Nodes);
+                Assert.Same(f.pageConfig, f.toolTabControl.Controls[0]);
             }
         }
 

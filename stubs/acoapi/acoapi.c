@@ -8,7 +8,8 @@
  * every node of every process on this machine shares one bus, whatever the port name and bit rate.
  * On it runs a small CANopen node: object dictionary read from an EDS file, NMT states and boot-up,
  * node guarding, heartbeat, EMCY, SDO server and client, PDOs, and a master's network of remote nodes.
- * One thread per process receives frames, runs the timers and calls the callbacks (with no lock held).
+ * One thread per process receives frames and runs the timers; each batch of callbacks runs after it on a
+ * short-lived thread that it joins, with no lock held (Mono waits at exit for a thread that entered managed code).
  *
  * Build: gcc -shared -fPIC -O2 -o libacoapi.so acoapi.c -lpthread
  */
@@ -115,6 +116,7 @@ typedef struct Call {
 static pthread_mutex_t L = PTHREAD_MUTEX_INITIALIZER;
 static pthread_once_t once = PTHREAD_ONCE_INIT;
 static pthread_t disp;
+static __thread int onBus; /* the dispatcher and its callback threads */
 static Obj **objs;
 static int nobj;
 static u32 nextH = 1;
@@ -149,7 +151,7 @@ static void dropObj(Obj *o) {
   free(o);
 }
 
-/* Queues a callback; the dispatcher thread calls it later with no lock held. */
+/* Queues a callback; the dispatcher has it called later with no lock held. */
 static void post(int k, void *fn, void *arg, u32 h, u32 a, u32 b, u32 c, u32 d, u32 e, const void *p, u32 plen) {
   if (!fn) return;
   Call *x = calloc(1, sizeof *x);
@@ -580,7 +582,7 @@ static u32 sdoWait(Obj *r, int up, u16 idx, u8 sub, u8 type, u32 *len, u8 *p) {
   Waiter w = {.done = 0};
   if (!m) return ACOERR_INVALID_MASTER;
   if (m->fd < 0) return ACOERR_CANPORT_NOT_OPEN;
-  if (pthread_equal(pthread_self(), disp)) return ACOERR_SDO_READ_FAILED; /* would wait on itself */
+  if (onBus) return ACOERR_SDO_READ_FAILED; /* would wait on itself */
   pthread_cond_init(&w.cv, NULL);
   Job *j = enqueue(m, r->h, r->id, up, idx, sub, type, up ? 0 : *len, p);
   if (j) j->w = &w;
@@ -649,8 +651,15 @@ static void tick(void) {
   }
 }
 
+static void *runBatch(void *c) {
+  onBus = 1;
+  runCalls(c);
+  return NULL;
+}
+
 static void *dispatch(void *unused) {
   (void)unused;
+  onBus = 1;
   for (;;) {
     struct pollfd pf[64];
     int np = 0;
@@ -676,7 +685,9 @@ static void *dispatch(void *unused) {
     Call *c = cq;
     cq = NULL, cqt = &cq;
     pthread_mutex_unlock(&L);
-    runCalls(c);
+    pthread_t t;
+    if (c && pthread_create(&t, NULL, runBatch, c) == 0) pthread_join(t, NULL);
+    else runCalls(c);
   }
   return NULL;
 }
