@@ -621,7 +621,7 @@ namespace CANopenNetWork_Utility
 		/// <summary>
 		/// Locks the file and project menus, builds every network, and puts each run-time master
 		/// node at the top of the network view. The first build failure returns with the menus left
-		/// locked.
+		/// locked; with no network it returns false at once.
 		/// </summary>
 		public bool EnterRunMode()
 		{
