@@ -115,7 +115,6 @@ typedef struct Call {
 
 static pthread_mutex_t L = PTHREAD_MUTEX_INITIALIZER;
 static pthread_once_t once = PTHREAD_ONCE_INIT;
-static pthread_t disp;
 static __thread int onBus; /* the dispatcher and its callback threads */
 static Obj **objs;
 static int nobj;
@@ -694,6 +693,7 @@ static void *dispatch(void *unused) {
 
 static void startDispatcher(void) {
   pthread_attr_t a;
+  pthread_t disp;
   pthread_attr_init(&a);
   pthread_attr_setdetachstate(&a, PTHREAD_CREATE_DETACHED);
   pthread_create(&disp, &a, dispatch, NULL);
