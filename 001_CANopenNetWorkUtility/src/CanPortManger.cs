@@ -1264,6 +1264,10 @@ namespace CANopenNetWork_Utility
                                         {
                                             subNode.var_Value = Convert.ToInt64(tmpstr.Substring(2), 16);
                                         }
+                                        else if (IsNumber(tmpstr))
+                                        {
+                                            subNode.var_Value = Convert.ToInt64(tmpstr);
+                                        }
                                     }
                                     else if (tmpstr.Length == 0)
                                     {
@@ -1461,6 +1465,10 @@ namespace CANopenNetWork_Utility
                                         {
                                             mainIndexNode.var_Value = Convert.ToInt64(tmpstr.Substring(2), 16);
                                         }
+                                        else if (IsNumber(tmpstr))
+                                        {
+                                            mainIndexNode.var_Value = Convert.ToInt64(tmpstr);
+                                        }
 
                                     }
                                     else
@@ -1514,6 +1522,7 @@ namespace CANopenNetWork_Utility
         	                    subnode0.var_Index=CurrentTreeNode.var_Index;
              	                subnode0.var_Type=CurrentTreeNode.var_Type;
 								subnode0.var_Value=CurrentTreeNode.var_Value;
+								subnode0.var_PdoMapping=CurrentTreeNode.var_PdoMapping;
 								subnode0.var_Name=CurrentTreeNode.var_Name;
 								subnode0.Text="000-"+CurrentTreeNode.var_Name;
 								CurrentTreeNode.Nodes.Add(subnode0);
@@ -3320,7 +3329,7 @@ namespace CANopenNetWork_Utility
                         }
                         else if (CurrentTreeNode.var_Type == 9)
                         {
-                            mainForm.main_IndexView.cmDataType.Text = GetSegMenetNode(0x0000).GetChildNodeByName(CurrentTreeNode.var_DataType.ToString()).var_Name;
+                            mainForm.main_IndexView.cmDataType.Text = GetSegMenetNode(0x0000).GetChildNodeByName(CurrentTreeNode.var_DataType.ToString())?.var_Name;
                         }
                         else if (CurrentTreeNode.var_Type == 7)
                         {

@@ -15,7 +15,12 @@ namespace CANopenNetWork_Utility.Tests
             + "[1000]\nParameterName=Device Type\nObjectType=0x7\nDataType=0x0007\nAccessType=ro\nDefaultValue=0x191\n\n"
             + "[1800]\nParameterName=Transmit PDO 1 Parameter\nObjectType=0x9\nSubNumber=2\n\n"
             + "[1800sub0]\nParameterName=Number of Entries\nObjectType=0x7\nDataType=0x0005\nAccessType=ro\nDefaultValue=1\n\n"
-            + "[1800sub1]\nParameterName=COB-ID\nObjectType=0x7\nDataType=0x0007\nAccessType=rw\nDefaultValue=$NODEID+0x180\n";
+            + "[1800sub1]\nParameterName=COB-ID\nObjectType=0x7\nDataType=0x0007\nAccessType=rw\nDefaultValue=$NODEID+0x180\n\n"
+            + "[1800sub2]\nParameterName=Transmission type\nObjectType=0x7\nDataType=0x0005\nAccessType=rw\nDefaultValue=255\n\n"
+            + "[2100]\nParameterName=Record\nObjectType=0x9\nSubNumber=2\n\n"
+            + "[2100sub0]\nParameterName=Node\nObjectType=0x7\nDataType=0x0005\nAccessType=ro\nDefaultValue=$NODEID\n\n"
+            + "[2100sub1]\nParameterName=Empty\nObjectType=0x7\nDataType=0x0005\nAccessType=rw\nDefaultValue=\n\n"
+            + "[2102]\nParameterName=Speed\nObjectType=0x7\nDataType=0x0006\nAccessType=rw\nDefaultValue=4660\nPDOMapping=1\n";
 
         static CANopenNetwork Net(MainForm f, int kind, int pdos)
         {
@@ -77,6 +82,9 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Equal("Io", n.m_MasterNode.Text);
                 Assert.Equal(0x183UL, f.portManager.GetSubIndexNode(port, 0x1800, 1).var_Value);
                 Assert.Equal(0x191L, f.portManager.GetSubIndexNode(port, 0x1000, 0).var_Value);
+                Assert.Equal(new object[] { 255L, 3UL, 0, 4660L, 1 }, new object[] { f.portManager.GetSubIndexNode(port, 0x1800, 2).var_Value,
+                    f.portManager.GetSubIndexNode(port, 0x2100, 0).var_Value, f.portManager.GetSubIndexNode(port, 0x2100, 1).var_Value,
+                    f.portManager.GetSubIndexNode(port, 0x2102, 0).var_Value, f.portManager.GetSubIndexNode(port, 0x2102, 0).var_PdoMapping });
                 Assert.Contains("PDO Parameter Configuration", MenuTexts(f.portManager.GetIndexNode(port, 0x1800)));
 
                 string[] before = Dump(port);

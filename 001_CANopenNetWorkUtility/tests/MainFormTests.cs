@@ -13,7 +13,9 @@ namespace CANopenNetWork_Utility.Tests
         const string MasterEDS = "[FileInfo]\nFileName=UtilMaster.eds\n\n[DeviceInfo]\nVendorName=Test\n\n"
             + "[1000]\nParameterName=Device Type\nObjectType=0x7\nDataType=0x0007\nAccessType=ro\nDefaultValue=0x191\n\n"
             + "[2000]\nParameterName=Test Dict\nObjectType=0x7\nDataType=0x0005\nAccessType=rw\nDefaultValue=7\nPDOMapping=1\n\n"
-            + "[2001]\nParameterName=COB-ID\nObjectType=0x7\nDataType=0x0007\nAccessType=rw\nDefaultValue=$NODEID+0x180\n\n";
+            + "[2001]\nParameterName=COB-ID\nObjectType=0x7\nDataType=0x0007\nAccessType=rw\nDefaultValue=$NODEID+0x180\n\n"
+            + "[2002]\nParameterName=Record\nObjectType=0x9\nSubNumber=1\n\n"
+            + "[2002sub0]\nParameterName=Number\nObjectType=0x7\nDataType=0x0005\nAccessType=ro\nDefaultValue=0\n\n";
 
         static void Select(MainForm f, TreeNode node)
         {
@@ -131,6 +133,11 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Equal("Vendor ID", f.sub_IndexView.txtVarName.Text);
                 Select(f, Seg(n.MasterCanPort, "RPDO_Parameters"));
                 Assert.Same(f.CANopen_pic, Front(f));
+                // An imported record has no data type of its own.
+                f.ImportEDSFile(n.m_MasterNode, Temp("UtilMaster.eds", MasterEDS));
+                Select(f, f.portManager.GetIndexNode(n.MasterCanPort, 0x2002));
+                Assert.Same(f.main_IndexView, Front(f));
+                Assert.Equal(new[] { "2002", "Record", "Record" }, new[] { f.main_IndexView.txtVarIndex.Text, f.main_IndexView.txtVarName.Text, f.main_IndexView.cmTpye.Text });
             }
         }
 
