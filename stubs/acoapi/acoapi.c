@@ -10,6 +10,7 @@
  * node guarding, heartbeat, EMCY, SDO server and client, PDOs, and a master's network of remote nodes.
  * One thread per process receives frames and runs the timers; each batch of callbacks runs after it on a
  * short-lived thread that it joins, with no lock held (Mono waits at exit for a thread that entered managed code).
+ * acoFreeNode returns once the callbacks queued before it have run, so none reaches a caller that has let go.
  *
  * Build: gcc -shared -fPIC -O2 -o libacoapi.so acoapi.c -lpthread
  */
@@ -120,6 +121,8 @@ static Obj **objs;
 static int nobj;
 static u32 nextH = 1;
 static Call *cq, **cqt = &cq;
+static unsigned long posted, ran; /* calls queued so far, and run so far */
+static pthread_cond_t ranCv = PTHREAD_COND_INITIALIZER;
 
 static long long now(void) {
   struct timespec t;
@@ -159,12 +162,13 @@ static void post(int k, void *fn, void *arg, u32 h, u32 a, u32 b, u32 c, u32 d, 
   if (p && x->p) memcpy(x->p, p, plen);
   *cqt = x;
   cqt = &x->next;
+  posted++;
 }
 
 static void runCalls(Call *c) {
   while (c) {
     Call *n = c->next;
-    switch (c->k) { /* also for a handle freed since: the event happened before */
+    switch (c->k) { /* also for a handle being freed: acoFreeNode waits for them */
       case C_GEN: ((void (*)(u32, void *))c->fn)(c->h, c->arg); break;
       case C_DATA: ((u32(*)(u32, u16, u8, u8, u32, void *, void *))c->fn)(c->h, c->a, c->b, c->c, c->d, c->p, c->arg); break;
       case C_BOOT:
@@ -682,11 +686,16 @@ static void *dispatch(void *unused) {
     }
     tick();
     Call *c = cq;
+    unsigned long upto = posted;
     cq = NULL, cqt = &cq;
     pthread_mutex_unlock(&L);
     pthread_t t;
     if (c && pthread_create(&t, NULL, runBatch, c) == 0) pthread_join(t, NULL);
     else runCalls(c);
+    pthread_mutex_lock(&L);
+    ran = upto;
+    pthread_cond_broadcast(&ranCv);
+    pthread_mutex_unlock(&L);
   }
   return NULL;
 }
@@ -732,6 +741,8 @@ void acoFreeNode(u32 h) {
     free(n->ss.buf);
     dropObj(n);
   }
+  /* the calls queued until now run before it returns: none comes after the caller lets go */
+  for (unsigned long upto = posted; !onBus && ran < upto;) pthread_cond_wait(&ranCv, &L);
   pthread_mutex_unlock(&L);
 }
 
