@@ -818,7 +818,7 @@ u32 acoStartNode(u32 h) {
 u32 acoStopNode(u32 h) {
   LOCK;
   Obj *n = find(h, K_NODE);
-  if (n) setState(n, NS_STOPPED);
+  if (n && n->state != NS_STOPPED) setState(n, NS_STOPPED); /* after acoStopNetwork: no second Stop event */
   RET(n ? 0 : ACOERR_INVALID_NODE);
 }
 
