@@ -404,25 +404,25 @@ namespace CANopenNetWork_Utility
             Integer24.Name = Integer24.var_Index.ToString();
          
 
-            CanTreeNode Integer40 = new CanTreeNode("0010-INTEGER40");
+            CanTreeNode Integer40 = new CanTreeNode("0012-INTEGER40");
             Integer40.nodeType = CanTreeNode.treeNodeType.main_index;
             Integer40.var_Index = 0x0012;
             Integer40.Name = Integer40.var_Index.ToString();
        
 
-            CanTreeNode Integer48 = new CanTreeNode("0010-INTEGER48");
+            CanTreeNode Integer48 = new CanTreeNode("0013-INTEGER48");
             Integer48.nodeType = CanTreeNode.treeNodeType.main_index;
             Integer48.var_Index = 0x0013;
             Integer48.Name = Integer48.var_Index.ToString();
           
 
-            CanTreeNode Integer56 = new CanTreeNode("0010-INTEGER56");
+            CanTreeNode Integer56 = new CanTreeNode("0014-INTEGER56");
             Integer56.nodeType = CanTreeNode.treeNodeType.main_index;
             Integer56.var_Index = 0x0014;
             Integer56.Name = Integer56.var_Index.ToString();
           
 
-            CanTreeNode Integer64 = new CanTreeNode("0010-INTEGER64");
+            CanTreeNode Integer64 = new CanTreeNode("0015-INTEGER64");
             Integer64.nodeType = CanTreeNode.treeNodeType.main_index;
             Integer64.var_Index = 0x0015;
             Integer64.Name = Integer64.var_Index.ToString();
@@ -800,7 +800,7 @@ namespace CANopenNetWork_Utility
             device_Type.var_DataType = 0x0007;
             CanTreeNode device_Type_0 = new CanTreeNode("000" + "-" + device_Type.var_Name);
             device_Type_0.nodeType = CanTreeNode.treeNodeType.subindex;
-            device_Type_0.var_SubIndex = 1;
+            device_Type_0.var_SubIndex = 0;
             device_Type_0.var_Value = 0;
             device_Type_0.var_Access = Objdict.Access.Read_Only;
             device_Type_0.var_Index = 0x1000;

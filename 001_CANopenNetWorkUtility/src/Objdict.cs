@@ -200,7 +200,7 @@ namespace CANopenNetWork_Utility
                     case DataType.INTEGER24:
                         {
                             datalen = 3;
-                            if ((dValue >= -Math.Pow(2, 12)) && (dValue <= Math.Pow(2, 12) - 1))
+                            if ((dValue >= -Math.Pow(2, 23)) && (dValue <= Math.Pow(2, 23) - 1))
                             {
                                 // The returned array is 4 bytes while datalen is 3. Callers must
                                 // send only the first datalen bytes, which hold the low-order part
@@ -221,7 +221,7 @@ namespace CANopenNetWork_Utility
                     case DataType.INTEGER40:
                         {
                             datalen = 5;
-                            if ((dValue >= -Math.Pow(2, 20)) && (dValue <= Math.Pow(2, 20) - 1))
+                            if ((dValue >= -Math.Pow(2, 39)) && (dValue <= Math.Pow(2, 39) - 1))
                             {
                                 // Returns 8 bytes for a 5-byte type. The same holds for 48 and 56
                                 // bits, where datalen is 6 or 7.
@@ -232,7 +232,7 @@ namespace CANopenNetWork_Utility
                     case DataType.INTEGER48:
                         {
                             datalen = 6;
-                            if ((dValue >= -Math.Pow(2, 24)) && (dValue <= Math.Pow(2, 24) - 1))
+                            if ((dValue >= -Math.Pow(2, 47)) && (dValue <= Math.Pow(2, 47) - 1))
                             {
                                 return BitConverter.GetBytes(Convert.ToInt64(str));
                             }
@@ -241,7 +241,7 @@ namespace CANopenNetWork_Utility
                     case DataType.INTEGER56:
                         {
                             datalen = 7;
-                            if ((dValue >= -Math.Pow(2, 28)) && (dValue <= Math.Pow(2, 28) - 1))
+                            if ((dValue >= -Math.Pow(2, 55)) && (dValue <= Math.Pow(2, 55) - 1))
                             {
                                 return BitConverter.GetBytes(Convert.ToInt64(str));
                             }

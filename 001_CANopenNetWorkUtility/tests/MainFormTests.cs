@@ -58,6 +58,9 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Equal(new[] { "Run", "Remove the network" }, root.ContextMenuStrip.Items.Cast<ToolStripItem>().Select(i => i.Text));
                 Assert.Equal(9, n0.m_MasterNode.Nodes.Count);
                 Assert.Same(n0.MasterCanPort, n0.UsedCanPortsHashtable[(byte)1]);
+                Assert.Equal(new[] { "0010-INTEGER24", "0012-INTEGER40", "0013-INTEGER48", "0014-INTEGER56", "0015-INTEGER64" },
+                    Seg(n0.MasterCanPort, "Data_Type").Nodes.Cast<TreeNode>().Select(t => t.Text).Skip(9).Take(5));
+                Assert.Equal(0, f.portManager.GetIndexNode(n0.MasterCanPort, 0x1000).Nodes.Cast<CanTreeNode>().Single().var_SubIndex);
 
                 string eds = Temp("UtilMaster.eds", MasterEDS);
                 NewNetWorkInfo i1 = Info("Net1");
@@ -222,11 +225,18 @@ namespace CANopenNetWork_Utility.Tests
                 v.cmDataType.SelectedItem = "UNSIGNED16";
                 Assert.Equal(Objdict.Access.Read_Only, sub.var_Access);
                 Assert.Equal(6, sub.var_DataType);
+                v.cmDataType.SelectedItem = "INTEGER24";
+                foreach (string value in new[] { "5000", "8388608" }) // taken, then refused
+                {
+                    v.txtVarValue.Text = value;
+                    v.DoTxtVarValueChange(false);
+                    Assert.Equal(5000L, sub.var_Value);
+                }
 
                 CanTreeNode map = f.portManager.GetSubIndexNode(n.MasterCanPort, 0x1600, 1);
                 Select(f, map);
                 v.cmmappingvar.SelectedIndex = 0;
-                Assert.Equal(0x20000010L, map.var_Value);
+                Assert.Equal(0x20000018L, map.var_Value);
             }
         }
     }

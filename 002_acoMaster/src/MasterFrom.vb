@@ -560,7 +560,7 @@ L0:
             Case 2 'SBYTE
                 returnValueData = New Byte(1) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 1)
-                Return Convert.ToSByte(returnValueData(0)).ToString()
+                Return Convert.ToSByte(returnValueData(0).ToString("X2"), 16).ToString()
             Case 3
                 Return Runtime.InteropServices.Marshal.ReadInt16(pdata).ToString()
             Case 4

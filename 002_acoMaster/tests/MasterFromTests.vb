@@ -161,6 +161,12 @@ Public Class MasterFromTests
         SetSlave(9)
         Read("2000")
         Assert.True(Wait(Function() C("txtValue").Text = "9"))
+        SetSlave(&HFB)
+        CType(C("cbDataType"), ComboBox).SelectedIndex = 0 ' sbyte
+        Read("2000")
+        Assert.True(Wait(Function() C("txtValue").Text = "-5"))
+        C("ckIsAsyncRead").Checked = False
+        Assert.Equal("0xfffffffffffffffb", Read("2000"))
         Read("3000")
         Assert.True(Wait(Function() Log().EndsWith("Read OD entry failed!")))
     End Sub
