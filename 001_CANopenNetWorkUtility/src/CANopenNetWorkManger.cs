@@ -304,6 +304,7 @@ namespace CANopenNetWork_Utility
 							if (m_portManger.m_ports.ContainsKey(canTreeNode.Name + "-" + canPort.m_nodeID))
 							{
 								MessageBox.Show("Invalid port name. The port " + canTreeNode.Name + " has been created", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1);
+								xmlTextReader.Close();
 								return false;
 							}
 							canTreeNode.m_NodeView = m_portManger.mainForm.port_ConfigView;
@@ -333,9 +334,9 @@ namespace CANopenNetWork_Utility
 							// TPDO mapping at 0x1A00.
 							if (canTreeNode2.var_Index >= 5120 && canTreeNode2.var_Index <= 7167)
 							{
-								// The limits are exclusive, so 0x15FF and 0x19FF fall into the
-								// mapping branch.
-								if (canTreeNode2.var_Index < 5631 || (canTreeNode2.var_Index > 6144 && canTreeNode2.var_Index < 6655))
+								// The parameter ranges, 0x1400-0x15FF and 0x1800-0x19FF, get the
+								// PDO parameter menu; the mapping ranges get the mapping menu.
+								if (canTreeNode2.var_Index <= 5631 || (canTreeNode2.var_Index >= 6144 && canTreeNode2.var_Index <= 6655))
 								{
 									ToolStripMenuItem toolStripMenuItem8 = new ToolStripMenuItem("PDO Parameter Configuration");
 									toolStripMenuItem8.Click += m_portManger.menu_ConfigPDOParameter_Click;
@@ -600,13 +601,13 @@ namespace CANopenNetWork_Utility
 		}
 
 		/// <summary>
-		/// Starts each node as soon as it reports boot-up. It uses the current network's handle,
-		/// not the one named by hNode.
+		/// Starts each node as soon as it reports boot-up, through the network that heard it:
+		/// hNode is the network handle the callback was registered on.
 		/// </summary>
 		public void OnBootupCallBack(uint hNode, byte NodeId, IntPtr pvArg)
 		{
 			uint num = 0u;
-			uint hNetwork = m_CurrentNetWork.m_hNetwork;
+			uint hNetwork = hNode;
 			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Receive boot up message from Node " + NodeId + "!"); });
 			num = acoapi.acoStartRemoteNode(hNetwork, NodeId);
 			if (num != 0)
@@ -699,8 +700,7 @@ namespace CANopenNetWork_Utility
 				{
 					return false;
 				}
-				// Event registration runs only for a positive handle. A zero handle skips straight
-				// to mapping and slaves without the network handle being created.
+				// Event registration runs only for a positive handle. A zero handle fails the build.
 				m_CurrentNetWork.m_hMaster = acoapi.acoCreateNode("");
 				if (m_CurrentNetWork.m_hMaster > 0)
 				{
@@ -737,6 +737,10 @@ namespace CANopenNetWork_Utility
 						return false;
 					}
 				}
+				else
+				{
+					return false;
+				}
 				m_portManger.buildMappingTable(m_CurrentNetWork.m_MasterNode.canPort);
 				CanTreeNode canTreeNode = null;
 				foreach (CanTreeNode node in n.m_SlavesNode.Nodes)
@@ -747,8 +751,10 @@ namespace CANopenNetWork_Utility
 					m_portManger.buildMappingTable(canTreeNode.canPort);
 					canTreeNode.canPort.PDOMsgCount = 0u;
 					text2 = Path.Combine(directoryInfo.FullName, n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds");
-					m_portManger.ExportEDSFile(node.canPort, text2);
-					acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, text2);
+					if (!m_portManger.ExportEDSFile(node.canPort, text2) || acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, text2) == 0)
+					{
+						return false;
+					}
 				}
 			}
 			return true;
@@ -785,14 +791,17 @@ namespace CANopenNetWork_Utility
 		}
 
 		/// <summary>
-		/// Opens and starts each network in turn; false when one of them did not start.
+		/// Opens and starts each network in turn; false when one of them did not open or start.
 		/// </summary>
 		public bool StartAllNetWork()
 		{
 			bool result = true;
 			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
 			{
-				opennetwork(value);
+				if (!opennetwork(value))
+				{
+					result = false;
+				}
 				if (!StartNetWork(value))
 				{
 					result = false;
@@ -812,8 +821,6 @@ namespace CANopenNetWork_Utility
 				netWork.m_rMasterNode.Nodes.Clear();
 				netWork.m_rMasterNode.Remove();
 				netWork.m_rMasterNode = null;
-				// State is set to Stopped before the Operational check that follows.
-				netWork.netState = acoapi.e_acoNodeState.ns_Stopped;
 				acoapi.acoStopNode(netWork.m_hMaster);
 				netWork.isNetOpen = false;
 				if (netWork.netState == acoapi.e_acoNodeState.ns_Operational)
@@ -821,6 +828,7 @@ namespace CANopenNetWork_Utility
 					acoapi.acoStopNetwork(netWork.m_hNetwork);
 					acoapi.acoFreeNetwork(netWork.m_hNetwork);
 				}
+				netWork.netState = acoapi.e_acoNodeState.ns_Stopped;
 				acoapi.acoCloseCANPort(netWork.m_hMaster);
 			}
 			catch

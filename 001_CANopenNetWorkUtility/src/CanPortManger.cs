@@ -218,7 +218,7 @@ namespace CANopenNetWork_Utility
             {
                 segmentNode = current_CanPort.m_CanPortTreeRoot.GetChildNodeByName("Device_Profile_Segment");
             }
-            else if (index >= 0xA000 && index <= 0x0FFF)
+            else if (index >= 0xA000 && index <= 0xFFFF)
             {
                 segmentNode = current_CanPort.m_CanPortTreeRoot.GetChildNodeByName("Interface_Segment");
             }
@@ -1070,7 +1070,9 @@ namespace CANopenNetWork_Utility
 
             current_CanPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(@".\") + "EDSFiles\\" + current_CanPort.m_Name + ".EDS";
 
-            StreamReader sr = File.OpenText(edsFileName);
+            // The reader is closed also when the import throws.
+            using (StreamReader sr = File.OpenText(edsFileName))
+            {
             string line;
             bool IsDefault = false;
             line = sr.ReadLine();
@@ -1334,6 +1336,13 @@ namespace CANopenNetWork_Utility
                             mainIndexNode.nodeType = CanTreeNode.treeNodeType.main_index;
                             mainIndexNode.var_Index = Convert.ToUInt16(line.Substring(1, line.Length - 2), 16);
                             mainIndexNode.Name = mainIndexNode.var_Index.ToString();
+                            // An index outside every segment (0x1F80, say) has no place in the tree;
+                            // its section is skipped.
+                            if (GetSegMenetNode(mainIndexNode.var_Index) == null)
+                            {
+                                line = sr.ReadLine();
+                                continue;
+                            }
                             mainIndexNode.ContextMenuStrip = new ContextMenuStrip();
                             if (CurrentTreeNode.var_Index >= 0x1200 && CurrentTreeNode.var_Index <= 0x127F)
                             {
@@ -1361,7 +1370,7 @@ namespace CANopenNetWork_Utility
                                 // Only the parameter ranges get the PDO parameter menu. A mapping
                                 // index (0x1600-0x17FF or 0x1A00-0x1BFF) gets "Add Mapping
                                 // Variable" instead.
-                                if (CurrentTreeNode.var_Index < 0x15ff || (CurrentTreeNode.var_Index >= 0x1800 && CurrentTreeNode.var_Index < 0x19ff))
+                                if (CurrentTreeNode.var_Index <= 0x15ff || (CurrentTreeNode.var_Index >= 0x1800 && CurrentTreeNode.var_Index <= 0x19ff))
                                 {
                                     ToolStripMenuItem menuConfigPDOPara = new ToolStripMenuItem("PDO Parameter Configuration");
                                     menuConfigPDOPara.Click += new EventHandler(menu_ConfigPDOParameter_Click);
@@ -1543,6 +1552,7 @@ namespace CANopenNetWork_Utility
             mainForm.toolStripProgressBar1.Value=100;
             mainForm.toolStripProgressBar1.Visible=false;
             sr.Close();
+            }
 
 
         }
@@ -1674,7 +1684,9 @@ namespace CANopenNetWork_Utility
             }
             StreamWriter sw = File.CreateText(edsFileName);
             // The file stays hidden while it is being written and is made normal only on success.
-            // On a write error it is deleted, so a partial EDS never remains visible.
+            // On a write error or an exception it is closed and deleted, so a partial EDS never remains.
+            try
+            {
             File.SetAttributes(edsFileName, FileAttributes.Hidden);
             sw.WriteLine("[FileInfo]");
             sw.WriteLine("FileName=" + edsFileName.Substring(edsFileName.LastIndexOf("\\") + 1));
@@ -1691,14 +1703,14 @@ namespace CANopenNetWork_Utility
             string dayTime1;
             times = dayTime.Split(':');
             // The time is converted from 24-hour to 12-hour form. For example 15:07 becomes "3:07
-            // PM". Hours 0 to 12 keep their number and get "AM".
-            if (Convert.ToInt32(times[0].Trim()) > 12)
+            // PM", 12:07 "12:07 PM" and 0:07 "12:07 AM".
+            if (Convert.ToInt32(times[0].Trim()) >= 12)
             {
-                dayTime1 = Convert.ToString(Convert.ToInt32(times[0]) - 12) + ":" + times[1] + " PM";
+                dayTime1 = Convert.ToString((Convert.ToInt32(times[0]) + 11) % 12 + 1) + ":" + times[1] + " PM";
             }
             else
             {
-                dayTime1 = Convert.ToString(Convert.ToInt32(times[0])) + ":" + times[1] + " AM";
+                dayTime1 = Convert.ToString((Convert.ToInt32(times[0]) + 11) % 12 + 1) + ":" + times[1] + " AM";
             }
             sw.WriteLine("CreationTime=" + dayTime1);
             sw.WriteLine("CreationDate=" + string.Format("{0:MM-dd-yyyy}", d));
@@ -1845,8 +1857,14 @@ namespace CANopenNetWork_Utility
                 return false;
             }
             #endregion
+            }
+            catch
+            {
+                sw.Close();
+                File.Delete(edsFileName);
+                throw;
+            }
 
-           
             sw.Close();
 
             File.SetAttributes(edsFileName, FileAttributes.Normal);
@@ -1960,10 +1978,10 @@ namespace CANopenNetWork_Utility
                                 // "600001" and takes the length from the table. This assumes a
                                 // value with at least eight hex digits, meaning an index of 0x1000
                                 // or higher; anything else falls into the catch and is reset to 0.
-                                ushort tmpindex = Convert.ToUInt16(tmpString.Substring(0, 4), 16);
-                                byte tmpSubIndex = Convert.ToByte(tmpString.Substring(4, 2),16);
                                 try
                                 {
+                                    ushort tmpindex = Convert.ToUInt16(tmpString.Substring(0, 4), 16);
+                                    byte tmpSubIndex = Convert.ToByte(tmpString.Substring(4, 2),16);
                                     string dataTypeName = GetSegMenetNode(0x0000).GetChildNodeByName(GetSegMenetNode(tmpindex).GetChildNodeByName(tmpindex.ToString()).GetChildNodeByName(tmpSubIndex.ToString()).var_DataType.ToString()).var_Name;
                                     string completeLenth = tmpString.Substring(0, 6) + Objdict.DataType_Lenth_Hashtable[dataTypeName];
                                     tmpNode.var_Value = Convert.ToUInt64(completeLenth, 16);
@@ -2935,6 +2953,7 @@ namespace CANopenNetWork_Utility
             {
                 if (rootNode.Nodes.Count == 1)
                 {
+                    tmp = (CanTreeNode)rootNode.Nodes[0];
                     dtRow = port.mappingTable.NewRow();
 
                     dtRow["Index"] = "0x" + string.Format("{0:X4}", ((CanTreeNode)rootNode.Nodes[0]).var_Index);
@@ -2944,10 +2963,13 @@ namespace CANopenNetWork_Utility
                     hexString = string.Format("{0:X8}", tmp.var_Value);
                     ushort tmpIndex = Convert.ToUInt16(hexString.Substring(0, 4), 16);
                     byte tmpsubIndex = Convert.ToByte(hexString.Substring(hexString.Length - 4, 2), 16);
-
+                    if (GetSubIndexNode(tmpIndex, tmpsubIndex) == null)
+                    {
+                        continue;
+                    }
                     dtRow["Type"] = (Objdict.DataType)(GetIndexNode(tmpIndex).var_DataType);
                     dtRow["Value"] = GetIndexNode(tmpIndex).GetChildNodeByName(tmpsubIndex.ToString()).var_Value.ToString();
-                    if (port.mappingTable.Select("(Index='" + dtRow["Index"] + "') and (SubIndex=" + dtRow["SubIndex"] + ")").Length == 0)
+                    if (port.mappingTable.Select("(Index='" + dtRow["Index"] + "') and (SubIndex='" + dtRow["SubIndex"] + "')").Length == 0)
                     {
                         port.mappingTable.Rows.Add(dtRow);
                     }
@@ -2974,7 +2996,7 @@ namespace CANopenNetWork_Utility
                         ushort tmpIndex = Convert.ToUInt16(hexString.Substring(0, 4), 16);
                         byte tmpsubIndex = Convert.ToByte(hexString.Substring(hexString.Length - 4, 2), 16);
                         CanTreeNode tmpNode = GetIndexNode(tmpIndex);
-                        if (tmpNode != null)
+                        if (tmpNode != null && GetSubIndexNode(tmpIndex, tmpsubIndex) != null)
                         {
                             dtRow["Type"] = (Objdict.DataType)(GetSubIndexNode(tmpIndex, tmpsubIndex).var_DataType);
                         }
@@ -3017,6 +3039,7 @@ namespace CANopenNetWork_Utility
             {
                 if (rootNode.Nodes.Count == 1)
                 {
+                    tmp = (CanTreeNode)rootNode.Nodes[0];
                     dtRow = port.mappingTable.NewRow();
                     dtRow["Index"] = "0x" + string.Format("{0:X4}", ((CanTreeNode)rootNode.Nodes[0]).var_Index);
                     dtRow["SubIndex"] = "0x" + string.Format("{0:X2}", ((CanTreeNode)rootNode.Nodes[0]).var_SubIndex);
@@ -3025,6 +3048,10 @@ namespace CANopenNetWork_Utility
                     hexString = string.Format("{0:X8}", tmp.var_Value);
                     ushort tmpIndex = Convert.ToUInt16(hexString.Substring(0, 4), 16);
                     byte tmpsubIndex = Convert.ToByte(hexString.Substring(hexString.Length - 4, 2), 16);
+                    if (GetSubIndexNode(tmpIndex, tmpsubIndex) == null)
+                    {
+                        continue;
+                    }
                     dtRow["Type"] = (Objdict.DataType)GetIndexNode(tmpIndex).var_DataType;
                     dtRow["Value"] = GetIndexNode(tmpIndex).GetChildNodeByName(tmpsubIndex.ToString()).var_Value.ToString();
                     if (port.mappingTable.Select("(Index='" + dtRow["Index"] + "') and (SubIndex='" + dtRow["SubIndex"] + "')").Length == 0)
@@ -3047,7 +3074,7 @@ namespace CANopenNetWork_Utility
                         ushort tmpIndex = Convert.ToUInt16(hexString.Substring(0, 4), 16);
                         byte tmpsubIndex = Convert.ToByte(hexString.Substring(hexString.Length - 4, 2), 16);
                         CanTreeNode tmpNode = GetIndexNode(tmpIndex);
-                        if (tmpNode != null)
+                        if (tmpNode != null && GetSubIndexNode(tmpIndex, tmpsubIndex) != null)
                         {
                             dtRow["Type"] = (Objdict.DataType)(GetSubIndexNode(tmpIndex, tmpsubIndex).var_DataType);
                         }
@@ -3088,8 +3115,9 @@ namespace CANopenNetWork_Utility
         {
             int[] tmpindex = new int[1];
             // pvArg points to the row number that freshdata stored before the asynchronous SDO
-            // read. The callback uses it to find the row to update.
+            // read. The callback uses it to find the row to update, and frees it.
             Marshal.Copy(pvArg, tmpindex, 0, 1);
+            Marshal.FreeHGlobal(pvArg);
             // An aborted read (the slave gone, say) carries no value; the row keeps its last one.
             if (abortCode != 0)
             {
@@ -3204,10 +3232,12 @@ namespace CANopenNetWork_Utility
                             // an asynchronous SDO, whose result arrives in OnSDOResult.
                             acoapi.acoGetODentry(hnode, tmpIndex, tmpSubIndex, ref pdatatype, ref pdatalen, pdata);
                             currentRow["Value"] = Objdict.formatValue(pdata, pdatatype, pdatalen);
+                            Marshal.FreeHGlobal(pdata);
                             currentRow.AcceptChanges();
                         }
                         else
                         {
+                            Marshal.FreeHGlobal(pdata);
                             pdata = Marshal.AllocHGlobal(4);
                             tmpindex[0] = i;
                             Marshal.Copy(tmpindex, 0, pdata, 1);

@@ -46,7 +46,7 @@ namespace CANopenNetWork_Utility
         {
             CanTreeNode newNode = new CanTreeNode();
             newNode.m_canport = m_canport;
-            newNode.m_Name = m_Name;
+            newNode.Name = Name;
             newNode.Text = Text;
             return newNode;
         }

@@ -34,6 +34,8 @@ namespace CANopenNetWork_Utility
         public CanTreeNode m_CommuNode;
         public CanTreeNode m_CurrentNode;
         public CanPortManger m_PortManger;
+        // Objdict.dirty as the dialog found it, given back on Cancel.
+        bool m_Dirty = Objdict.dirty;
 
         /// <summary>
         /// Keys are boxed int, so every lookup must pass an int. A boxed ushort key never equals a
@@ -354,8 +356,8 @@ namespace CANopenNetWork_Utility
         /// </summary>
         private void btnCancle_Click(object sender, EventArgs e)
         {
-            // Clears the shared flag that Add and Remove set while the dialog was open.
-            Objdict.dirty = false;
+            // Undoes the shared flag that Add and Remove set while the dialog was open.
+            Objdict.dirty = m_Dirty;
         }
 		#endregion
 
@@ -611,7 +613,7 @@ namespace CANopenNetWork_Utility
 				#region Communition Service 1016 ----------------- Heartbeat time
 				case 0x1016:
                     xitem.var_Type = (UInt16)Data_Type.ARRAY;
-                    xitem.var_DataType = (UInt16)Data_Type.ARRAY;
+                    xitem.var_DataType = (UInt16)Data_Type.UNSIGNED32;
 					item1 = new CanTreeNode("000-Number of Errors");
 					item1.nodeType = CanTreeNode.treeNodeType.subindex;
                     item1.var_Access = Objdict.Access.Read_Only;

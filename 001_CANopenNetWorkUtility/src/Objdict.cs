@@ -162,7 +162,7 @@ namespace CANopenNetWork_Utility
                     {
                         str = str.Substring(str.Length - 0x8);
                     }
-                    datalen = (byte)str.Length;
+                    datalen = (byte)Encoding.Default.GetByteCount(str);
                     return Encoding.Default.GetBytes(str);
                 }
                 return null;
@@ -422,7 +422,7 @@ namespace CANopenNetWork_Utility
                 case DataType.INTEGER48:
                 case DataType.INTEGER56:
                 case DataType.INTEGER64: return BitConverter.ToInt64(databuffer, 0).ToString();
-                case DataType.INTEGER8: return Convert.ToSByte(databuffer[0]).ToString();
+                case DataType.INTEGER8: return ((sbyte)databuffer[0]).ToString();
 
                 case DataType.VISIBLE_STRING:
                     {

@@ -259,6 +259,7 @@ namespace CANopenNetWork_Utility
             if (current_Node.var_Type != this.varTpye)
             {
                 current_Node.Nodes.Clear();
+                this.cmDataType.Items.Clear();
                 current_Node.var_Type = this.varTpye;
                 CanTreeNode child = new CanTreeNode("000-Number of Entries");
                 child.var_Index = this.current_Node.var_Index;

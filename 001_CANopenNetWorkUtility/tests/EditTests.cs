@@ -20,7 +20,8 @@ namespace CANopenNetWork_Utility.Tests
             + "[2100]\nParameterName=Record\nObjectType=0x9\nSubNumber=2\n\n"
             + "[2100sub0]\nParameterName=Node\nObjectType=0x7\nDataType=0x0005\nAccessType=ro\nDefaultValue=$NODEID\n\n"
             + "[2100sub1]\nParameterName=Empty\nObjectType=0x7\nDataType=0x0005\nAccessType=rw\nDefaultValue=\n\n"
-            + "[2102]\nParameterName=Speed\nObjectType=0x7\nDataType=0x0006\nAccessType=rw\nDefaultValue=4660\nPDOMapping=1\n";
+            + "[2102]\nParameterName=Speed\nObjectType=0x7\nDataType=0x0006\nAccessType=rw\nDefaultValue=4660\nPDOMapping=1\n\n"
+            + "[1F80]\nParameterName=NMT Startup\nObjectType=0x7\nDataType=0x0007\nAccessType=rw\nDefaultValue=0\n";
 
         static CANopenNetwork Net(MainForm f, int kind, int pdos)
         {
@@ -39,22 +40,6 @@ namespace CANopenNetWork_Utility.Tests
         static string[] MenuTexts(TreeNode node)
         {
             return node.ContextMenuStrip.Items.Cast<ToolStripItem>().Select(i => i.Text).ToArray();
-        }
-
-        // Right-clicks node (the tree's MouseDown, which comes first under Mono) and chooses the item of its menu.
-        static void Click(MainForm f, TreeNode node, string item)
-        {
-            node.EnsureVisible();
-            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
-                .Invoke(f.treeViewConfiguretion, new object[] { new MouseEventArgs(MouseButtons.Right, 1, node.Bounds.X + 2, node.Bounds.Y + 2, 0) });
-            if (node.ContextMenuStrip != null)
-            {
-                node.ContextMenuStrip.Items.Cast<ToolStripItem>().First(i => i.Text == item).PerformClick();
-            }
-            else
-            {
-                node.ContextMenu.MenuItems.Cast<MenuItem>().First(i => i.Text == item).PerformClick();
-            }
         }
 
         static T Field<T>(object o, string name)
@@ -143,6 +128,7 @@ namespace CANopenNetWork_Utility.Tests
                 f.portManager.Add_Mapping(Var(0x2000, Objdict.ARRAY, 6, 2));
                 f.portManager.Add_DS401();
                 f.portManager.GetSubIndexNode(port, 0x1A00, 1).var_Value = 0x20000110L;
+                f.portManager.GetSubIndexNode(port, 0x1600, 1).var_Value = 0x50008L;
                 string file = Temp("Export.eds", "");
                 Assert.True(f.portManager.ExportEDSFile(port, file));
                 string[] exported = Dump(port);
@@ -331,13 +317,22 @@ namespace CANopenNetWork_Utility.Tests
                     Assert.Contains("1005-SYNC COB ID", destination.Items.Cast<string>());
                     source.SelectedItem = "1017-Producer HeartbeatTime";
                     Field<Button>(d, "btnAdd").PerformClick();
+                    source.SelectedItem = "1016-Consumer Heartbeat Timer";
+                    Field<Button>(d, "btnAdd").PerformClick();
                     destination.SelectedItem = "1005-SYNC COB ID";
                     Field<Button>(d, "btnRemove").PerformClick();
                     Field<Button>(d, "btnOK").PerformClick();
                 });
                 Click(f, Seg(port, "Communication_Parameters"), "Set Communication Parameters");
-                Assert.Equal(new[] { "1000-Device Type", "1001-Error Register", "1006-Communication Cycle Period", "1007-Synchronous Window Length", "1017-Producer HeartbeatTime", "1018-Identity" },
+                Assert.Equal(new[] { "1000-Device Type", "1001-Error Register", "1006-Communication Cycle Period", "1007-Synchronous Window Length", "1016-Consumer Heartbeat Timer", "1017-Producer HeartbeatTime", "1018-Identity" },
                     Texts(Seg(port, "Communication_Parameters")));
+                // The heartbeat array's elements are UNSIGNED32.
+                Assert.Equal(7, f.portManager.GetIndexNode(port, 0x1016).var_DataType);
+                // Cancel keeps the edits made before the dialog marked unsaved.
+                Assert.True(Objdict.dirty);
+                OnModal(d => Field<Button>(d, "btnCancle").PerformClick());
+                Click(f, Seg(port, "Communication_Parameters"), "Set Communication Parameters");
+                Assert.True(Objdict.dirty);
             }
         }
 

@@ -87,6 +87,8 @@ namespace CANopenNetWork_Utility.Tests
                 Assert.Contains("2 002-Speed1 6 4660 Read_Write", saved);
                 Assert.Contains("1 001-Vendor ID 7 43981 Constant", saved);
                 Assert.Contains("Drive 5 Slave  0 0 1 0 0 True True", saved);
+                CanTreeNode tpdo = f.portManager.GetIndexNode(f.netWorkManager.GetCANopenNetwork("Line1").MasterCanPort, 0x1800);
+                Assert.Equal("PDO Parameter Configuration", tpdo.ContextMenuStrip.Items[0].Text);
             }
             File.Delete(file);
         }

@@ -106,7 +106,12 @@ namespace CANopenNetWork_Utility.Tests
         [Fact]
         public void Run_LocksMenusBuildsTheRunTreeAndStartsTheBootingSlave()
         {
+            // A mapping left with its sub-index 0 alone maps nothing; one naming a missing sub-index is warned of.
+            Click(f, f.portManager.GetSubIndexNode(n.MasterCanPort, 0x1600, 1), "Remove this Mapping Variable");
+            f.portManager.GetSubIndexNode(Slave, 0x1A00, 1).var_Value = 0x20000208L;
             f.menuRun_Click(null, EventArgs.Empty);
+            Assert.Empty(n.MasterCanPort.mappingTable.Rows);
+            Assert.True(Logged("Waring: SlaveDict-1-OKTPDO Map value in index 0x1A00 and subindex 0x01 is invalid!"));
             Assert.False(f.menuFile.Enabled || f.menuProject.Enabled);
             Assert.True(f.menuStop.Enabled);
             Assert.Same(n.m_rMasterNode, f.treeViewNetwork.Nodes[0]);
@@ -141,6 +146,7 @@ namespace CANopenNetWork_Utility.Tests
         [Fact]
         public void Monitor_ShowsTheMappedObjectsOfTheSelectedNodeAndFollowsTheirValues()
         {
+            f.portManager.GetSubIndexNode(Slave, 0x2000, 1).var_DataType = (int)Objdict.DataType.INTEGER8;
             RunWithSlave();
             f.menuShowControlView_Click(null, EventArgs.Empty);
             Assert.Same(f.monitorView, f.panelMainView.Controls[0]);
@@ -153,6 +159,8 @@ namespace CANopenNetWork_Utility.Tests
             Assert.Equal("0x1A00", Slave.mappingTable.Rows[0]["Index"]);
             SetSlaveValue(12);
             Assert.True(Until(() => "12" == (string)Slave.mappingTable.Rows[0]["Value"]));
+            SetSlaveValue(250);
+            Assert.True(Until(() => "-6" == (string)Slave.mappingTable.Rows[0]["Value"]));
         }
 
         [Fact]

@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 
 namespace CANopenNetWork_Utility.Tests
@@ -41,6 +42,22 @@ namespace CANopenNetWork_Utility.Tests
         public static CanTreeNode Seg(CanPort p, string name)
         {
             return p.CanPortTreeRoot.GetChildNodeByName(name);
+        }
+
+        // Right-clicks node (the tree's MouseDown, which comes first under Mono) and chooses the item of its menu.
+        public static void Click(MainForm f, TreeNode node, string item)
+        {
+            node.EnsureVisible();
+            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(f.treeViewConfiguretion, new object[] { new MouseEventArgs(MouseButtons.Right, 1, node.Bounds.X + 2, node.Bounds.Y + 2, 0) });
+            if (node.ContextMenuStrip != null)
+            {
+                node.ContextMenuStrip.Items.Cast<ToolStripItem>().First(i => i.Text == item).PerformClick();
+            }
+            else
+            {
+                node.ContextMenu.MenuItems.Cast<MenuItem>().First(i => i.Text == item).PerformClick();
+            }
         }
 
         public static string Temp(string name, string text)

@@ -200,6 +200,7 @@ Public Class SlaveForm
         acoGetODentry(hSlave, &H2000, 1, value2, valueSize, mem)
 
         value = Marshal.ReadByte(mem)
+        Marshal.FreeHGlobal(mem)
         msg = String.Format("Value 0x{0:X} read from [2000sub1]", value)
         m_list.Items.Add(msg)
     End Sub
