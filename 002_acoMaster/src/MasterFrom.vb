@@ -107,8 +107,8 @@ Public Class MasterFrom
         For i = 0 To treeViewNetwork.Nodes(0).Nodes.Count - 1
             curNode = treeViewNetwork.Nodes(0).Nodes(i)
             ' Only IDs the network does not already know are added, so a restart does not add a
-            ' slave twice. curNode.Name holds the node ID as decimal text; text that is not a
-            ' number from 0 to 255 makes Convert.ToByte throw.
+            ' slave twice. curNode.Name holds the node ID as decimal text, a number from 0 to 255
+            ' (btnAddSlave_Click takes no other).
             If 0 >= acoapi.acoGetRemoteNode(hNetwork, Convert.ToByte(curNode.Name)) Then
                 hRemoteNode = acoapi.acoNetworkAddSlave(hNetwork, Convert.ToByte(curNode.Name), vbNullString)
                 If hRemoteNode <= 0 Then
@@ -116,6 +116,7 @@ Public Class MasterFrom
                     acoapi.acoFreeNetwork(hNetwork)
                     acoapi.acoCloseCANPort(hMaster)
                     acoapi.acoFreeNode(hMaster)
+                    hNetwork = 0
                     Return
                 End If
             End If
@@ -290,7 +291,7 @@ Public Class MasterFrom
 
     Private Sub btnAddSlave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddSlave.Click
         Dim slave As New SlaveFrom
-        If Windows.Forms.DialogResult.OK = slave.ShowDialog() Then
+        If Windows.Forms.DialogResult.OK = slave.ShowDialog() AndAlso Byte.TryParse(slave.txtNodeId.Text, Nothing) Then
 
             Dim treeNode As New TreeNode
             Dim menu As ContextMenu
@@ -306,21 +307,22 @@ Public Class MasterFrom
             treeNode.Text = slave.cbDevice.Text.ToString
             ' Name carries the node ID as text. Every lookup later parses it with Convert.ToByte.
             treeNode.Name = slave.txtNodeId.Text
+            menu.Name = treeNode.Name
             treeViewNetwork.Nodes(0).Nodes.Add(treeNode)
             treeViewNetwork.Nodes(0).ExpandAll()
         End If
     End Sub
 
     Sub menuPreOperation_Clicked(ByVal sender As Object, ByVal e As EventArgs)
-        acoapi.acoNetworkSetState(hNetwork, 2, acoapi.e_acoNodeState.ns_Pre_operational)
+        acoapi.acoNetworkSetState(hNetwork, Convert.ToByte(CType(sender, MenuItem).Parent.Name), acoapi.e_acoNodeState.ns_Pre_operational)
     End Sub
 
     Sub menuOperation_Clicked(ByVal sender As Object, ByVal e As EventArgs)
-        acoapi.acoNetworkSetState(hNetwork, 2, acoapi.e_acoNodeState.ns_Operational)
+        acoapi.acoNetworkSetState(hNetwork, Convert.ToByte(CType(sender, MenuItem).Parent.Name), acoapi.e_acoNodeState.ns_Operational)
     End Sub
 
     Sub menuStop_Clicked(ByVal sender As Object, ByVal e As EventArgs)
-        acoapi.acoStopRemoteNode(hNetwork, 2)
+        acoapi.acoStopRemoteNode(hNetwork, Convert.ToByte(CType(sender, MenuItem).Parent.Name))
     End Sub
 
     Private Sub btnRemoveSlave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveSlave.Click
@@ -359,9 +361,10 @@ Public Class MasterFrom
         cbBaudRate.Enabled = True
         cbDevice.Enabled = True
 
-        ' The polling thread stops only after its current round. UpdataSlaveNodesState then polls
+        ' Stop waits for the polling thread to end its current round. UpdataSlaveNodesState then polls
         ' once more on the UI thread.
         m_bExitFlag = True
+        MessageThread.Join()
 
         UpdataSlaveNodesState()
     End Sub
@@ -380,10 +383,10 @@ Public Class MasterFrom
     End Sub
 
     Private Sub btnReadValue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadValue.Click
+        Dim pData As IntPtr
         Try
             Dim valueData As Byte() = New Byte(8) {}
             Dim wIndex As UInt16 = 0
-            Dim pData As IntPtr
             Dim SubIndex As Byte = 0
             Dim ret As UInteger = 0
             Dim Datatype As Byte = 0
@@ -405,7 +408,7 @@ Public Class MasterFrom
             End If
 
             pData = IntPtr.Zero
-            pData = Runtime.InteropServices.Marshal.AllocHGlobal(CInt(DataLen))
+            pData = Runtime.InteropServices.Marshal.AllocHGlobal(8)
             'read sdo
             If ckIsAsyncRead.Checked And acoapi.acoGetNodeRole(hDevice) = acoapi.e_nodeRole.RemoteNode Then
                 acoapi.acoReadSDO(hMaster, _
@@ -424,12 +427,15 @@ Public Class MasterFrom
                 Return
             End If
 
-            ' Convert.ToInt64 needs whole-number text. A single or double result with a fraction
-            ' throws, and the empty Catch leaves txtValue unchanged. For example, 300 shows as
-            ' "0x12c" and -1 shows as "0xffffffffffffffff".
-            returnValue = Convert.ToInt64(GetReturnValueString(pData, Datatype))
-            txtValue.Text = "0x" + Convert.ToString(returnValue, 16)
+            ' A whole number that fits a Long shows in hex, any other value (a single or double with a
+            ' fraction, a large uint64) as it is. For example, 300 shows as "0x12c" and -1 shows as
+            ' "0xffffffffffffffff".
+            Dim valueText As String = GetReturnValueString(pData, Datatype)
+            txtValue.Text = If(valueText Is Nothing OrElse Long.TryParse(valueText, returnValue), "0x" + Convert.ToString(returnValue, 16), valueText)
         Catch
+            m_list.Items.Add("Read OD entry failed!")
+        Finally
+            Runtime.InteropServices.Marshal.FreeHGlobal(pData)
         End Try
 
     End Sub
@@ -453,38 +459,40 @@ Public Class MasterFrom
             Return
         End If
 
-        'determine the target node which is local or remote
-        If treeViewNetwork.SelectedNode Is treeViewNetwork.Nodes(0) Then
-            hDevice = hMaster
-        Else
-            hDevice = acoapi.acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name))
-        End If
-
         Try
+            'determine the target node which is local or remote
+            If treeViewNetwork.SelectedNode Is treeViewNetwork.Nodes(0) Then
+                hDevice = hMaster
+            Else
+                hDevice = acoapi.acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name))
+            End If
+
             wIndex = Convert.ToUInt16(txtWriteIndex.Text, 16)
             SubIndex = Convert.ToByte(txtWriteSubIndex.Text, 16)
             Datatype = writedatetype
             ' DataLen starts at 0 and is used as the copy and write length below. The write
             ' therefore depends on this call reporting the entry's size.
             acoapi.acoGetODentry(hDevice, wIndex, SubIndex, Datatype, DataLen, pData)
+
+            'get the write value data
+            writeValueData = New Byte(8) {}
+            writeValueData = GetWriteValue(txtWriteValue.Text, Datatype)
+            If writeValueData Is Nothing Then
+                Return
+            End If
+
+            ' Only DataLen bytes are copied, so surplus bytes from GetWriteValue are not sent; a value
+            ' shorter than the entry (a type smaller than the entry's) throws and is refused.
+            Runtime.InteropServices.Marshal.Copy(writeValueData, 0, pData, CInt(DataLen))
         Catch
+            m_list.Items.Add("Write OD entry failed!")
             Return
         End Try
 
-        'get the write value data
-        writeValueData = New Byte(8) {}
-        writeValueData = GetWriteValue(txtWriteValue.Text, Datatype)
-        If writeValueData Is Nothing Then
-            Return
-        End If
-
-        ' Only DataLen bytes are copied, so surplus bytes from GetWriteValue are not sent.
-        Runtime.InteropServices.Marshal.Copy(writeValueData, 0, pData, CInt(DataLen))
-
         'write value
-        If ckIsAsyncWrite.Checked And acoapi.acoGetNodeRole(hDevice) = acoapi.e_nodeRole.Slave Then
+        If ckIsAsyncWrite.Checked And acoapi.acoGetNodeRole(hDevice) = acoapi.e_nodeRole.RemoteNode Then
             acoapi.acoWriteSDO(hMaster, Convert.ToByte(treeViewNetwork.SelectedNode.Name), _
-                               wIndex, SubIndex, readdatetype, DataLen, pData, WriteSDOResult, IntPtr.Zero)
+                               wIndex, SubIndex, writedatetype, DataLen, pData, WriteSDOResult, IntPtr.Zero)
         Else
             ret = acoapi.acoSetODentry(hDevice, wIndex, SubIndex, Datatype, DataLen, pData)
         End If
@@ -523,8 +531,10 @@ Public Class MasterFrom
 
         Runtime.InteropServices.Marshal.Copy(sendData, 0, data, lengh)
         acoapi.acoSendData(hDevice, cobId, ckIsRTR.Checked, lengh, data)
+        Runtime.InteropServices.Marshal.FreeHGlobal(data)
         Exit Sub
 L0:
+        Runtime.InteropServices.Marshal.FreeHGlobal(data)
         MessageBox.Show("Invalid input!", "Error")
     End Sub
 
@@ -722,7 +732,7 @@ L0:
 
     Private Sub MasterFrom_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
-            If m_bExitFlag Then
+            If hNetwork <= 0 Then
                 Return
             End If
             ' The flag is set before the network is freed so the polling loop stops after its

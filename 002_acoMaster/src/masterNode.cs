@@ -144,6 +144,7 @@ namespace acoMaster
                         acoFreeNetwork(hNetwork);
                         acoCloseCANPort(hMaster);       //关闭与硬件的连接
                         acoFreeNode(hMaster);       //释放当前节点
+                        hNetwork = 0;
                         return;
                     }
                 }
@@ -228,8 +229,9 @@ namespace acoMaster
             cbDevice.Enabled = true;
             cbBaudRate.Enabled = true;
             updateTime.Enabled = false;
-            UpdataSlaveNodesState();
             m_bExitFlag = true;
+            ThreadStart.Join();
+            UpdataSlaveNodesState();
         }
 
         private void cbDevice_SelectedIndexChanged(object sender, EventArgs e)
@@ -284,8 +286,9 @@ namespace acoMaster
                 return;
             }
 
-            long value = Convert.ToInt64(GetReturnValueString(pData, dataType));
-            txtValue.Text = "0x" +  Convert.ToString(value, 16);
+            string text = GetReturnValueString(pData, dataType);
+            long value = 0;
+            txtValue.Text = text == null || long.TryParse(text, out value) ? "0x" +  Convert.ToString(value, 16) : text;
         }
        
         private void ExchangeMessage()
@@ -329,7 +332,7 @@ namespace acoMaster
         {
             try
             {
-                if (!m_bExitFlag)
+                if (hNetwork > 0)
                 {
                     m_bExitFlag = true;
                     acoStopNetwork(hNetwork);       //停止节点网络
@@ -344,7 +347,7 @@ namespace acoMaster
         private void btnAddSlave_Click(object sender, EventArgs e)
         {
             SlaveFrom sf = new SlaveFrom(cbDevice.Text);
-            if(sf.ShowDialog() == DialogResult.OK)
+            if(sf.ShowDialog() == DialogResult.OK && byte.TryParse(sf.txtNodeId.Text, out _))
             {
                 TreeNode tn = new TreeNode();
                 MenuItem menuItemPreOperation;
@@ -362,6 +365,7 @@ namespace acoMaster
 											menuItemPreOperation,
 											menuItemOperation,
 											menuItemStop});
+                operateModeMenu.Name = tn.Name;
                 tn.ContextMenu = operateModeMenu;
                 tn.Text = (string)sf.cbDevice.Text.ToString();
                 tn.ImageIndex = 3;
@@ -373,17 +377,17 @@ namespace acoMaster
 
         private void menuPreOperation_Clicked(object sender, EventArgs e)
         {
-            acoNetworkSetState(hNetwork, 2, e_acoNodeState.ns_Pre_operational);
+            acoNetworkSetState(hNetwork, Convert.ToByte(((MenuItem)sender).Parent.Name), e_acoNodeState.ns_Pre_operational);
         }
 
         private void menuOperation_Clicked(object sender, EventArgs e)
         {
-            acoNetworkSetState(hNetwork, 2, e_acoNodeState.ns_Operational);
+            acoNetworkSetState(hNetwork, Convert.ToByte(((MenuItem)sender).Parent.Name), e_acoNodeState.ns_Operational);
         }
 
         private void menuStop_Clicked(object sender, EventArgs e)
         {
-            acoStopRemoteNode(hNetwork, 2);
+            acoStopRemoteNode(hNetwork, Convert.ToByte(((MenuItem)sender).Parent.Name));
         }
 
         private void btnRemoveSlave_Click(object sender, EventArgs e)
@@ -435,6 +439,7 @@ namespace acoMaster
 
         private void btnReadValue_Click(object sender, EventArgs e)
         {
+            IntPtr pValue = IntPtr.Zero;
             try
             {
                 ushort index = 0;
@@ -458,7 +463,6 @@ namespace acoMaster
                     type = readdatetype;
                 }
                 // You must allocate the buffer space first.
-                IntPtr pValue = IntPtr.Zero;
                 pValue = Marshal.AllocHGlobal(8);  // You don't konw how many bytes
                 // you need to read.
 
@@ -476,10 +480,12 @@ namespace acoMaster
                     m_list.Items.Add("Read OD entry failed!");
                     return;
                 }
-                long value = Convert.ToInt64(GetReturnValueString(pValue, type));
-                txtValue.Text = "0x" + Convert.ToString(value, 16);
+                string text = GetReturnValueString(pValue, type);
+                long value = 0;
+                txtValue.Text = text == null || long.TryParse(text, out value) ? "0x" + Convert.ToString(value, 16) : text;
             }
-            catch (Exception ex) { }
+            catch (Exception ex) { m_list.Items.Add("Read OD entry failed!"); }
+            finally { Marshal.FreeHGlobal(pValue); }
         }
 
         private String GetReturnValueString(IntPtr pdata, byte datatype)
@@ -491,7 +497,7 @@ namespace acoMaster
                 case (byte)e_acoDataType.dt_OS8:
                     byteData = new byte[1];
                     Marshal.Copy(pdata, byteData, 0, 1);
-                    return (Convert.ToSByte(byteData[0]).ToString());
+                    return (((sbyte)byteData[0]).ToString());
 
                 case (byte)e_acoDataType.dt_SInt16:
                     return (Marshal.ReadInt16(pdata).ToString());
@@ -604,32 +610,33 @@ namespace acoMaster
           
             if (txtWriteValue.Text == "" || txtWriteIndex.Text == "" || txtWriteSubIndex.Text == "")
                 return;
-            if (treeViewNetwork.SelectedNode == treeViewNetwork.Nodes[0])
-            {
-                nodeId = hMaster;
-            }
-            else
-            {
-                nodeId = acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name));
-            }
             try
             {
+                if (treeViewNetwork.SelectedNode == treeViewNetwork.Nodes[0])
+                {
+                    nodeId = hMaster;
+                }
+                else
+                {
+                    nodeId = acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name));
+                }
                 index = Convert.ToUInt16(txtWriteIndex.Text, 16);
                 subIndex = Convert.ToByte(txtWriteSubIndex.Text, 16);
                 type = writedatetype;
                 acoGetODentry(nodeId, index, subIndex, ref type, ref dataLen, pValue);
+
+                data = GetWriteValue(txtWriteValue.Text , type);
+                if (data == null)
+                    return;
+                Marshal.Copy(data, 0, pValue, (int)dataLen);            
             }
             catch
             {
+                m_list.Items.Add("Write OD entry failed!");
                 return;
             }
 
-            data = GetWriteValue(txtWriteValue.Text , type);
-            if (data == null)
-                return;
-            Marshal.Copy(data, 0, pValue, (int)dataLen);            
-
-            if (ckIsAsyncRead.Checked && (acoGetNodeRole(nodeId) == e_nodeRole.Master))
+            if (ckIsAsyncWrite.Checked && (acoGetNodeRole(nodeId) == e_nodeRole.RemoteNode))
             {
                 acoWriteSDO(hMaster, Convert.ToByte(treeViewNetwork.SelectedNode.Name), index, subIndex, writedatetype, dataLen, pValue, WriteSDOResult, IntPtr.Zero);
                 return;
@@ -672,6 +679,10 @@ namespace acoMaster
             catch
             {
                 MessageBox.Show("Invalid input!", "Error");
+            }
+            finally
+            {
+                Marshal.FreeHGlobal(pValue);
             }
         }
 

@@ -74,9 +74,9 @@ Public Class MasterFromTests
         t.Start()
     End Sub
 
-    Sub AddSlave()
+    Sub AddSlave(Optional ByVal id As String = "2")
         OnDialog(Sub(d)
-                     CType(d, SlaveFrom).txtNodeId.Text = "2"
+                     CType(d, SlaveFrom).txtNodeId.Text = id
                      d.DialogResult = DialogResult.OK
                  End Sub)
         Click("btnAddSlave")
@@ -86,12 +86,11 @@ Public Class MasterFromTests
         Return acoGetNodeState(hSlave)
     End Function
 
-    ''' <summary>Slave 2 added, master started, the slave node booted and started by the master.</summary>
-    Sub Running()
-        AddSlave()
+    ''' <summary>Slave 2 (or id) added, master started, the slave node booted and started by the master.</summary>
+    Sub Running(Optional ByVal id As Byte = 2)
+        AddSlave(id)
         Click("btnStart")
         hSlave = acoCreateNode("")
-        Dim id As Byte = 2
         Assert.Equal(0UI, acoNodeImportEDS(hSlave, Path.Combine(Here, "../../../../003_acoSlave/src/EDS/SlaveDict-1-OK.EDS"), id))
         acoOpenCANPort(hSlave, "CAN2", 125)
         acoStartNode(hSlave)
@@ -115,6 +114,11 @@ Public Class MasterFromTests
     End Sub
 
     <Fact> Sub Job1_StartCreatesNetworkAndStartsTheBootedSlave()
+        AddSlave("200")
+        Click("btnStart")
+        Assert.EndsWith("Add slave failed!", Log())
+        Pick(True)
+        Click("btnRemoveSlave")
         Running()
         Assert.Equal("Create node successes!|Import EDS file successes!|Create network successes!", Log())
         Assert.Equal("Operational", C("masterState").Text)
@@ -124,6 +128,8 @@ Public Class MasterFromTests
     <Fact> Sub Job2_AddSlaveFillsTheTree_RemoveTakesOnlyASlave()
         OnDialog(Sub(d) d.DialogResult = DialogResult.Cancel)
         Click("btnAddSlave")
+        Assert.Equal(0, Tree.Nodes(0).Nodes.Count)
+        AddSlave("x")
         Assert.Equal(0, Tree.Nodes(0).Nodes.Count)
         AddSlave()
         Assert.Equal("2", Tree.Nodes(0).Nodes(0).Name)
@@ -136,7 +142,7 @@ Public Class MasterFromTests
     End Sub
 
     <Fact> Sub Job3_SlaveIconFollowsItsState_MenuSetsIt()
-        Running()
+        Running(3)
         Dim n = Tree.Nodes(0).Nodes(0)
         Assert.True(Wait(Function() n.ImageIndex = 0))
         n.ContextMenu.MenuItems(0).PerformClick() ' PreOperation
@@ -167,11 +173,15 @@ Public Class MasterFromTests
         Assert.True(Wait(Function() C("txtValue").Text = "-5"))
         C("ckIsAsyncRead").Checked = False
         Assert.Equal("0xfffffffffffffffb", Read("2000"))
+        CType(C("cbDataType"), ComboBox).SelectedIndex = 8 ' single
+        Assert.Equal(BitConverter.ToSingle(BitConverter.GetBytes(&H20000108), 0).ToString(), Read("1A00"))
         Read("3000")
         Assert.True(Wait(Function() Log().EndsWith("Read OD entry failed!")))
     End Sub
 
     <Fact> Sub Job5_WriteToSlaveAndMasterIsReadBack()
+        Click("btnWriteValue") ' no node selected yet
+        Assert.Equal("Write OD entry failed!", Log())
         Running()
         Pick(True)
         C("txtWriteIndex").Text = "2000"
@@ -187,6 +197,22 @@ Public Class MasterFromTests
         C("txtWriteValue").Text = "3"
         Click("btnWriteValue")
         Assert.Equal("0x3", Read("2001"))
+        C("txtWriteValue").Text = "x"
+        Click("btnWriteValue")
+        Assert.EndsWith("Write OD entry failed!", Log())
+        Dim failed = Function() Log().Split("|"c).Count(Function(x) x = "Write OD entry failed!")
+        Pick(True)
+        C("txtWriteIndex").Text = "1800" ' a uint32, the type left at byte
+        C("txtWriteValue").Text = "6"
+        Click("btnWriteValue")
+        Assert.Equal(2, failed())
+        C("txtWriteIndex").Text = "2000"
+        C("ckIsAsyncWrite").Checked = True
+        acoFreeNode(hSlave)
+        hSlave = 0
+        Click("btnWriteValue")
+        Assert.Equal(2, failed()) ' the silent slave's abort comes later, to the write callback
+        Assert.True(Wait(Function() failed() = 3))
     End Sub
 
     <Fact> Sub Job6_SendPutsARawFrameOnTheBus_BadInputIsRefused()
@@ -241,6 +267,10 @@ Public Class MasterFromTests
         Assert.Equal("", Log())
         Assert.Equal("Operational", C("masterState").Text)
         Assert.True(Wait(Function() SlaveState() = e_acoNodeState.ns_Operational))
+        Dim polling As Threading.Thread = GetType(MasterFrom).GetField("MessageThread", Flags).GetValue(f)
+        Click("btnStop")
+        Assert.False(polling.IsAlive) ' Stop waits for the polling round, so no thread meets Remove or the next Start
+        Click("btnStart")
         Dim hMaster As UInteger = GetType(MasterFrom).GetField("hMaster", Flags).GetValue(f)
         f.Close()
         Assert.Equal(e_nodeRole.UnknownRole, acoGetNodeRole(hMaster))
