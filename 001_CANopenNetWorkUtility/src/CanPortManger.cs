@@ -2996,11 +2996,7 @@ namespace CANopenNetWork_Utility
                         ushort tmpIndex = Convert.ToUInt16(hexString.Substring(0, 4), 16);
                         byte tmpsubIndex = Convert.ToByte(hexString.Substring(hexString.Length - 4, 2), 16);
                         CanTreeNode tmpNode = GetIndexNode(tmpIndex);
-                        if (tmpNode != null && GetSubIndexNode(tmpIndex, tmpsubIndex) != null)
-                        {
-                            dtRow["Type"] = (Objdict.DataType)(GetSubIndexNode(tmpIndex, tmpsubIndex).var_DataType);
-                        }
-                        else
+                        if (tmpNode == null)
                         {
                             mainForm.txtInfor.Items.Add("Waring: " + tmp.canPort.m_Name + "RPDO Map value in index 0x" + string.Format("{0:X4}", tmp.var_Index) + " and subindex 0x" + string.Format("{0:X2}", tmp.var_SubIndex) + " is invalid!");
                             continue;
@@ -3008,6 +3004,7 @@ namespace CANopenNetWork_Utility
                         tmpNode = tmpNode.GetChildNodeByName(tmpsubIndex.ToString());
                         if (tmpNode != null)
                         {
+                            dtRow["Type"] = (Objdict.DataType)tmpNode.var_DataType;
                             dtRow["Value"] = tmpNode.var_Value.ToString();
                         }
                         else
@@ -3074,11 +3071,7 @@ namespace CANopenNetWork_Utility
                         ushort tmpIndex = Convert.ToUInt16(hexString.Substring(0, 4), 16);
                         byte tmpsubIndex = Convert.ToByte(hexString.Substring(hexString.Length - 4, 2), 16);
                         CanTreeNode tmpNode = GetIndexNode(tmpIndex);
-                        if (tmpNode != null && GetSubIndexNode(tmpIndex, tmpsubIndex) != null)
-                        {
-                            dtRow["Type"] = (Objdict.DataType)(GetSubIndexNode(tmpIndex, tmpsubIndex).var_DataType);
-                        }
-                        else
+                        if (tmpNode == null)
                         {
                             mainForm.txtInfor.Items.Add("Waring: " + tmp.canPort.m_Name + "TPDO Map value in index 0x" + string.Format("{0:X4}", tmp.var_Index) + " and subindex 0x" + string.Format("{0:X2}", tmp.var_SubIndex) + " is invalid!");
                             continue;
@@ -3086,6 +3079,7 @@ namespace CANopenNetWork_Utility
                         tmpNode = tmpNode.GetChildNodeByName(tmpsubIndex.ToString());
                         if (tmpNode != null)
                         {
+                            dtRow["Type"] = (Objdict.DataType)tmpNode.var_DataType;
                             dtRow["Value"] = tmpNode.var_Value.ToString();
                         }
                         else
@@ -3224,12 +3218,12 @@ namespace CANopenNetWork_Utility
                         // The hashtable gives a length in bits as a hex string, and dividing by 8
                         // gives bytes. For example, "20" hex is 32 bits, which is 4 bytes.
                         pdatalen = (byte)(Convert.ToInt32((string)(Objdict.DataType_Lenth_Hashtable[Convert.ToString((Objdict.DataType)pdatatype)]), 16) / 8);
-                        pdata = Marshal.AllocHGlobal((int)pdatalen);
 
                         if (p.whoAmI == Objdict.WhoAmI.Master)
                         {
                             // A master reads its own dictionary synchronously. A slave is read by
                             // an asynchronous SDO, whose result arrives in OnSDOResult.
+                            pdata = Marshal.AllocHGlobal((int)pdatalen);
                             acoapi.acoGetODentry(hnode, tmpIndex, tmpSubIndex, ref pdatatype, ref pdatalen, pdata);
                             currentRow["Value"] = Objdict.formatValue(pdata, pdatatype, pdatalen);
                             Marshal.FreeHGlobal(pdata);
@@ -3237,7 +3231,6 @@ namespace CANopenNetWork_Utility
                         }
                         else
                         {
-                            Marshal.FreeHGlobal(pdata);
                             pdata = Marshal.AllocHGlobal(4);
                             tmpindex[0] = i;
                             Marshal.Copy(tmpindex, 0, pdata, 1);
