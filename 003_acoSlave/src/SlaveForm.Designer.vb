@@ -31,7 +31,7 @@
         Me.cbDevice = New System.Windows.Forms.ComboBox()
         Me.label3 = New System.Windows.Forms.Label()
         Me.groupBox1 = New System.Windows.Forms.GroupBox()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnOpen = New System.Windows.Forms.Button()
         Me.label2 = New System.Windows.Forms.Label()
         Me.label1 = New System.Windows.Forms.Label()
         Me.btnTest = New System.Windows.Forms.Button()
@@ -150,7 +150,7 @@
         '
         'groupBox1
         '
-        Me.groupBox1.Controls.Add(Me.Button1)
+        Me.groupBox1.Controls.Add(Me.btnOpen)
         Me.groupBox1.Controls.Add(Me.nodeState)
         Me.groupBox1.Controls.Add(Me.label4)
         Me.groupBox1.Controls.Add(Me.label5)
@@ -168,14 +168,14 @@
         Me.groupBox1.TabStop = False
         Me.groupBox1.Text = "Slave Node"
         '
-        'Button1
+        'btnOpen
         '
-        Me.Button1.Location = New System.Drawing.Point(166, 89)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(42, 22)
-        Me.Button1.TabIndex = 24
-        Me.Button1.Text = "Open"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnOpen.Location = New System.Drawing.Point(166, 89)
+        Me.btnOpen.Name = "btnOpen"
+        Me.btnOpen.Size = New System.Drawing.Size(42, 22)
+        Me.btnOpen.TabIndex = 24
+        Me.btnOpen.Text = "Open"
+        Me.btnOpen.UseVisualStyleBackColor = True
         '
         'label2
         '
@@ -242,5 +242,5 @@
     Private WithEvents label2 As System.Windows.Forms.Label
     Private WithEvents label1 As System.Windows.Forms.Label
     Friend WithEvents btnTest As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnOpen As System.Windows.Forms.Button
 End Class

@@ -205,7 +205,7 @@ Public Class SlaveForm
         m_list.Items.Add(msg)
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         'Import EDS file
         Dim result As DialogResult
         Dim fd As OpenFileDialog = New OpenFileDialog()

@@ -36,7 +36,7 @@ Public Class SlaveFormTests
                                Next
                            End Sub
         t.Start()
-        Click(f, "Button1")
+        Click(f, "btnOpen")
         t.Dispose()
     End Sub
 
