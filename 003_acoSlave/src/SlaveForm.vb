@@ -142,7 +142,7 @@ Public Class SlaveForm
         Dim buf As Byte()
         Dim ret As UInt32
         buf = System.Text.Encoding.Default.GetBytes("ERROR")
-        ret = acoSendEmcy(hSlave, 16896, 8, 0, buf)
+        ret = acoSendEmcy(hSlave, ACOEMCYERR_TEMPERATURE_DEVICE, 8, 0, buf)
         If (0 = ret) Then
             m_list.Items.Add("SendEmcy success")
         Else
