@@ -174,7 +174,7 @@ Public Class SlaveForm
     End Sub
 
     Private Sub btnTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTest.Click
-        Dim value As Byte, value2 As Byte
+        Dim value As Byte, dataType As Byte
         Dim mem As IntPtr = IntPtr.Zero
         Dim msg As String
         Dim valueSize As Byte
@@ -197,7 +197,7 @@ Public Class SlaveForm
         Marshal.WriteByte(mem, 0)
         ' The same buffer was zeroed just before this call. A read that leaves it untouched
         ' therefore shows 0 rather than the value just written.
-        acoGetODentry(hSlave, &H2000, 1, value2, valueSize, mem)
+        acoGetODentry(hSlave, &H2000, 1, dataType, valueSize, mem)
 
         value = Marshal.ReadByte(mem)
         Marshal.FreeHGlobal(mem)
@@ -205,7 +205,7 @@ Public Class SlaveForm
         m_list.Items.Add(msg)
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
+    Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         'Import EDS file
         Dim result As DialogResult
         Dim fd As OpenFileDialog = New OpenFileDialog()
