@@ -60,42 +60,42 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public CANopenNetwork CreateNetwork(int createType, NewNetWorkInfo info)
 		{
-			CANopenNetwork cANopenNetwork = new CANopenNetwork();
-			m_CurrentNetWork = cANopenNetwork;
-			CanTreeNode canTreeNode = new CanTreeNode();
-			canTreeNode.ContextMenuStrip = new ContextMenuStrip();
-			ToolStripMenuItem toolStripMenuItem = new ToolStripMenuItem("Run");
-			toolStripMenuItem.Click += m_portManger.mainForm.menuRun_Click;
-			ToolStripMenuItem toolStripMenuItem2 = new ToolStripMenuItem("Remove the network");
-			toolStripMenuItem2.Click += m_portManger.mainForm.menuRemoveNetwork_Click;
-			canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem);
-			canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem2);
-			canTreeNode.Text = info.m_netWorkName;
-			canTreeNode.nodeType = CanTreeNode.treeNodeType.Network;
-			CanTreeNode canTreeNode2 = new CanTreeNode("Master Node");
-			canTreeNode2.ContextMenuStrip = new ContextMenuStrip();
-			ToolStripMenuItem toolStripMenuItem3 = new ToolStripMenuItem();
-			toolStripMenuItem3.Text = "Import EDS File";
-			toolStripMenuItem3.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-			ToolStripMenuItem toolStripMenuItem4 = new ToolStripMenuItem();
-			toolStripMenuItem4.Text = "Export EDS File";
-			toolStripMenuItem4.Click += m_portManger.mainForm.menuExportEDSFile_Click;
-			canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem3);
-			canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem4);
-			CanTreeNode canTreeNode3 = new CanTreeNode("Slave Nodes");
-			canTreeNode3.ContextMenuStrip = new ContextMenuStrip();
-			ToolStripMenuItem toolStripMenuItem5 = new ToolStripMenuItem();
-			toolStripMenuItem5.Text = "Add Slave Node";
-			toolStripMenuItem5.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
-			ToolStripMenuItem toolStripMenuItem6 = new ToolStripMenuItem();
-			toolStripMenuItem6.Text = "Add Slave Node From EDS File";
-			toolStripMenuItem6.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-			canTreeNode3.ContextMenuStrip.Items.Add(toolStripMenuItem5);
-			canTreeNode3.ContextMenuStrip.Items.Add(toolStripMenuItem6);
-			canTreeNode3.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
-			canTreeNode.Nodes.Add(canTreeNode2);
-			canTreeNode.Nodes.Add(canTreeNode3);
-			m_portManger.mainForm.treeViewConfiguretion.Nodes.Add(canTreeNode);
+			CANopenNetwork network = new CANopenNetwork();
+			m_CurrentNetWork = network;
+			CanTreeNode networkNode = new CanTreeNode();
+			networkNode.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem runItem = new ToolStripMenuItem("Run");
+			runItem.Click += m_portManger.mainForm.menuRun_Click;
+			ToolStripMenuItem removeItem = new ToolStripMenuItem("Remove the network");
+			removeItem.Click += m_portManger.mainForm.menuRemoveNetwork_Click;
+			networkNode.ContextMenuStrip.Items.Add(runItem);
+			networkNode.ContextMenuStrip.Items.Add(removeItem);
+			networkNode.Text = info.m_netWorkName;
+			networkNode.nodeType = CanTreeNode.treeNodeType.Network;
+			CanTreeNode masterNode = new CanTreeNode("Master Node");
+			masterNode.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem importItem = new ToolStripMenuItem();
+			importItem.Text = "Import EDS File";
+			importItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+			ToolStripMenuItem exportItem = new ToolStripMenuItem();
+			exportItem.Text = "Export EDS File";
+			exportItem.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+			masterNode.ContextMenuStrip.Items.Add(importItem);
+			masterNode.ContextMenuStrip.Items.Add(exportItem);
+			CanTreeNode slavesNode = new CanTreeNode("Slave Nodes");
+			slavesNode.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem addSlaveItem = new ToolStripMenuItem();
+			addSlaveItem.Text = "Add Slave Node";
+			addSlaveItem.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
+			ToolStripMenuItem addSlaveFromEDSItem = new ToolStripMenuItem();
+			addSlaveFromEDSItem.Text = "Add Slave Node From EDS File";
+			addSlaveFromEDSItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+			slavesNode.ContextMenuStrip.Items.Add(addSlaveItem);
+			slavesNode.ContextMenuStrip.Items.Add(addSlaveFromEDSItem);
+			slavesNode.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
+			networkNode.Nodes.Add(masterNode);
+			networkNode.Nodes.Add(slavesNode);
+			m_portManger.mainForm.treeViewConfiguretion.Nodes.Add(networkNode);
 			// Only types 0, 1 and 2 assign canPort; any other value leaves it null and the lines
 			// after the switch throw.
 			CanPort canPort = null;
@@ -103,12 +103,12 @@ namespace CANopenNetWork_Utility
 			{
 			case 0:
 			{
-				NewPortInfo info2 = default(NewPortInfo);
-				info2.port_Name = "MasterNode";
-				info2.port_WhoAMI = Objdict.WhoAmI.Master;
-				info2.port_ID = info.m_masterNodeId;
-				info2.baudrate = info.m_baudRate;
-				canPort = m_portManger.CreateCanPort(canTreeNode2, info2);
+				NewPortInfo portInfo = default(NewPortInfo);
+				portInfo.port_Name = "MasterNode";
+				portInfo.port_WhoAMI = Objdict.WhoAmI.Master;
+				portInfo.port_ID = info.m_masterNodeId;
+				portInfo.baudrate = info.m_baudRate;
+				canPort = m_portManger.CreateCanPort(masterNode, portInfo);
 				canPort.m_Device = info.m_masterDevice;
 				// The master EDS path is built from the working directory, e.g. network "Line1"
 				// gives "<cwd>\EDSFiles\Line1_master.EDS".
@@ -117,46 +117,46 @@ namespace CANopenNetWork_Utility
 			}
 			case 1:
 				// The port gets its node ID before the import resolves the file's $NODEID values.
-				canTreeNode2.canPort = new CanPort();
-				canTreeNode2.canPort.m_nodeID = info.m_masterNodeId;
-				canPort = m_portManger.CreateCanPort(canTreeNode2, info.m_EDSFileName);
+				masterNode.canPort = new CanPort();
+				masterNode.canPort.m_nodeID = info.m_masterNodeId;
+				canPort = m_portManger.CreateCanPort(masterNode, info.m_EDSFileName);
 				canPort.m_baudRate = info.m_baudRate;
 				canPort.m_Device = info.m_masterDevice;
 				canPort.m_nodeID = info.m_masterNodeId;
 				break;
 			case 2:
 			{
-				NewPortInfo info2;
-				info2 = default(NewPortInfo);
-				info2.port_Name = "MasterNode";
-				info2.port_WhoAMI = Objdict.WhoAmI.Master;
-				info2.port_ID = info.m_masterNodeId;
-				info2.baudrate = info.m_baudRate;
-				info2.RPDOCount = info.m_receivePDOCount;
-				info2.TPDOCount = info.m_TransPDOCount;
-				info2.SDOClientCount = info.m_sdoClientCount;
-				info2.SDOServerCount = info.m_sdoServerCount;
-				info2.isGenSYNC = info.m_isGenSYNC;
+				NewPortInfo portInfo;
+				portInfo = default(NewPortInfo);
+				portInfo.port_Name = "MasterNode";
+				portInfo.port_WhoAMI = Objdict.WhoAmI.Master;
+				portInfo.port_ID = info.m_masterNodeId;
+				portInfo.baudrate = info.m_baudRate;
+				portInfo.RPDOCount = info.m_receivePDOCount;
+				portInfo.TPDOCount = info.m_TransPDOCount;
+				portInfo.SDOClientCount = info.m_sdoClientCount;
+				portInfo.SDOServerCount = info.m_sdoServerCount;
+				portInfo.isGenSYNC = info.m_isGenSYNC;
 				if (info.m_isNodeGuard)
 				{
-					info2.netWorkManager = Objdict.NetWorkManger.NodeGuard;
+					portInfo.netWorkManager = Objdict.NetWorkManger.NodeGuard;
 				}
 				// canPort is still null here; the assignment after the switch replaces it with the
 				// created port.
-				canTreeNode2.canPort = canPort;
-				canPort = m_portManger.CreateCanPort(canTreeNode2, info2);
+				masterNode.canPort = canPort;
+				canPort = m_portManger.CreateCanPort(masterNode, portInfo);
 				canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + info.m_netWorkName + "_master.EDS";
 				canPort.m_Device = info.m_masterDevice;
-				m_CurrentNetWork = cANopenNetwork;
-				m_CurrentNetWork.m_NetWorkNode = canTreeNode;
+				m_CurrentNetWork = network;
+				m_CurrentNetWork.m_NetWorkNode = networkNode;
 				m_CurrentNetWork.m_NetWorkNode.canPort = canPort;
-				canTreeNode2.canPort.m_CANopenNetWork = cANopenNetwork;
+				masterNode.canPort.m_CANopenNetWork = network;
 				m_CurrentNetWork.MasterCanPort = canPort;
 				m_CurrentNetWork.MasterCanPort.m_rpdoCount = info.m_receivePDOCount;
 				m_CurrentNetWork.MasterCanPort.m_tpdoCount = info.m_TransPDOCount;
 				m_CurrentNetWork.MasterCanPort.sdoClientCount = info.m_sdoClientCount;
 				m_CurrentNetWork.MasterCanPort.sdoServerCount = info.m_sdoServerCount;
-				m_portManger.mainForm.treeViewConfiguretion.SelectedNode = canTreeNode;
+				m_portManger.mainForm.treeViewConfiguretion.SelectedNode = networkNode;
 				break;
 			}
 			}
@@ -165,18 +165,18 @@ namespace CANopenNetWork_Utility
 			canPort.whoAmI = Objdict.WhoAmI.Master;
 			m_portManger.m_MasterCanPort = canPort;
 			canPort.m_CANopenNetWork = m_CurrentNetWork;
-			canTreeNode2.canPort = canPort;
-			m_CurrentNetWork.m_MasterNode = canTreeNode2;
-			m_CurrentNetWork.m_NetWorkNode = canTreeNode;
+			masterNode.canPort = canPort;
+			m_CurrentNetWork.m_MasterNode = masterNode;
+			m_CurrentNetWork.m_NetWorkNode = networkNode;
 			m_CurrentNetWork.MasterCanPort = canPort;
-			m_CurrentNetWork.m_SlavesNode = canTreeNode3;
+			m_CurrentNetWork.m_SlavesNode = slavesNode;
 			m_CurrentNetWork.m_NetWorkName = info.m_netWorkName;
 			m_CurrentNetWork.MasterCanPort.m_Device = info.m_masterDevice;
 			m_CurrentNetWork.MasterCanPort.m_nodeID = info.m_masterNodeId;
 			// The network node is replaced by the port's tree root, which is expected to be set by
 			// CreateCanPort.
 			m_CurrentNetWork.m_NetWorkNode = canPort.CanPortTreeRoot;
-			canTreeNode.canPort = canPort;
+			networkNode.canPort = canPort;
 			// Registers the master's node ID first, so slaves are checked against it later.
 			m_CurrentNetWork.UsedCanPortsHashtable.Add(canPort.m_nodeID, canPort);
 			// Throws if the name is already in use. The tree node has already been added to the
