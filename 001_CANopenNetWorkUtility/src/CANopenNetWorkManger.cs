@@ -194,9 +194,9 @@ namespace CANopenNetWork_Utility
 		public bool CreateNetWorks(string XMLFileName)
 		{
 			CanPort canPort = null;
-			CanTreeNode canTreeNode = null;
-			CANopenNetwork cANopenNetwork = null;
-			CanTreeNode canTreeNode2 = null;
+			CanTreeNode node = null;
+			CANopenNetwork network = null;
+			CanTreeNode parentNode = null;
 			XmlTextReader xmlTextReader = null;
 			try
 			{
@@ -210,15 +210,15 @@ namespace CANopenNetWork_Utility
 					case XmlNodeType.Element:
 						if (xmlTextReader.Name == "CANopenNetWork")
 						{
-							cANopenNetwork = new CANopenNetwork();
-							cANopenNetwork.m_NetWorkName = xmlTextReader["name"];
-							cANopenNetwork.m_NetWorkNode = new CanTreeNode(cANopenNetwork.m_NetWorkName);
-							cANopenNetwork.m_NetWorkNode.nodeType = CanTreeNode.treeNodeType.Network;
-							m_CurrentNetWork = cANopenNetwork;
-							m_CurrentNetworkNode = cANopenNetwork.m_NetWorkNode;
+							network = new CANopenNetwork();
+							network.m_NetWorkName = xmlTextReader["name"];
+							network.m_NetWorkNode = new CanTreeNode(network.m_NetWorkName);
+							network.m_NetWorkNode.nodeType = CanTreeNode.treeNodeType.Network;
+							m_CurrentNetWork = network;
+							m_CurrentNetworkNode = network.m_NetWorkNode;
 							// A repeated network name throws here, and the catch turns that into a
 							// false result.
-							m_CANopenNetworks.Add(cANopenNetwork.m_NetWorkName, cANopenNetwork);
+							m_CANopenNetworks.Add(network.m_NetWorkName, network);
 							m_CurrentNetWork.m_MasterNode = new CanTreeNode();
 							m_CurrentNetWork.m_MasterNode.Text = "Master ObjDict";
 							m_CurrentNetWork.m_MasterNode.nodeType = CanTreeNode.treeNodeType.portRoot;
@@ -226,14 +226,14 @@ namespace CANopenNetWork_Utility
 							m_CurrentNetWork.m_SlavesNode.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
 							m_CurrentNetWork.m_SlavesNode.Text = "Slave Nodes";
 							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip = new ContextMenuStrip();
-							ToolStripMenuItem toolStripMenuItem = new ToolStripMenuItem();
-							toolStripMenuItem.Text = "Add Slave Node";
-							toolStripMenuItem.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
-							ToolStripMenuItem toolStripMenuItem2 = new ToolStripMenuItem();
-							toolStripMenuItem2.Text = "Add Slave Node From EDS File";
-							toolStripMenuItem2.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem);
-							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem2);
+							ToolStripMenuItem addSlaveItem = new ToolStripMenuItem();
+							addSlaveItem.Text = "Add Slave Node";
+							addSlaveItem.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
+							ToolStripMenuItem addSlaveFromEDSItem = new ToolStripMenuItem();
+							addSlaveFromEDSItem.Text = "Add Slave Node From EDS File";
+							addSlaveFromEDSItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(addSlaveItem);
+							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(addSlaveFromEDSItem);
 							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip = new ContextMenuStrip();
 							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip.Items.Add("Run", null, m_portManger.mainForm.menuRun_Click);
 							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip.Items.Add("Remove the network", null, m_portManger.mainForm.menuRemoveNetwork_Click);
@@ -257,116 +257,116 @@ namespace CANopenNetWork_Utility
 							if (xmlTextReader["who_am_I"] == "Slave")
 							{
 								canPort.whoAmI = Objdict.WhoAmI.Slave;
-								canTreeNode = new CanTreeNode(canPort.m_Name);
-								m_CurrentNetWork.m_SlavesNode.Nodes.Add(canTreeNode);
-								canTreeNode.ContextMenuStrip = new ContextMenuStrip();
-								ToolStripMenuItem toolStripMenuItem3 = new ToolStripMenuItem();
-								toolStripMenuItem3.Text = "Import EDS File";
-								toolStripMenuItem3.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-								ToolStripMenuItem toolStripMenuItem4 = new ToolStripMenuItem();
-								toolStripMenuItem4.Text = "Export EDS File";
-								toolStripMenuItem4.Click += m_portManger.mainForm.menuExportEDSFile_Click;
-								ToolStripMenuItem toolStripMenuItem5 = new ToolStripMenuItem();
-								toolStripMenuItem5.Text = "Remove the selected CAN port";
-								toolStripMenuItem5.Click += m_portManger.mainForm.Menu_Remove_Node_Click;
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem3);
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem4);
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem5);
+								node = new CanTreeNode(canPort.m_Name);
+								m_CurrentNetWork.m_SlavesNode.Nodes.Add(node);
+								node.ContextMenuStrip = new ContextMenuStrip();
+								ToolStripMenuItem importItem = new ToolStripMenuItem();
+								importItem.Text = "Import EDS File";
+								importItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+								ToolStripMenuItem exportItem = new ToolStripMenuItem();
+								exportItem.Text = "Export EDS File";
+								exportItem.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+								ToolStripMenuItem removePortItem = new ToolStripMenuItem();
+								removePortItem.Text = "Remove the selected CAN port";
+								removePortItem.Click += m_portManger.mainForm.Menu_Remove_Node_Click;
+								node.ContextMenuStrip.Items.Add(importItem);
+								node.ContextMenuStrip.Items.Add(exportItem);
+								node.ContextMenuStrip.Items.Add(removePortItem);
 							}
 							else
 							{
 								canPort.whoAmI = Objdict.WhoAmI.Master;
 								m_portManger.m_MasterCanPort = canPort;
-								canTreeNode = m_CurrentNetWork.m_MasterNode;
+								node = m_CurrentNetWork.m_MasterNode;
 								canPort.m_Device = xmlTextReader["device"];
 								canPort.m_baudRate = Convert.ToInt32(xmlTextReader["baudrate"]);
 								m_CurrentNetWork.MasterCanPort = canPort;
-								canTreeNode.ContextMenuStrip = new ContextMenuStrip();
-								ToolStripMenuItem toolStripMenuItem6 = new ToolStripMenuItem();
-								toolStripMenuItem6.Text = "Import EDS File";
-								toolStripMenuItem6.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-								ToolStripMenuItem toolStripMenuItem7 = new ToolStripMenuItem();
-								toolStripMenuItem7.Text = "Export EDS File";
-								toolStripMenuItem7.Click += m_portManger.mainForm.menuExportEDSFile_Click;
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem6);
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem7);
+								node.ContextMenuStrip = new ContextMenuStrip();
+								ToolStripMenuItem masterImportItem = new ToolStripMenuItem();
+								masterImportItem.Text = "Import EDS File";
+								masterImportItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+								ToolStripMenuItem masterExportItem = new ToolStripMenuItem();
+								masterExportItem.Text = "Export EDS File";
+								masterExportItem.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+								node.ContextMenuStrip.Items.Add(masterImportItem);
+								node.ContextMenuStrip.Items.Add(masterExportItem);
 							}
-							canTreeNode.canPort = canPort;
-							m_portManger.CreateObjDict(canTreeNode);
+							node.canPort = canPort;
+							m_portManger.CreateObjDict(node);
 							canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + canPort.m_Name + ".EDS";
-							canTreeNode.nodeType = CanTreeNode.treeNodeType.portRoot;
-							canTreeNode.Name = canPort.m_Name;
+							node.nodeType = CanTreeNode.treeNodeType.portRoot;
+							node.Name = canPort.m_Name;
 							canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + canPort.m_Name + ".EDS";
-							canTreeNode.Text = canTreeNode.Name;
+							node.Text = node.Name;
 							// Ports are keyed as name plus node ID, e.g. "Drive1-5". Finding that
 							// key ends the whole load, and the networks read before it stay in the
 							// tree.
-							if (m_portManger.m_ports.ContainsKey(canTreeNode.Name + "-" + canPort.m_nodeID))
+							if (m_portManger.m_ports.ContainsKey(node.Name + "-" + canPort.m_nodeID))
 							{
-								MessageBox.Show("Invalid port name. The port " + canTreeNode.Name + " has been created", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1);
+								MessageBox.Show("Invalid port name. The port " + node.Name + " has been created", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1);
 								xmlTextReader.Close();
 								return false;
 							}
-							canTreeNode.m_NodeView = m_portManger.mainForm.port_ConfigView;
-							canPort.CanPortTreeRoot = canTreeNode;
+							node.m_NodeView = m_portManger.mainForm.port_ConfigView;
+							canPort.CanPortTreeRoot = node;
 							m_portManger.current_CanPort = canPort;
-							canTreeNode2 = canTreeNode;
-							// Segment 4096 (0x1000) is cleared, so the indexes that follow fill it
+							parentNode = node;
+							// Segment 0x1000 is cleared, so the indexes that follow fill it
 							// only from the file.
-							CanTreeNode segMenetNode = m_portManger.GetSegMenetNode(4096u);
-							segMenetNode.Nodes.Clear();
+							CanTreeNode segmentNode = m_portManger.GetSegMenetNode(0x1000);
+							segmentNode.Nodes.Clear();
 						}
 						else if (xmlTextReader.Name == "index")
 						{
 							// Drops the two-character prefix and parses hex, e.g. "0x1400" gives
 							// 5120.
-							ushort num = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
-							canTreeNode2 = m_portManger.GetSegMenetNode(num);
-							canTreeNode = new CanTreeNode(xmlTextReader["name"]);
-							canTreeNode.nodeType = CanTreeNode.treeNodeType.main_index;
-							canTreeNode.var_Index = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
-							canTreeNode.var_Type = Convert.ToInt32(xmlTextReader["type"]);
-							canTreeNode2.Nodes.Add(canTreeNode);
-							canTreeNode2 = canTreeNode;
-							canTreeNode2.ContextMenuStrip = new ContextMenuStrip();
+							ushort index = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
+							parentNode = m_portManger.GetSegMenetNode(index);
+							node = new CanTreeNode(xmlTextReader["name"]);
+							node.nodeType = CanTreeNode.treeNodeType.main_index;
+							node.var_Index = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
+							node.var_Type = Convert.ToInt32(xmlTextReader["type"]);
+							parentNode.Nodes.Add(node);
+							parentNode = node;
+							parentNode.ContextMenuStrip = new ContextMenuStrip();
 							// 0x1400 to 0x1BFF is the CANopen PDO area. RPDO communication starts
 							// at 0x1400, RPDO mapping at 0x1600, TPDO communication at 0x1800 and
 							// TPDO mapping at 0x1A00.
-							if (canTreeNode2.var_Index >= 5120 && canTreeNode2.var_Index <= 7167)
+							if (parentNode.var_Index >= 0x1400 && parentNode.var_Index <= 0x1BFF)
 							{
 								// The parameter ranges, 0x1400-0x15FF and 0x1800-0x19FF, get the
 								// PDO parameter menu; the mapping ranges get the mapping menu.
-								if (canTreeNode2.var_Index <= 5631 || (canTreeNode2.var_Index >= 6144 && canTreeNode2.var_Index <= 6655))
+								if (parentNode.var_Index <= 0x15FF || (parentNode.var_Index >= 0x1800 && parentNode.var_Index <= 0x19FF))
 								{
-									ToolStripMenuItem toolStripMenuItem8 = new ToolStripMenuItem("PDO Parameter Configuration");
-									toolStripMenuItem8.Click += m_portManger.menu_ConfigPDOParameter_Click;
-									canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem8);
+									ToolStripMenuItem configPDOItem = new ToolStripMenuItem("PDO Parameter Configuration");
+									configPDOItem.Click += m_portManger.menu_ConfigPDOParameter_Click;
+									parentNode.ContextMenuStrip.Items.Add(configPDOItem);
 								}
 								else
 								{
-									ToolStripMenuItem toolStripMenuItem9 = new ToolStripMenuItem("Add Mapping Variable");
-									toolStripMenuItem9.Click += m_portManger.menu_Add_SubIndex_Click;
-									canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem9);
+									ToolStripMenuItem addMappingItem = new ToolStripMenuItem("Add Mapping Variable");
+									addMappingItem.Click += m_portManger.menu_Add_SubIndex_Click;
+									parentNode.ContextMenuStrip.Items.Add(addMappingItem);
 								}
-								ToolStripMenuItem toolStripMenuItem10 = new ToolStripMenuItem("Remove this PDO");
-								toolStripMenuItem10.Click += m_portManger.menu_Remove_Click;
-								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem10);
+								ToolStripMenuItem removePDOItem = new ToolStripMenuItem("Remove this PDO");
+								removePDOItem.Click += m_portManger.menu_Remove_Click;
+								parentNode.ContextMenuStrip.Items.Add(removePDOItem);
 							}
-							else if (canTreeNode2.var_Index >= 4608 && canTreeNode2.var_Index <= 4863)
+							else if (parentNode.var_Index >= 0x1200 && parentNode.var_Index <= 0x12FF)
 							{
-								ToolStripMenuItem toolStripMenuItem11 = new ToolStripMenuItem("Remove this SDO");
-								toolStripMenuItem11.Click += m_portManger.menu_Remove_Click;
-								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem11);
+								ToolStripMenuItem removeSDOItem = new ToolStripMenuItem("Remove this SDO");
+								removeSDOItem.Click += m_portManger.menu_Remove_Click;
+								parentNode.ContextMenuStrip.Items.Add(removeSDOItem);
 							}
-							else if (canTreeNode2.var_Index >= 8192 && canTreeNode2.var_Index < 24576)
+							else if (parentNode.var_Index >= 0x2000 && parentNode.var_Index < 0x6000)
 							{
-								ToolStripMenuItem toolStripMenuItem12 = new ToolStripMenuItem("Remove this Mapping");
-								toolStripMenuItem12.Click += m_portManger.menu_Remove_Click;
-								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem12);
-								// A datatype is read only for type 9 entries in this area.
-								if (canTreeNode2.var_Type == 9)
+								ToolStripMenuItem removeMappingItem = new ToolStripMenuItem("Remove this Mapping");
+								removeMappingItem.Click += m_portManger.menu_Remove_Click;
+								parentNode.ContextMenuStrip.Items.Add(removeMappingItem);
+								// A datatype is read only for record entries in this area.
+								if (parentNode.var_Type == Objdict.RECORD)
 								{
-									canTreeNode2.var_DataType = Convert.ToInt32(xmlTextReader["datatype"]);
+									parentNode.var_DataType = Convert.ToInt32(xmlTextReader["datatype"]);
 								}
 							}
 							// ConfigPortInfor receives the same parsed index as var_Index.
@@ -374,15 +374,15 @@ namespace CANopenNetWork_Utility
 						}
 						else if (xmlTextReader.Name == "subindex")
 						{
-							canTreeNode = new CanTreeNode(xmlTextReader["name"]);
-							canTreeNode.nodeType = CanTreeNode.treeNodeType.subindex;
-							canTreeNode.var_Index = canTreeNode2.var_Index;
+							node = new CanTreeNode(xmlTextReader["name"]);
+							node.nodeType = CanTreeNode.treeNodeType.subindex;
+							node.var_Index = parentNode.var_Index;
 							// The subindex number is the count of children already under the
 							// index. The order in the file sets the numbering, e.g. the third
 							// subindex gets 2.
-							canTreeNode.var_SubIndex = (byte)canTreeNode2.Nodes.Count;
-							canTreeNode.Name = canTreeNode.var_SubIndex.ToString();
-							canTreeNode2.Nodes.Add(canTreeNode);
+							node.var_SubIndex = (byte)parentNode.Nodes.Count;
+							node.Name = node.var_SubIndex.ToString();
+							parentNode.Nodes.Add(node);
 							// Reads ahead until AccessType, so AccessType must be the last field
 							// of a subindex. If it is missing, the loop consumes the rest of the
 							// document.
@@ -393,38 +393,24 @@ namespace CANopenNetWork_Utility
 									if (xmlTextReader.Name == "DataType")
 									{
 										xmlTextReader.Read();
-										canTreeNode.var_DataType = Convert.ToInt32(xmlTextReader.Value);
+										node.var_DataType = Convert.ToInt32(xmlTextReader.Value);
 									}
 									// Uses "if" and not "else if", so after a DataType element the
 									// same pass still checks for DataValue.
 									if (xmlTextReader.Name == "DataValue")
 									{
 										xmlTextReader.Read();
-										canTreeNode.var_Value = Convert.ToInt64(xmlTextReader.Value);
+										node.var_Value = Convert.ToInt64(xmlTextReader.Value);
 									}
 									else if (xmlTextReader.Name == "AccessType")
 									{
 										xmlTextReader.Read();
-										canTreeNode.var_Access = (Objdict.Access)Convert.ToInt32(xmlTextReader.Value);
+										node.var_Access = (Objdict.Access)Convert.ToInt32(xmlTextReader.Value);
 										break;
 									}
 								}
 							}
 						}
-						break;
-					case XmlNodeType.Attribute:
-					case XmlNodeType.Text:
-					case XmlNodeType.ProcessingInstruction:
-					case XmlNodeType.Comment:
-					case XmlNodeType.Document:
-					case XmlNodeType.DocumentType:
-					case XmlNodeType.DocumentFragment:
-					case XmlNodeType.Notation:
-					case XmlNodeType.Whitespace:
-					case XmlNodeType.SignificantWhitespace:
-					case XmlNodeType.EndElement:
-					case XmlNodeType.EndEntity:
-					case XmlNodeType.XmlDeclaration:
 						break;
 					}
 				}
