@@ -448,11 +448,11 @@ namespace CANopenNetWork_Utility
 				xmlTextWriter.WriteStartElement("CANopenNetWorks");
 				foreach (TreeNode networkNode in m_portManger.mainForm.treeViewConfiguretion.Nodes)
 				{
-					CANopenNetwork cANopenNetwork = GetCANopenNetwork(networkNode.Text);
+					CANopenNetwork network = GetCANopenNetwork(networkNode.Text);
 					xmlTextWriter.WriteStartElement("CANopenNetWork");
-					xmlTextWriter.WriteAttributeString("name", cANopenNetwork.m_NetWorkName);
-					WriteCanPort(xmlTextWriter, cANopenNetwork.MasterCanPort);
-					foreach (CanTreeNode slave in cANopenNetwork.m_SlavesNode.Nodes)
+					xmlTextWriter.WriteAttributeString("name", network.m_NetWorkName);
+					WriteCanPort(xmlTextWriter, network.MasterCanPort);
+					foreach (CanTreeNode slave in network.m_SlavesNode.Nodes)
 					{
 						WriteCanPort(xmlTextWriter, slave.canPort);
 					}
@@ -588,20 +588,18 @@ namespace CANopenNetWork_Utility
 
 		/// <summary>
 		/// Starts each node as soon as it reports boot-up, through the network that heard it:
-		/// hNode is the network handle the callback was registered on.
+		/// hNetwork is the network handle the callback was registered on.
 		/// </summary>
-		public void OnBootupCallBack(uint hNode, byte NodeId, IntPtr pvArg)
+		public void OnBootupCallBack(uint hNetwork, byte NodeId, IntPtr pvArg)
 		{
-			uint num = 0u;
-			uint hNetwork = hNode;
 			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Receive boot up message from Node " + NodeId + "!"); });
-			num = acoapi.acoStartRemoteNode(hNetwork, NodeId);
-			if (num != 0)
+			uint ret = acoapi.acoStartRemoteNode(hNetwork, NodeId);
+			if (ret != 0)
 			{
 				// Assumes every nonzero return code is a key in ErrorCode_Hashtable; otherwise the
 				// message shows an empty text.
-				m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]); });
-				MessageBox.Show("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+				m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret]); });
+				MessageBox.Show("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 			}
 		}
 
@@ -621,15 +619,15 @@ namespace CANopenNetWork_Utility
 			m_portManger.mainForm.menuProject.Enabled = false;
 			m_portManger.mainForm.menuShowControlView.Enabled = true;
 			m_portManger.mainForm.menuShowNodeStateView.Enabled = true;
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				if (!buildnetwork(value))
+				if (!buildnetwork(network))
 				{
 					return false;
 				}
-				if (!m_portManger.mainForm.treeViewNetwork.Nodes.Contains(value.m_rMasterNode))
+				if (!m_portManger.mainForm.treeViewNetwork.Nodes.Contains(network.m_rMasterNode))
 				{
-					m_portManger.mainForm.treeViewNetwork.Nodes.Insert(0, value.m_rMasterNode);
+					m_portManger.mainForm.treeViewNetwork.Nodes.Insert(0, network.m_rMasterNode);
 				}
 			}
 			m_portManger.mainForm.toolTabControl.Controls.Clear();
@@ -645,10 +643,8 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool opennetwork(CANopenNetwork n)
 		{
-			uint num = 0u;
-			string device = n.MasterCanPort.m_Device;
-			num = acoapi.acoOpenCANPort(n.m_hMaster, device, n.MasterCanPort.m_baudRate);
-			if (num != 0)
+			uint ret = acoapi.acoOpenCANPort(n.m_hMaster, n.MasterCanPort.m_Device, n.MasterCanPort.m_baudRate);
+			if (ret != 0)
 			{
 				n.isNetOpen = false;
 				m_portManger.mainForm.txtInfor.Items.Add("Error: Open the " + n.m_NetWorkName + " master node failed");
@@ -673,16 +669,15 @@ namespace CANopenNetWork_Utility
 				m_CurrentNetWork.m_rMasterNode = (CanTreeNode)n.m_MasterNode.Clone();
 				m_CurrentNetWork.m_rMasterNode.Nodes.Clear();
 				m_CurrentNetWork.m_rMasterNode.Text = n.m_NetWorkName;
-				string text = Application.ExecutablePath;
-				DirectoryInfo directoryInfo = new DirectoryInfo(Path.Combine(Path.GetDirectoryName(text), "EDSFiles"));
+				DirectoryInfo directoryInfo = new DirectoryInfo(Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "EDSFiles"));
 				if (!directoryInfo.Exists)
 				{
 					directoryInfo = Directory.CreateDirectory(directoryInfo.ToString());
 				}
 				// EDS file name example: network "Line1" with master ID 1 gives
 				// "...\EDSFiles\Line1_1.eds", next to the executable.
-				string text2 = Path.Combine(directoryInfo.FullName, m_CurrentNetWork.m_NetWorkName + "_" + m_CurrentNetWork.MasterCanPort.m_nodeID + ".eds");
-				if (!m_portManger.ExportEDSFile(m_CurrentNetWork.MasterCanPort, text2))
+				string edsFileName = Path.Combine(directoryInfo.FullName, m_CurrentNetWork.m_NetWorkName + "_" + m_CurrentNetWork.MasterCanPort.m_nodeID + ".eds");
+				if (!m_portManger.ExportEDSFile(m_CurrentNetWork.MasterCanPort, edsFileName))
 				{
 					return false;
 				}
@@ -691,10 +686,10 @@ namespace CANopenNetWork_Utility
 				if (m_CurrentNetWork.m_hMaster > 0)
 				{
 					// Passed by ref, so the import can change the master's node ID.
-					uint num = acoapi.acoNodeImportEDS(m_CurrentNetWork.m_hMaster, text2, ref m_CurrentNetWork.MasterCanPort.m_nodeID);
-					if (num == 0)
+					uint ret = acoapi.acoNodeImportEDS(m_CurrentNetWork.m_hMaster, edsFileName, ref m_CurrentNetWork.MasterCanPort.m_nodeID);
+					if (ret == 0)
 					{
-						m_CurrentNetWork.MasterCanPort.PDOMsgCount = 0u;
+						m_CurrentNetWork.MasterCanPort.PDOMsgCount = 0;
 						m_CurrentNetWork.m_hNetwork = acoapi.acoCreateNetwork(m_CurrentNetWork.m_hMaster);
 						// Each callback is stored on the network so the delegate stays reachable
 						// for as long as it is registered.
@@ -715,11 +710,8 @@ namespace CANopenNetWork_Utility
 					}
 					else
 					{
-						if (num != 0)
-						{
-							m_portManger.mainForm.txtInfor.Items.Add("Error: Import EDS file failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
-							MessageBox.Show("Error: Import EDS file failed!\nError code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
-						}
+						m_portManger.mainForm.txtInfor.Items.Add("Error: Import EDS file failed!Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret]);
+						MessageBox.Show("Error: Import EDS file failed!\nError code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 						return false;
 					}
 				}
@@ -728,16 +720,15 @@ namespace CANopenNetWork_Utility
 					return false;
 				}
 				m_portManger.buildMappingTable(m_CurrentNetWork.m_MasterNode.canPort);
-				CanTreeNode canTreeNode = null;
 				foreach (CanTreeNode node in n.m_SlavesNode.Nodes)
 				{
 					// Each slave node is cloned, so the configuration tree keeps its own nodes.
-					canTreeNode = (CanTreeNode)node.Clone();
-					m_CurrentNetWork.m_rMasterNode.Nodes.Add(canTreeNode);
-					m_portManger.buildMappingTable(canTreeNode.canPort);
-					canTreeNode.canPort.PDOMsgCount = 0u;
-					text2 = Path.Combine(directoryInfo.FullName, n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds");
-					if (!m_portManger.ExportEDSFile(node.canPort, text2) || acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, text2) == 0)
+					CanTreeNode slaveClone = (CanTreeNode)node.Clone();
+					m_CurrentNetWork.m_rMasterNode.Nodes.Add(slaveClone);
+					m_portManger.buildMappingTable(slaveClone.canPort);
+					slaveClone.canPort.PDOMsgCount = 0;
+					edsFileName = Path.Combine(directoryInfo.FullName, n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds");
+					if (!m_portManger.ExportEDSFile(node.canPort, edsFileName) || acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, edsFileName) == 0)
 					{
 						return false;
 					}
@@ -752,13 +743,12 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool StartNetWork(CANopenNetwork netWork)
 		{
-			uint num = 0u;
 			// CheckNetWorkSetting puts the slave IDs in the used table, where OnRecvPDOEvent finds
 			// the sending slave.
 			if (CheckNetWorkSetting(netWork) && netWork.netState != acoapi.e_acoNodeState.ns_Operational)
 			{
-				num = acoapi.acoStartNetwork(netWork.m_hNetwork);
-				if (num == 0)
+				uint ret = acoapi.acoStartNetwork(netWork.m_hNetwork);
+				if (ret == 0)
 				{
 					m_portManger.mainForm.treeViewNetwork.SelectedNode = netWork.m_rMasterNode;
 					netWork.netState = acoapi.e_acoNodeState.ns_Operational;
@@ -766,11 +756,8 @@ namespace CANopenNetWork_Utility
 					return true;
 				}
 				acoapi.acoFreeNetwork(netWork.m_hNetwork);
-				if (num != 0)
-				{
-					m_portManger.mainForm.txtInfor.Items.Add("Error: Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
-					MessageBox.Show("Error: Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
-				}
+				m_portManger.mainForm.txtInfor.Items.Add("Error: Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret]);
+				MessageBox.Show("Error: Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 				return false;
 			}
 			return false;
@@ -782,13 +769,13 @@ namespace CANopenNetWork_Utility
 		public bool StartAllNetWork()
 		{
 			bool result = true;
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				if (!opennetwork(value))
+				if (!opennetwork(network))
 				{
 					result = false;
 				}
-				if (!StartNetWork(value))
+				if (!StartNetWork(network))
 				{
 					result = false;
 				}
@@ -829,9 +816,9 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool CloseAllNetWork()
 		{
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				CloseNetWork(value);
+				CloseNetWork(network);
 			}
 			return false;
 		}
@@ -841,12 +828,12 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool StopAllNetWork()
 		{
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				if (value.netState != acoapi.e_acoNodeState.ns_Stopped)
+				if (network.netState != acoapi.e_acoNodeState.ns_Stopped)
 				{
-					acoapi.acoStopNetwork(value.m_hNetwork);
-					value.netState = acoapi.e_acoNodeState.ns_Stopped;
+					acoapi.acoStopNetwork(network.m_hNetwork);
+					network.netState = acoapi.e_acoNodeState.ns_Stopped;
 				}
 			}
 			return false;
