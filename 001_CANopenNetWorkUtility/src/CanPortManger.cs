@@ -465,7 +465,7 @@ namespace CANopenNetWork_Utility
             //PDO Comm Cfg
             CanTreeNode PDO_COMM_PARAM = new CanTreeNode("0020-PDO_COMM_PAR");
             PDO_COMM_PARAM.nodeType = CanTreeNode.treeNodeType.main_index;
-            PDO_COMM_PARAM.var_Type = 0x0009;
+            PDO_COMM_PARAM.var_Type = Objdict.RECORD;
             PDO_COMM_PARAM.var_DataType = 0x0020;
             PDO_COMM_PARAM.var_Index = 32;
             
@@ -475,20 +475,20 @@ namespace CANopenNetWork_Utility
             var_number.var_SubIndex = 0;
             var_number.var_Index = PDO_COMM_PARAM.var_Index;
             var_number.var_Name = "Number of Entries";
-            var_number.var_DataType = 0x0005;
+            var_number.var_DataType = (int)Objdict.DataType.UNSIGNED8;
 
 
             CanTreeNode cob_id = new CanTreeNode("001-COB-ID");
             cob_id.nodeType = CanTreeNode.treeNodeType.subindex;
             cob_id.var_Index = PDO_COMM_PARAM.var_Index;
             cob_id.var_SubIndex = 1;
-            cob_id.var_DataType = 0x0007;
+            cob_id.var_DataType = (int)Objdict.DataType.UNSIGNED32;
 
 
             CanTreeNode transmiss_type = new CanTreeNode("002-Transmission Type");
             transmiss_type.nodeType = CanTreeNode.treeNodeType.subindex;
             transmiss_type.var_Index = PDO_COMM_PARAM.var_Index;
-            transmiss_type.var_DataType = 0x0005;
+            transmiss_type.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             transmiss_type.var_SubIndex = 2;
            
 
@@ -497,13 +497,13 @@ namespace CANopenNetWork_Utility
             inhibit_time.var_Index = PDO_COMM_PARAM.var_Index;
             inhibit_time.nodeType = CanTreeNode.treeNodeType.subindex;
             inhibit_time.var_SubIndex = 3;
-            inhibit_time.var_DataType = 0x0006;
+            inhibit_time.var_DataType = (int)Objdict.DataType.UNSIGNED16;
 
 
             CanTreeNode compatibility = new CanTreeNode("004-Compatibility Entry");
             compatibility.var_Index = PDO_COMM_PARAM.var_Index;
             compatibility.nodeType = CanTreeNode.treeNodeType.subindex;
-            compatibility.var_DataType = 0x0005;
+            compatibility.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             compatibility.var_SubIndex = 4;
             
 
@@ -511,7 +511,7 @@ namespace CANopenNetWork_Utility
             event_time.var_Index = PDO_COMM_PARAM.var_Index;
             event_time.nodeType = CanTreeNode.treeNodeType.subindex;
             event_time.var_SubIndex = 5;
-            event_time.var_DataType = 0x0006;
+            event_time.var_DataType = (int)Objdict.DataType.UNSIGNED16;
            
 
 
@@ -527,7 +527,7 @@ namespace CANopenNetWork_Utility
             PDO_Mapping.nodeType = CanTreeNode.treeNodeType.main_index;
             PDO_Mapping.var_Index = 0x21;
             PDO_Mapping.var_Name = "PDO_Mapping";
-            PDO_Mapping.var_Type = 0x0009;
+            PDO_Mapping.var_Type = Objdict.RECORD;
             PDO_Mapping.var_DataType = 0x21;
             PDO_Mapping.Name = PDO_Mapping.var_Index.ToString();
             
@@ -536,7 +536,7 @@ namespace CANopenNetWork_Utility
             var_number.nodeType = CanTreeNode.treeNodeType.subindex;
             var_number.var_SubIndex = 0;
             var_number.var_Index = PDO_Mapping.var_Index;
-            var_number.var_DataType = 0x0005;
+            var_number.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             PDO_Mapping.Nodes.Add(var_number);
             
 
@@ -550,7 +550,7 @@ namespace CANopenNetWork_Utility
                 map[i].nodeType = CanTreeNode.treeNodeType.subindex;
 
                 map[i].var_SubIndex = (byte)(i + 1);
-                map[i].var_DataType = 0x0007;
+                map[i].var_DataType = (int)Objdict.DataType.UNSIGNED32;
                 map[i].var_Index = PDO_Mapping.var_Index;
                 PDO_Mapping.Nodes.Add(map[i]);
             }
@@ -560,26 +560,26 @@ namespace CANopenNetWork_Utility
             CanTreeNode SDO_COMM_PARAM = new CanTreeNode("0022-SDO_COMM_PAR");
             SDO_COMM_PARAM.nodeType = CanTreeNode.treeNodeType.main_index;
             SDO_COMM_PARAM.var_Index = 0x22;
-            SDO_COMM_PARAM.var_Type = 0x0009;
+            SDO_COMM_PARAM.var_Type = Objdict.RECORD;
             SDO_COMM_PARAM.var_DataType = 0x22;
            
 
             CanTreeNode var_SdoNum = new CanTreeNode("000-" + "Number of Entries");
             var_SdoNum.nodeType = CanTreeNode.treeNodeType.subindex;
             var_SdoNum.var_SubIndex= 0;
-              var_SdoNum.var_DataType= 0x0005;
+              var_SdoNum.var_DataType= (int)Objdict.DataType.UNSIGNED8;
             
 
             CanTreeNode vCOB_ID_Req = new CanTreeNode("001-" + "COB-ID Req");
             vCOB_ID_Req.nodeType = CanTreeNode.treeNodeType.subindex;
 			 vCOB_ID_Req.var_SubIndex =1;
-              vCOB_ID_Req.var_DataType= 0x0007;
+              vCOB_ID_Req.var_DataType= (int)Objdict.DataType.UNSIGNED32;
             
 
             CanTreeNode vCOB_ID_Res = new CanTreeNode("002-" + "COB-ID Res");
             vCOB_ID_Res.nodeType = CanTreeNode.treeNodeType.subindex;
 			 vCOB_ID_Res.var_SubIndex =2;
-              vCOB_ID_Res.var_DataType= 0x0007;
+              vCOB_ID_Res.var_DataType= (int)Objdict.DataType.UNSIGNED32;
 
               var_SdoNum.var_Index = SDO_COMM_PARAM.var_Index;
               vCOB_ID_Req.var_Index = SDO_COMM_PARAM.var_Index;
@@ -598,38 +598,38 @@ namespace CANopenNetWork_Utility
             CanTreeNode Identity = new CanTreeNode("0023-IDENTITY");
             Identity.nodeType = CanTreeNode.treeNodeType.main_index;
             Identity.var_Index = 0x0023;
-            Identity.var_Type = 0x0009;
+            Identity.var_Type = Objdict.RECORD;
             Identity.var_DataType = 0x0023;
             
 
             CanTreeNode PDO_var_number = new CanTreeNode("000-" + "Number of Entries");
             PDO_var_number.nodeType = CanTreeNode.treeNodeType.subindex;
             PDO_var_number.var_SubIndex = 0;
-            PDO_var_number.var_DataType = 0x0005;
+            PDO_var_number.var_DataType = (int)Objdict.DataType.UNSIGNED8;
 
 
             CanTreeNode vendorID = new CanTreeNode("001-" + "Vendor ID");
             vendorID.nodeType = CanTreeNode.treeNodeType.subindex;
             vendorID.var_SubIndex = 1;
-            vendorID.var_DataType = 0x0007;
+            vendorID.var_DataType = (int)Objdict.DataType.UNSIGNED32;
 
 
             CanTreeNode productCode = new CanTreeNode("002-" + "Product Code");
             productCode.nodeType = CanTreeNode.treeNodeType.subindex;
             productCode.var_SubIndex = 2;
-            productCode.var_DataType = 0x0007;
+            productCode.var_DataType = (int)Objdict.DataType.UNSIGNED32;
 
 
             CanTreeNode revisionNumber = new CanTreeNode("003-" + "Revision Number");
             revisionNumber.nodeType = CanTreeNode.treeNodeType.subindex;
             revisionNumber.var_SubIndex = 3;
-            revisionNumber.var_DataType = 0x0007;
+            revisionNumber.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             
 
             CanTreeNode serialNumber = new CanTreeNode("004-" + "Serial Number");
             serialNumber.nodeType = CanTreeNode.treeNodeType.subindex;
             serialNumber.var_SubIndex = 4;
-            serialNumber.var_DataType = 0x0007;
+            serialNumber.var_DataType = (int)Objdict.DataType.UNSIGNED32;
 
             PDO_var_number.var_Index = Identity.var_Index;
             vendorID.var_Index = Identity.var_Index;
@@ -689,7 +689,7 @@ namespace CANopenNetWork_Utility
                 tmpnode = node_DateType.GetChildNodeByName(i.ToString());
                 if (tmpnode != null)
                 {
-                    tmpnode.var_Type = 0x07;
+                    tmpnode.var_Type = Objdict.VAR;
                     tmpnode.var_DataType = tmpnode.var_Index;
                 }
             }
@@ -796,16 +796,16 @@ namespace CANopenNetWork_Utility
             device_Type.nodeType = CanTreeNode.treeNodeType.main_index;
             device_Type.var_Index = 4096;
             device_Type.var_Name = "Device Type";
-            device_Type.var_Type = 0x07;
-            device_Type.var_DataType = 0x0007;
+            device_Type.var_Type = Objdict.VAR;
+            device_Type.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             CanTreeNode device_Type_0 = new CanTreeNode("000" + "-" + device_Type.var_Name);
             device_Type_0.nodeType = CanTreeNode.treeNodeType.subindex;
             device_Type_0.var_SubIndex = 0;
             device_Type_0.var_Value = 0;
             device_Type_0.var_Access = Objdict.Access.Read_Only;
             device_Type_0.var_Index = 0x1000;
-            device_Type_0.var_Type = 0x07;
-            device_Type_0.var_DataType = 0x0007;
+            device_Type_0.var_Type = Objdict.VAR;
+            device_Type_0.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             device_Type_0.Name = "0";
 
             device_Type.Nodes.Add(device_Type_0);
@@ -821,7 +821,7 @@ namespace CANopenNetWork_Utility
             error_Register_0.var_Name = "Error Register";
             error_Register_0.var_Access = Objdict.Access.Read_Only;
             error_Register_0.var_Index = 4097;
-            error_Register_0.var_Type = 0x07;
+            error_Register_0.var_Type = Objdict.VAR;
             error_Register_0.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             error_Register_0.var_PdoMapping = 0;
 
@@ -830,7 +830,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode identi = new CanTreeNode("1018-Identity");
             identi.nodeType = CanTreeNode.treeNodeType.main_index;
             identi.var_Index = 4120;
-            identi.var_Type = 0x09;
+            identi.var_Type = Objdict.RECORD;
             identi.var_DataType = 0x23;
             identi.var_Name = "Identity";
             CanTreeNode identi_0 = new CanTreeNode("000-" + "Number of Entries");
@@ -839,7 +839,7 @@ namespace CANopenNetWork_Utility
             identi_0.var_Value = 4;
             identi_0.var_Index = 4120;
             identi_0.var_Access = Objdict.Access.Read_Only;
-            identi_0.var_Type = 0x07;
+            identi_0.var_Type = Objdict.VAR;
             identi_0.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             identi_0.Name = identi_0.var_SubIndex.ToString();
 
@@ -848,8 +848,8 @@ namespace CANopenNetWork_Utility
             identi_1.var_SubIndex = 1;
             identi_1.var_Index = 4120;
             identi_1.var_Access = Objdict.Access.Read_Only;
-            identi_1.var_Type = 0x07;
-            identi_1.var_DataType = 0x07;
+            identi_1.var_Type = Objdict.VAR;
+            identi_1.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             identi_1.Name = identi_1.var_SubIndex.ToString();
 
             CanTreeNode identi_2 = new CanTreeNode("002" + "-" + "Produce Code");
@@ -857,8 +857,8 @@ namespace CANopenNetWork_Utility
             identi_2.var_SubIndex = 2;
             identi_2.var_Index = 4120;
             identi_2.var_Access = Objdict.Access.Read_Only;
-            identi_2.var_Type = 0x07;
-            identi_2.var_DataType = 0x07;
+            identi_2.var_Type = Objdict.VAR;
+            identi_2.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             identi_2.Name = identi_2.var_SubIndex.ToString();
 
             CanTreeNode identi_3 = new CanTreeNode("003" + "-" + "Revision number");
@@ -866,8 +866,8 @@ namespace CANopenNetWork_Utility
             identi_3.var_SubIndex = 3;
             identi_3.var_Index = 4120;
             identi_3.var_Access = Objdict.Access.Read_Only;
-            identi_3.var_Type = 0x07;
-            identi_3.var_DataType = 0x07;
+            identi_3.var_Type = Objdict.VAR;
+            identi_3.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             identi_3.Name = identi_3.var_SubIndex.ToString();
 
             CanTreeNode identi_4 = new CanTreeNode("004" + "-" + "Serial number");
@@ -875,8 +875,8 @@ namespace CANopenNetWork_Utility
             identi_4.var_SubIndex = 4;
             identi_4.var_Index = 4120;
             identi_4.var_Access = Objdict.Access.Read_Only;
-            identi_4.var_Type = 0x07;
-            identi_4.var_DataType = 0x07;
+            identi_4.var_Type = Objdict.VAR;
+            identi_4.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             identi_4.Name = identi_4.var_SubIndex.ToString();
 
 
@@ -930,8 +930,8 @@ namespace CANopenNetWork_Utility
                 guardTime_0.var_Name = "Guard Time";
                 guardTime_0.var_Index = 0x100C;
                 guardTime_0.var_SubIndex = 0;
-                guardTime_0.var_Access = Objdict.Access.Read_Write;              guardTime_0.var_Type=0x07;
-                guardTime_0.var_DataType = 0x07;
+                guardTime_0.var_Access = Objdict.Access.Read_Write;              guardTime_0.var_Type=Objdict.VAR;
+                guardTime_0.var_DataType = (int)Objdict.DataType.UNSIGNED32;
                 guardTime.Nodes.Add(guardTime_0);
 
                 guardTime = new CanTreeNode();
@@ -948,8 +948,8 @@ namespace CANopenNetWork_Utility
                 guardTime_0.var_Name = "Life Time Factor";
                 guardTime_0.var_Index = 0x100D;
                 guardTime_0.var_SubIndex = 0;
-                guardTime_0.var_Access = Objdict.Access.Read_Write; guardTime_0.var_Type = 0x07;
-                guardTime_0.var_DataType = 0x07;
+                guardTime_0.var_Access = Objdict.Access.Read_Write; guardTime_0.var_Type = Objdict.VAR;
+                guardTime_0.var_DataType = (int)Objdict.DataType.UNSIGNED32;
                 guardTime.Nodes.Add(guardTime_0);
             }
             if (infor.isGenSYNC)
@@ -970,8 +970,8 @@ namespace CANopenNetWork_Utility
                 sync_0.var_Index = 0x1005;
                 sync_0.var_SubIndex = 0;
                 sync_0.var_Access = Objdict.Access.Read_Write;
-                sync_0.var_Type =  0x07;
-                sync_0.var_DataType =  0x07;
+                sync_0.var_Type =  Objdict.VAR;
+                sync_0.var_DataType =  (int)Objdict.DataType.UNSIGNED32;
               
                 sync.Nodes.Add(sync_0);
 
@@ -989,8 +989,8 @@ namespace CANopenNetWork_Utility
                 sync_0.var_Index = 0x1006;
                 sync_0.var_SubIndex = 0;
                 sync_0.var_Access = Objdict.Access.Read_Write;
-                sync_0.var_Type =  0x07;
-                sync_0.var_DataType =  0x07;
+                sync_0.var_Type =  Objdict.VAR;
+                sync_0.var_DataType =  (int)Objdict.DataType.UNSIGNED32;
 
                 sync.Nodes.Add(sync_0);
 
@@ -1008,8 +1008,8 @@ namespace CANopenNetWork_Utility
                 sync_0.var_Index = 0x1007;
                 sync_0.var_SubIndex = 0;
                 sync_0.var_Access = Objdict.Access.Read_Write;
-                sync_0.var_Type =  0x07;
-                sync_0.var_DataType =  0x07;
+                sync_0.var_Type =  Objdict.VAR;
+                sync_0.var_DataType =  (int)Objdict.DataType.UNSIGNED32;
 
                 sync.Nodes.Add(sync_0);
             }
@@ -2053,12 +2053,12 @@ namespace CANopenNetWork_Utility
             pdo.ContextMenuStrip.Items.Add(remveItem);
 
             pdo.nodeType = CanTreeNode.treeNodeType.main_index;
-            pdo.var_Type = 0x09;
+            pdo.var_Type = Objdict.RECORD;
             pdo.var_DataType = 0x20;
             CanTreeNode subIndex0 = new CanTreeNode();
             subIndex0.nodeType = CanTreeNode.treeNodeType.subindex;
             subIndex0.var_SubIndex = 0;
-            subIndex0.var_DataType = 0x05;
+            subIndex0.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             subIndex0.var_Value = 5;
             subIndex0.Name = "0";
 
@@ -2066,14 +2066,14 @@ namespace CANopenNetWork_Utility
             CanTreeNode subIndex1 = new CanTreeNode();
             subIndex1.nodeType = CanTreeNode.treeNodeType.subindex;
             subIndex1.var_SubIndex = 1;
-            subIndex1.var_DataType = 0x07;
+            subIndex1.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             subIndex1.var_Value = 0;
             subIndex1.Name = "1";
 
             CanTreeNode subIndex2 = new CanTreeNode();
             subIndex2.nodeType = CanTreeNode.treeNodeType.subindex;
             subIndex2.var_SubIndex = 2;
-            subIndex2.var_DataType = 0x05;
+            subIndex2.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             subIndex2.var_Value = 0;
             subIndex2.Name = "2";
 
@@ -2081,7 +2081,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode subIndex3 = new CanTreeNode();
             subIndex3.nodeType = CanTreeNode.treeNodeType.subindex;
             subIndex3.var_SubIndex = 3;
-            subIndex3.var_DataType = 0x06;
+            subIndex3.var_DataType = (int)Objdict.DataType.UNSIGNED16;
             subIndex3.var_Value = 0;
             subIndex3.Name = "3";
 
@@ -2089,7 +2089,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode subIndex4 = new CanTreeNode();
             subIndex4.nodeType = CanTreeNode.treeNodeType.subindex;
             subIndex4.var_SubIndex = 4;
-            subIndex4.var_DataType = 0x05;
+            subIndex4.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             subIndex4.var_Value = 0;
             subIndex4.Name = "4";
 
@@ -2097,7 +2097,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode subIndex5 = new CanTreeNode();
             subIndex5.nodeType = CanTreeNode.treeNodeType.subindex;
             subIndex5.var_SubIndex = 5;
-            subIndex5.var_DataType = 0x06;
+            subIndex5.var_DataType = (int)Objdict.DataType.UNSIGNED16;
             subIndex5.var_Value = 0;
             subIndex5.Name = "5";
 
@@ -2218,8 +2218,8 @@ namespace CANopenNetWork_Utility
             PdoMap.ContextMenuStrip.Items.Add(newMapItem);
             PdoMap.ContextMenuStrip.Items.Add(removeMapItem);
             PdoMap.nodeType = CanTreeNode.treeNodeType.main_index;
-            PdoMap.var_Type = 0x08;
-            PdoMap.var_DataType = 0x07;
+            PdoMap.var_Type = Objdict.ARRAY;
+            PdoMap.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             // The mapping index is always the parameter index plus 0x200 (0x1400 becomes 0x1600,
             // 0x1800 becomes 0x1A00). menu_Remove_Click relies on this offset to remove the pair
             // together.
@@ -2246,7 +2246,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode subMapIndex0 = new CanTreeNode();
             subMapIndex0.nodeType = CanTreeNode.treeNodeType.subindex;
             subMapIndex0.var_SubIndex = 0;
-            subMapIndex0.var_DataType = 0x05;
+            subMapIndex0.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             subMapIndex0.var_Value = 0x01;
             // CurrentTreeNode here is PdoMap, which was just assigned, so the sub-entries take the
             // mapping index.
@@ -2259,7 +2259,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode subMapIndex1 = new CanTreeNode();
             subMapIndex1.nodeType = CanTreeNode.treeNodeType.subindex;
             subMapIndex1.var_SubIndex = 1;
-            subMapIndex1.var_DataType = 0x07;
+            subMapIndex1.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             subMapIndex1.var_Value = 0;
             subMapIndex1.var_Index = CurrentTreeNode.var_Index;
             subMapIndex1.Text = "001-mapping0";
@@ -2282,25 +2282,25 @@ namespace CANopenNetWork_Utility
             menu.Click += new EventHandler(menu_Remove_Click);
             sdoNode.ContextMenuStrip.Items.Add(menu);
             sdoNode.nodeType = CanTreeNode.treeNodeType.main_index;
-            sdoNode.var_Type = 0x09;
+            sdoNode.var_Type = Objdict.RECORD;
             sdoNode.var_DataType = 0x02;
             CanTreeNode subsdoIndex0 = new CanTreeNode();
             subsdoIndex0.nodeType = CanTreeNode.treeNodeType.subindex;
             subsdoIndex0.var_SubIndex = 0;
-            subsdoIndex0.var_DataType = 0x05;
+            subsdoIndex0.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             sdoNode.var_Value = 2;
             CanTreeNode subsdoIndex1 = new CanTreeNode();
             subsdoIndex1.nodeType = CanTreeNode.treeNodeType.subindex;
             subsdoIndex1.var_SubIndex = 1;
-            subsdoIndex1.var_DataType = 0x07;
+            subsdoIndex1.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             CanTreeNode subsdoIndex2 = new CanTreeNode();
             subsdoIndex2.nodeType = CanTreeNode.treeNodeType.subindex;
             subsdoIndex2.var_SubIndex = 2;
-            subsdoIndex2.var_DataType = 0x07;
+            subsdoIndex2.var_DataType = (int)Objdict.DataType.UNSIGNED32;
             CanTreeNode subsdoIndex3 = new CanTreeNode();
             subsdoIndex3.nodeType = CanTreeNode.treeNodeType.subindex;
             subsdoIndex3.var_SubIndex = 3;
-            subsdoIndex3.var_DataType = 0x05;
+            subsdoIndex3.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             subsdoIndex3.var_Value = 0;
             CanTreeNode[] subSDOIndex = { subsdoIndex0, subsdoIndex1, subsdoIndex2, subsdoIndex3 };
 
@@ -2518,7 +2518,7 @@ namespace CANopenNetWork_Utility
                 csNode.var_SubIndex = (byte)(pNode.Nodes.Count);
                 csNode.Name = csNode.var_SubIndex.ToString();
                 csNode.var_Name = pNode.var_Name + csNode.Name;
-                csNode.var_Type = 7;
+                csNode.var_Type = Objdict.VAR;
                 csNode.var_DataType = ((CanTreeNode)pNode.Nodes[1]).var_DataType;
 
                 string displayStr;
@@ -2558,18 +2558,18 @@ namespace CANopenNetWork_Utility
                     sNode.var_Name = CurrentTreeNode.Nodes.Count.ToString();
                     sNode.var_SubIndex = (byte)(CurrentTreeNode.Nodes.Count);
                     sNode.var_Value = (int)0;
-                    sNode.var_Type = 7;
-                    sNode.var_DataType = 5;
+                    sNode.var_Type = Objdict.VAR;
+                    sNode.var_DataType = (int)Objdict.DataType.UNSIGNED8;
                     sNode.Name = "0";
                     CurrentTreeNode.Nodes.Add(sNode);
                 }
                 CanTreeNode newVarInfor = new CanTreeNode(string.Format("{0:X3}", m_currentTreeNode.Nodes.Count) + "-" + m_currentTreeNode.var_Name + (m_currentTreeNode.Nodes.Count).ToString());
                 newVarInfor.var_Index = m_currentTreeNode.var_Index;
-                newVarInfor.var_Type = 7;
+                newVarInfor.var_Type = Objdict.VAR;
                 newVarInfor.var_Access = Objdict.Access.Read_Write;
                 newVarInfor.Name = (m_currentTreeNode.Nodes.Count + 1).ToString();
                 newVarInfor.nodeType = CanTreeNode.treeNodeType.subindex;
-                newVarInfor.var_DataType = 5;
+                newVarInfor.var_DataType = (int)Objdict.DataType.UNSIGNED8;
                 newVarInfor.var_Value = (int)0;
                 newVarInfor.var_Name = m_currentTreeNode.var_Name + m_currentTreeNode.Nodes.Count.ToString();
                 newVarInfor.var_SubIndex = (byte)(m_currentTreeNode.Nodes.Count);
@@ -2598,10 +2598,10 @@ namespace CANopenNetWork_Utility
                 {
                     CanTreeNode newVarInfor = new CanTreeNode(string.Format("{0:X3}", m_currentTreeNode.Nodes.Count) + "-" + m_currentTreeNode.var_Name + (m_currentTreeNode.Nodes.Count).ToString());
                     newVarInfor.var_Index = m_currentTreeNode.var_Index;
-                    newVarInfor.var_Type = 7;
+                    newVarInfor.var_Type = Objdict.VAR;
                     newVarInfor.var_Access = Objdict.Access.Read_Write;
                     newVarInfor.nodeType = CanTreeNode.treeNodeType.subindex;
-                    newVarInfor.var_DataType = 7;
+                    newVarInfor.var_DataType = (int)Objdict.DataType.UNSIGNED32;
                     newVarInfor.var_Value = (int)0;
                     newVarInfor.var_Name = m_currentTreeNode.var_Name + m_currentTreeNode.Nodes.Count.ToString();
                     newVarInfor.Text = string.Format("{0:X3}", m_currentTreeNode.Nodes.Count) + "-mapping" + (m_currentTreeNode.Nodes.Count - 1).ToString();
@@ -2657,7 +2657,7 @@ namespace CANopenNetWork_Utility
                     subNode1.var_Value = varInfor.var_Number;
                     subNode1.nodeType = CanTreeNode.treeNodeType.subindex;
                     subNode1.var_Access = Objdict.Access.Read_Only;
-                    subNode1.var_Type = 7;
+                    subNode1.var_Type = Objdict.VAR;
                     subNode1.var_DataType = (int)Objdict.DataType.UNSIGNED8;
                     subNode1.Name = 0.ToString();
                     mapRootNode.Nodes.Add(subNode1);
@@ -2666,7 +2666,7 @@ namespace CANopenNetWork_Utility
                     {
                         subNodes[i] = new CanTreeNode();
                         subNodes[i].m_DataInfor = varInfor;
-                        subNodes[i].var_Type = 7;
+                        subNodes[i].var_Type = Objdict.VAR;
                         subNodes[i].var_SubIndex = (byte)(i + 1);
                         subNodes[i].var_Name = varInfor.var_Name;
                         subNodes[i].Text = string.Format("{0:X3}", i + 1) + "-" + varInfor.var_Name + i.ToString();
@@ -2800,7 +2800,7 @@ namespace CANopenNetWork_Utility
                 node.Text = "00" + Convert.ToString(index, 16) + "-" + name;
                 node.Name = index.ToString();
                 node.var_Name = name;
-                node.var_Type = 9;
+                node.var_Type = Objdict.RECORD;
 
                 node.nodeType = CanTreeNode.treeNodeType.main_index;
                 node.var_Index = index;
@@ -3350,11 +3350,11 @@ namespace CANopenNetWork_Utility
                             mainForm.main_IndexView.cmDataType.Visible = true;
                             mainForm.main_IndexView.cmDataType.Enabled = true;
                         }
-                        else if (CurrentTreeNode.var_Type == 9)
+                        else if (CurrentTreeNode.var_Type == Objdict.RECORD)
                         {
                             mainForm.main_IndexView.cmDataType.Text = GetSegMenetNode(0x0000).GetChildNodeByName(CurrentTreeNode.var_DataType.ToString())?.var_Name;
                         }
-                        else if (CurrentTreeNode.var_Type == 7)
+                        else if (CurrentTreeNode.var_Type == Objdict.VAR)
                         {
                             mainForm.main_IndexView.cmDataType.Visible = false;
                             mainForm.main_IndexView.cmTpye.Visible = false;
@@ -3437,7 +3437,7 @@ namespace CANopenNetWork_Utility
                         || GetSegMenetNode(CurrentTreeNode.var_Index) == current_CanPort.m_CanPortTreeRoot.GetChildNodeByName("TPDO_Mapping"))
                     {
                         mainForm.sub_IndexView.btnHD.Visible = false;
-                        if (CurrentTreeNode.var_SubIndex != 0 || ((CanTreeNode)CurrentTreeNode.Parent).var_Type == 7)
+                        if (CurrentTreeNode.var_SubIndex != 0 || ((CanTreeNode)CurrentTreeNode.Parent).var_Type == Objdict.VAR)
                         {
                             mainForm.sub_IndexView.cmmappingvar.Visible = true;
                             mainForm.sub_IndexView.cmmappingvar.Items.Clear();
@@ -3445,7 +3445,7 @@ namespace CANopenNetWork_Utility
                             mainForm.sub_IndexView.txtVarName.ReadOnly = false;
                             mainForm.sub_IndexView.txtVarValue.ReadOnly = false;
                             mainForm.sub_IndexView.cmVarAccess.Enabled = true;
-                            if (((CanTreeNode)CurrentTreeNode.Parent).var_Type != 9 && ((CanTreeNode)CurrentTreeNode.Parent).var_Type != 8)
+                            if (((CanTreeNode)CurrentTreeNode.Parent).var_Type != Objdict.RECORD && ((CanTreeNode)CurrentTreeNode.Parent).var_Type != Objdict.ARRAY)
                             {
                                 mainForm.sub_IndexView.cmDataType.Enabled = true;
                             }
@@ -3504,7 +3504,7 @@ namespace CANopenNetWork_Utility
                     }
                     else if (GetSegMenetNode(CurrentTreeNode.var_Index) == current_CanPort.m_CanPortTreeRoot.GetChildNodeByName("Communication_Parameters"))
                     {
-                        if (((CanTreeNode)CurrentTreeNode.Parent).var_Type == 9 || ((CanTreeNode)CurrentTreeNode.Parent).var_Type == 8)
+                        if (((CanTreeNode)CurrentTreeNode.Parent).var_Type == Objdict.RECORD || ((CanTreeNode)CurrentTreeNode.Parent).var_Type == Objdict.ARRAY)
                         {
                             if (CurrentTreeNode.Index > 0)
                             {
@@ -3513,7 +3513,7 @@ namespace CANopenNetWork_Utility
                                 mainForm.sub_IndexView.txtVarValue.Enabled = true;
                             }
                         }
-                        else if (((CanTreeNode)CurrentTreeNode.Parent).var_Type == 7)
+                        else if (((CanTreeNode)CurrentTreeNode.Parent).var_Type == Objdict.VAR)
                         {
                             mainForm.sub_IndexView.btnHD.Visible = true;
                             mainForm.sub_IndexView.btnHD.Enabled = true;
