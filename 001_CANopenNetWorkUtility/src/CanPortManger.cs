@@ -467,7 +467,7 @@ namespace CANopenNetWork_Utility
             PDO_COMM_PARAM.nodeType = CanTreeNode.treeNodeType.main_index;
             PDO_COMM_PARAM.var_Type = Objdict.RECORD;
             PDO_COMM_PARAM.var_DataType = 0x0020;
-            PDO_COMM_PARAM.var_Index = 32;
+            PDO_COMM_PARAM.var_Index = 0x20;
             
 
             CanTreeNode var_number = new CanTreeNode("000-" + "Number of Entries");
@@ -794,7 +794,7 @@ namespace CANopenNetWork_Utility
 
             CanTreeNode device_Type = new CanTreeNode("1000-Device Type");
             device_Type.nodeType = CanTreeNode.treeNodeType.main_index;
-            device_Type.var_Index = 4096;
+            device_Type.var_Index = 0x1000;
             device_Type.var_Name = "Device Type";
             device_Type.var_Type = Objdict.VAR;
             device_Type.var_DataType = (int)Objdict.DataType.UNSIGNED32;
@@ -813,14 +813,14 @@ namespace CANopenNetWork_Utility
 
             CanTreeNode error_Register = new CanTreeNode("1001-Error Register");
             error_Register.nodeType = CanTreeNode.treeNodeType.main_index;
-            error_Register.var_Index = 4097;
+            error_Register.var_Index = 0x1001;
             CanTreeNode error_Register_0 = new CanTreeNode("000" + "-" + "Error Register");
             error_Register_0.nodeType = CanTreeNode.treeNodeType.subindex;
             error_Register_0.var_SubIndex = 0;
             error_Register_0.var_Value = 0;
             error_Register_0.var_Name = "Error Register";
             error_Register_0.var_Access = Objdict.Access.Read_Only;
-            error_Register_0.var_Index = 4097;
+            error_Register_0.var_Index = 0x1001;
             error_Register_0.var_Type = Objdict.VAR;
             error_Register_0.var_DataType = (int)Objdict.DataType.UNSIGNED8;
             error_Register_0.var_PdoMapping = 0;
@@ -829,7 +829,7 @@ namespace CANopenNetWork_Utility
 
             CanTreeNode identi = new CanTreeNode("1018-Identity");
             identi.nodeType = CanTreeNode.treeNodeType.main_index;
-            identi.var_Index = 4120;
+            identi.var_Index = 0x1018;
             identi.var_Type = Objdict.RECORD;
             identi.var_DataType = 0x23;
             identi.var_Name = "Identity";
@@ -837,7 +837,7 @@ namespace CANopenNetWork_Utility
             identi_0.nodeType = CanTreeNode.treeNodeType.subindex;
             identi_0.var_SubIndex = 0;
             identi_0.var_Value = 4;
-            identi_0.var_Index = 4120;
+            identi_0.var_Index = 0x1018;
             identi_0.var_Access = Objdict.Access.Read_Only;
             identi_0.var_Type = Objdict.VAR;
             identi_0.var_DataType = (int)Objdict.DataType.UNSIGNED8;
@@ -846,7 +846,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode identi_1 = new CanTreeNode("001" + "-" + "Vendor ID");
             identi_1.nodeType = CanTreeNode.treeNodeType.subindex;
             identi_1.var_SubIndex = 1;
-            identi_1.var_Index = 4120;
+            identi_1.var_Index = 0x1018;
             identi_1.var_Access = Objdict.Access.Read_Only;
             identi_1.var_Type = Objdict.VAR;
             identi_1.var_DataType = (int)Objdict.DataType.UNSIGNED32;
@@ -855,7 +855,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode identi_2 = new CanTreeNode("002" + "-" + "Produce Code");
             identi_2.nodeType = CanTreeNode.treeNodeType.subindex;
             identi_2.var_SubIndex = 2;
-            identi_2.var_Index = 4120;
+            identi_2.var_Index = 0x1018;
             identi_2.var_Access = Objdict.Access.Read_Only;
             identi_2.var_Type = Objdict.VAR;
             identi_2.var_DataType = (int)Objdict.DataType.UNSIGNED32;
@@ -864,7 +864,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode identi_3 = new CanTreeNode("003" + "-" + "Revision number");
             identi_3.nodeType = CanTreeNode.treeNodeType.subindex;
             identi_3.var_SubIndex = 3;
-            identi_3.var_Index = 4120;
+            identi_3.var_Index = 0x1018;
             identi_3.var_Access = Objdict.Access.Read_Only;
             identi_3.var_Type = Objdict.VAR;
             identi_3.var_DataType = (int)Objdict.DataType.UNSIGNED32;
@@ -873,7 +873,7 @@ namespace CANopenNetWork_Utility
             CanTreeNode identi_4 = new CanTreeNode("004" + "-" + "Serial number");
             identi_4.nodeType = CanTreeNode.treeNodeType.subindex;
             identi_4.var_SubIndex = 4;
-            identi_4.var_Index = 4120;
+            identi_4.var_Index = 0x1018;
             identi_4.var_Access = Objdict.Access.Read_Only;
             identi_4.var_Type = Objdict.VAR;
             identi_4.var_DataType = (int)Objdict.DataType.UNSIGNED32;
@@ -1638,12 +1638,11 @@ namespace CANopenNetWork_Utility
         //(CanOpen)create a new data type on the tree
         public void Create_NewDataTpye_Click(object sender, System.EventArgs e)
         {
-            ushort index = 0;
-            index = 0x0040;
+            ushort index = 0x0040;
             // The dialog is offered the first free user type index from 0x40 upward.
             for (; index < 0x0FFF; index++)
             {
-                if (GetSegMenetNode(0u).GetChildNodeByName(index.ToString()) == null)
+                if (GetSegMenetNode(0x0000).GetChildNodeByName(index.ToString()) == null)
                 {
                     break;
                 }
@@ -2345,7 +2344,7 @@ namespace CANopenNetWork_Utility
             else if (sdoType == 1)
             {
                 tmpIndex = 0x1280;
-                for (; tmpIndex <= (Int32)0x12ff; tmpIndex++)
+                for (; tmpIndex <= 0x12ff; tmpIndex++)
                 {
                     if (GetIndexNode(tmpIndex) == null)
                     {
@@ -2557,7 +2556,7 @@ namespace CANopenNetWork_Utility
                     sNode.var_Index = CurrentTreeNode.var_Index;
                     sNode.var_Name = CurrentTreeNode.Nodes.Count.ToString();
                     sNode.var_SubIndex = (byte)(CurrentTreeNode.Nodes.Count);
-                    sNode.var_Value = (int)0;
+                    sNode.var_Value = 0;
                     sNode.var_Type = Objdict.VAR;
                     sNode.var_DataType = (int)Objdict.DataType.UNSIGNED8;
                     sNode.Name = "0";
@@ -2570,7 +2569,7 @@ namespace CANopenNetWork_Utility
                 newVarInfor.Name = (m_currentTreeNode.Nodes.Count + 1).ToString();
                 newVarInfor.nodeType = CanTreeNode.treeNodeType.subindex;
                 newVarInfor.var_DataType = (int)Objdict.DataType.UNSIGNED8;
-                newVarInfor.var_Value = (int)0;
+                newVarInfor.var_Value = 0;
                 newVarInfor.var_Name = m_currentTreeNode.var_Name + m_currentTreeNode.Nodes.Count.ToString();
                 newVarInfor.var_SubIndex = (byte)(m_currentTreeNode.Nodes.Count);
 
@@ -2602,7 +2601,7 @@ namespace CANopenNetWork_Utility
                     newVarInfor.var_Access = Objdict.Access.Read_Write;
                     newVarInfor.nodeType = CanTreeNode.treeNodeType.subindex;
                     newVarInfor.var_DataType = (int)Objdict.DataType.UNSIGNED32;
-                    newVarInfor.var_Value = (int)0;
+                    newVarInfor.var_Value = 0;
                     newVarInfor.var_Name = m_currentTreeNode.var_Name + m_currentTreeNode.Nodes.Count.ToString();
                     newVarInfor.Text = string.Format("{0:X3}", m_currentTreeNode.Nodes.Count) + "-mapping" + (m_currentTreeNode.Nodes.Count - 1).ToString();
                     newVarInfor.var_SubIndex = (byte)(m_currentTreeNode.Nodes.Count);
@@ -2659,7 +2658,7 @@ namespace CANopenNetWork_Utility
                     subNode1.var_Access = Objdict.Access.Read_Only;
                     subNode1.var_Type = Objdict.VAR;
                     subNode1.var_DataType = (int)Objdict.DataType.UNSIGNED8;
-                    subNode1.Name = 0.ToString();
+                    subNode1.Name = "0";
                     mapRootNode.Nodes.Add(subNode1);
                     CanTreeNode[] subNodes = new CanTreeNode[varInfor.var_Number];
                     for (byte i = 0; i < varInfor.var_Number; ++i)
@@ -2692,7 +2691,7 @@ namespace CANopenNetWork_Utility
                     subNode.var_Value = tmpNode.Nodes.Count - 1;
                     subNode.var_Index = mapRootNode.var_Index;
                     subNode.var_SubIndex = 0;
-                    subNode.Name = 0.ToString();
+                    subNode.Name = "0";
 
                     CanTreeNode[] subNodes1 = new CanTreeNode[tmpNode.Nodes.Count - 1];
 
@@ -2705,12 +2704,12 @@ namespace CANopenNetWork_Utility
                         subNodes1[i].var_SubIndex = (byte)(i + 1);
                         subNodes1[i].Name = subNodes1[i].var_SubIndex.ToString();
                         subNodes1[i].var_Type = (int)Objdict.TreeNodeType.variable;
-                        subNodes1[i].var_DataType = (int)((CanTreeNode)tmpNode.Nodes[i + 1]).var_DataType;
+                        subNodes1[i].var_DataType = ((CanTreeNode)tmpNode.Nodes[i + 1]).var_DataType;
                         subNodes1[i].var_Value = 0;
                         subNodes1[i].var_PdoMapping = 1;
                         subNodes1[i].nodeType = CanTreeNode.treeNodeType.subindex;
                         subNodes1[i].var_Name = ((CanTreeNode)GetSegMenetNode(0x0000).GetChildNodeByName(varInfor.var_DataType.ToString()).Nodes[i + 1]).var_Name;
-                        subNodes1[i].Text = string.Format("{0:X3}", i + 1).ToString() + "-" + subNodes1[i].var_Name;
+                        subNodes1[i].Text = string.Format("{0:X3}", i + 1) + "-" + subNodes1[i].var_Name;
                         subNodes1[i].Name = subNodes1[i].var_SubIndex.ToString();
                         mapRootNode.Nodes.Add(subNodes1[i]);
                     }
@@ -2745,7 +2744,7 @@ namespace CANopenNetWork_Utility
             newNode.ContextMenu.MenuItems.Add(removeItem);
 
 
-            CanTreeNode rootnode = (CanTreeNode)current_CanPort.CanPortTreeRoot.GetChildNodeByName("Manufacture_Segment");
+            CanTreeNode rootnode = current_CanPort.CanPortTreeRoot.GetChildNodeByName("Manufacture_Segment");
             Boolean isInsert = false;
             // The new variable is inserted before the first sibling with a larger index, or
             // appended, so the manufacturer segment stays sorted.
@@ -2783,7 +2782,7 @@ namespace CANopenNetWork_Utility
             
             if ((current_CanPort.CanPortTreeRoot.GetChildNodeByName("Data_Type")).GetChildNodeByName(index.ToString()) == null)
             {
-                CanTreeNode root = (CanTreeNode)current_CanPort.CanPortTreeRoot.GetChildNodeByName("Data_Type");
+                CanTreeNode root = current_CanPort.CanPortTreeRoot.GetChildNodeByName("Data_Type");
 
                 CanTreeNode node = new CanTreeNode();
                 node.ContextMenuStrip = new ContextMenuStrip();
@@ -3620,9 +3619,9 @@ namespace CANopenNetWork_Utility
         //(CanOpen)return the data type of a specific mapping variable
         public int GetDataType(ushort index, byte subindex)
         {
-            if ((GetSubIndexNode(index, subindex) as CanTreeNode) != null)
+            if (GetSubIndexNode(index, subindex) != null)
             {
-                return (GetSubIndexNode(index, subindex) as CanTreeNode).var_DataType;
+                return GetSubIndexNode(index, subindex).var_DataType;
             }
             else
             {
@@ -3634,9 +3633,7 @@ namespace CANopenNetWork_Utility
         //(CanOpen) get the IndexInfor of a complex data type
         public CanTreeNode GetStuctTypeRootNode(string name)
         {
-            CanTreeNode gnode = new CanTreeNode();
-            gnode = current_CanPort.CanPortTreeRoot.GetChildNodeByName("Data_Type").GetChildNodeByName(name);
-            return gnode;
+            return current_CanPort.CanPortTreeRoot.GetChildNodeByName("Data_Type").GetChildNodeByName(name);
         }
 
         //(CanOpen) check that the input parameter is valid or not
