@@ -77,9 +77,9 @@ namespace CANopenNetWork_Utility
         private byte[] data = new byte[8];
         private byte pdatatype = 0;
 
-        private int i;
-        private int j;
-        private int m;
+        private int row;
+        private int lastRow;
+        private int firstRow;
 
         private DataTable tmpTable;
 
@@ -1694,29 +1694,27 @@ namespace CANopenNetWork_Utility
             sw.WriteLine("EDSVersion=" + current_CanPort.m_EDSFileInfor.EDSVersion);
             sw.WriteLine("Description=" + current_CanPort.m_EDSFileInfor.Description);
             
-            DateTime d;
-            d = new DateTime();
-            d = DateTime.Now;
-            string dayTime=d.ToString("HH:mm");
+            DateTime now = DateTime.Now;
+            string dayTime=now.ToString("HH:mm");
             string[] times;
-            string dayTime1;
+            string time12;
             times = dayTime.Split(':');
             // The time is converted from 24-hour to 12-hour form. For example 15:07 becomes "3:07
             // PM", 12:07 "12:07 PM" and 0:07 "12:07 AM".
             if (Convert.ToInt32(times[0].Trim()) >= 12)
             {
-                dayTime1 = Convert.ToString((Convert.ToInt32(times[0]) + 11) % 12 + 1) + ":" + times[1] + " PM";
+                time12 = Convert.ToString((Convert.ToInt32(times[0]) + 11) % 12 + 1) + ":" + times[1] + " PM";
             }
             else
             {
-                dayTime1 = Convert.ToString((Convert.ToInt32(times[0]) + 11) % 12 + 1) + ":" + times[1] + " AM";
+                time12 = Convert.ToString((Convert.ToInt32(times[0]) + 11) % 12 + 1) + ":" + times[1] + " AM";
             }
-            sw.WriteLine("CreationTime=" + dayTime1);
-            sw.WriteLine("CreationDate=" + string.Format("{0:MM-dd-yyyy}", d));
+            sw.WriteLine("CreationTime=" + time12);
+            sw.WriteLine("CreationDate=" + string.Format("{0:MM-dd-yyyy}", now));
             sw.WriteLine("CreatedBy=Advantech");
             
-            sw.WriteLine("ModificationTime=" + dayTime1);
-            sw.WriteLine("ModificationDate=" + string.Format("{0:MM-dd-yyyy}", d));
+            sw.WriteLine("ModificationTime=" + time12);
+            sw.WriteLine("ModificationDate=" + string.Format("{0:MM-dd-yyyy}", now));
             sw.WriteLine("ModifiedBy=Advantech IAG Corp");
             sw.WriteLine("");
             sw.WriteLine("[DeviceInfo]");
@@ -1770,8 +1768,8 @@ namespace CANopenNetWork_Utility
             sw.WriteLine("[MandatoryObjects]");
 
 
-            int num = 3;
-            sw.WriteLine("SupportedObjects=" + num.ToString());
+            int objectCount = 3;
+            sw.WriteLine("SupportedObjects=" + objectCount.ToString());
             sw.WriteLine("1=0x1000");
             sw.WriteLine("2=0x1001");
             sw.WriteLine("3=0x1018");
@@ -1782,7 +1780,7 @@ namespace CANopenNetWork_Utility
             sw.WriteLine("");
             sw.WriteLine("[OptionalObjects]");
             ArrayList indexs = new ArrayList();
-            num = 0;
+            objectCount = 0;
 
             foreach (CanTreeNode node in current_CanPort.CanPortTreeRoot.GetChildNodeByName("Communication_Parameters").Nodes)
             {
@@ -1790,40 +1788,40 @@ namespace CANopenNetWork_Utility
                 // left out of the optional list to avoid listing them twice.
                 if (node.var_Index != 0x1000 && node.var_Index != 0x1001 && node.var_Index != 0x1018)
                 {
-                    num++;
+                    objectCount++;
                     indexs.Add(node.var_Index);
                 }
             }
 
             foreach (CanTreeNode node in current_CanPort.CanPortTreeRoot.GetChildNodeByName("SDO_Parameters").Nodes)
             {
-                num++;
+                objectCount++;
                 indexs.Add(node.var_Index);
             }
             foreach (CanTreeNode node in current_CanPort.CanPortTreeRoot.GetChildNodeByName("RPDO_Parameters").Nodes)
             {
-                num++;
+                objectCount++;
                 indexs.Add(node.var_Index);
             }
             foreach (CanTreeNode node in current_CanPort.CanPortTreeRoot.GetChildNodeByName("RPDO_Mapping").Nodes)
             {
-                num++;
+                objectCount++;
                 indexs.Add(node.var_Index);
             }
 
             foreach (CanTreeNode node in current_CanPort.CanPortTreeRoot.GetChildNodeByName("TPDO_Parameters").Nodes)
             {
-                num++;
+                objectCount++;
                 indexs.Add(node.var_Index);
             }
 
             foreach (CanTreeNode node in current_CanPort.CanPortTreeRoot.GetChildNodeByName("TPDO_Mapping").Nodes)
             {
-                num++;
+                objectCount++;
                 indexs.Add(node.var_Index);
             }
 
-            sw.WriteLine("SupportedObjects=" + num.ToString());
+            sw.WriteLine("SupportedObjects=" + objectCount.ToString());
 
 
             for (int i = 0; i < indexs.Count; i++)
@@ -1835,15 +1833,15 @@ namespace CANopenNetWork_Utility
             sw.WriteLine("");
             sw.WriteLine("[ManufacturerObjects]");
             indexs.Clear();
-            num = 0;
+            objectCount = 0;
 
             foreach (CanTreeNode node in current_CanPort.CanPortTreeRoot.GetChildNodeByName("Manufacture_Segment").Nodes)
             {
 
-                num++;
+                objectCount++;
                 indexs.Add(node.var_Index);
             }
-            sw.WriteLine("SupportedObjects=" + num.ToString());
+            sw.WriteLine("SupportedObjects=" + objectCount.ToString());
             for (int i = 0; i < indexs.Count; i++)
             {
                 sw.WriteLine((i + 1).ToString() + "=0x" + string.Format("{0:X4}", indexs[i]));
@@ -1873,7 +1871,7 @@ namespace CANopenNetWork_Utility
         public bool WriteEDSFile(StreamWriter sw, TreeNode myNode)
         {
 
-            long l,l0;
+            long nodeIdOffset,cobIdOffset;
             foreach (CanTreeNode node in myNode.Nodes)
             {
                 // The Data Type segment is never exported, because those entries are built into
@@ -1937,8 +1935,8 @@ namespace CANopenNetWork_Utility
                         // 0x1014 is written relative to the node ID, so the exported file stays
                         // valid if the node ID changes. For example, with value 0x85 and node ID 5
                         // it writes "$NODEID+0x80".
-                        l = Convert.ToInt64(node.var_Value) - node.canPort.m_nodeID;
-                        sw.WriteLine("DefaultValue=$NODEID+0x" + string.Format("{0:X}",l));
+                        nodeIdOffset = Convert.ToInt64(node.var_Value) - node.canPort.m_nodeID;
+                        sw.WriteLine("DefaultValue=$NODEID+0x" + string.Format("{0:X}",nodeIdOffset));
 
                     }
                     else if (node.var_Index >= 0x1200 && node.var_Index < 0x1400)
@@ -1954,8 +1952,8 @@ namespace CANopenNetWork_Utility
 
                                 // Only the first server SDO (0x1200) has its COB-IDs written
                                 // relative to the node ID. Other SDO objects keep absolute values.
-                                l0 = Convert.ToInt64(node.var_Value) - node.canPort.m_nodeID;
-                                sw.WriteLine("DefaultValue=$NODEID+0x" + string.Format("{0:X}", l0));
+                                cobIdOffset = Convert.ToInt64(node.var_Value) - node.canPort.m_nodeID;
+                                sw.WriteLine("DefaultValue=$NODEID+0x" + string.Format("{0:X}", cobIdOffset));
                             }
                             else
                             {
@@ -2475,13 +2473,13 @@ namespace CANopenNetWork_Utility
         //(CanOpen)
         public void menu_ConfigPDOParameter_Click(object sender, System.EventArgs e)
         {
-            Dlg_PDOParameter g = new Dlg_PDOParameter();
+            Dlg_PDOParameter dialog = new Dlg_PDOParameter();
             mainForm.txtInfor.Items.Clear();
-            g.Left = mainForm.Left + (mainForm.Width - g.Width) / 2;
-            g.Top = mainForm.Top + (mainForm.Height - g.Height) / 2;
-            g.m_CurrentNode = CurrentTreeNode;
-            g.m_PDOParameterNode = CurrentTreeNode;
-            g.ShowDialog();
+            dialog.Left = mainForm.Left + (mainForm.Width - dialog.Width) / 2;
+            dialog.Top = mainForm.Top + (mainForm.Height - dialog.Height) / 2;
+            dialog.m_CurrentNode = CurrentTreeNode;
+            dialog.m_PDOParameterNode = CurrentTreeNode;
+            dialog.ShowDialog();
 
         }
 
@@ -3194,22 +3192,22 @@ namespace CANopenNetWork_Utility
                 // Only the rows visible in the grid are refreshed. For example, with first row 10,
                 // 5 rows shown and 100 rows in total, rows 10 to 14 are read. The upper bound is
                 // clamped to the last row.
-                m = mainForm.monitorView.dataGridView1.FirstDisplayedScrollingRowIndex;
-                j = mainForm.monitorView.dataGridView1.DisplayedRowCount(true);
-                if (j > p.mappingTable.Rows.Count)
+                firstRow = mainForm.monitorView.dataGridView1.FirstDisplayedScrollingRowIndex;
+                lastRow = mainForm.monitorView.dataGridView1.DisplayedRowCount(true);
+                if (lastRow > p.mappingTable.Rows.Count)
                 {
-                    j = p.mappingTable.Rows.Count;
+                    lastRow = p.mappingTable.Rows.Count;
                 }
-                j += m - 1;
-                if (j > p.mappingTable.Rows.Count - 1)
+                lastRow += firstRow - 1;
+                if (lastRow > p.mappingTable.Rows.Count - 1)
                 {
-                    j = p.mappingTable.Rows.Count - 1;
+                    lastRow = p.mappingTable.Rows.Count - 1;
                 }
-                for (i = m; i <= j; i++)
+                for (row = firstRow; row <= lastRow; row++)
                 {
                     try
                     {
-                        tmp_row = p.mappingTable.Rows[i];
+                        tmp_row = p.mappingTable.Rows[row];
                         currentRow = tmp_row;
                         ushort tmpIndex = Convert.ToUInt16(string.Format("{0:X}", (GetSubIndexNode(Convert.ToUInt16(tmp_row["Index"].ToString().Substring(2), 16), Convert.ToByte(tmp_row["SubIndex"].ToString().Substring(2), 16))).var_Value).Substring(0, 4), 16);
                         byte tmpSubIndex = Convert.ToByte(string.Format("{0:X}", (GetSubIndexNode(Convert.ToUInt16(tmp_row["Index"].ToString().Substring(2), 16), Convert.ToByte(tmp_row["SubIndex"].ToString().Substring(2), 16))).var_Value).Substring(4, 2), 16);
@@ -3231,7 +3229,7 @@ namespace CANopenNetWork_Utility
                         else
                         {
                             pdata = Marshal.AllocHGlobal(4);
-                            tmpindex[0] = i;
+                            tmpindex[0] = row;
                             Marshal.Copy(tmpindex, 0, pdata, 1);
                             acoapi.acoReadSDO(hnode, CurrentTreeNode.canPort.m_nodeID, tmpIndex, tmpSubIndex, pdatatype, SDOResult, pdata);
                             // The short pause spaces out the SDO requests so that each one can
