@@ -2426,21 +2426,21 @@ namespace CANopenNetWork_Utility
                 sibling.var_SubIndex -= 1;
                 sibling.Text = string.Format("{0:X3}", sibling.var_SubIndex) + sibling.Text.Substring(3);
             }
-            CanTreeNode node;
-            CanTreeNode node1;
+            CanTreeNode mappingNode;
+            CanTreeNode parameterNode;
             // The menu item's text tells a PDO removal apart from an SDO removal. The parameter
             // and mapping halves are removed together through the 0x200 offset.
             if (sender.ToString() == "Remove this PDO")
             {
                 if (CurrentTreeNode.var_Index >= 0x1400 && CurrentTreeNode.var_Index <= 0x15ff || CurrentTreeNode.var_Index >= 0x1800 && CurrentTreeNode.var_Index <= 0x19ff)
                 {
-                    node = GetIndexNode((ushort)(CurrentTreeNode.var_Index + 0x200));
-                    node.Remove();
+                    mappingNode = GetIndexNode((ushort)(CurrentTreeNode.var_Index + 0x200));
+                    mappingNode.Remove();
                 }
                 else
                 {
-                    node1 = GetIndexNode((ushort)(CurrentTreeNode.var_Index - 0x200));
-                    node1.Remove();
+                    parameterNode = GetIndexNode((ushort)(CurrentTreeNode.var_Index - 0x200));
+                    parameterNode.Remove();
                 }
                 if (CurrentTreeNode.var_Index >= 0x1400 && CurrentTreeNode.var_Index <= 0x17ff)
                 {
