@@ -60,42 +60,42 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public CANopenNetwork CreateNetwork(int createType, NewNetWorkInfo info)
 		{
-			CANopenNetwork cANopenNetwork = new CANopenNetwork();
-			m_CurrentNetWork = cANopenNetwork;
-			CanTreeNode canTreeNode = new CanTreeNode();
-			canTreeNode.ContextMenuStrip = new ContextMenuStrip();
-			ToolStripMenuItem toolStripMenuItem = new ToolStripMenuItem("Run");
-			toolStripMenuItem.Click += m_portManger.mainForm.menuRun_Click;
-			ToolStripMenuItem toolStripMenuItem2 = new ToolStripMenuItem("Remove the network");
-			toolStripMenuItem2.Click += m_portManger.mainForm.menuRemoveNetwork_Click;
-			canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem);
-			canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem2);
-			canTreeNode.Text = info.m_netWorkName;
-			canTreeNode.nodeType = CanTreeNode.treeNodeType.Network;
-			CanTreeNode canTreeNode2 = new CanTreeNode("Master Node");
-			canTreeNode2.ContextMenuStrip = new ContextMenuStrip();
-			ToolStripMenuItem toolStripMenuItem3 = new ToolStripMenuItem();
-			toolStripMenuItem3.Text = "Import EDS File";
-			toolStripMenuItem3.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-			ToolStripMenuItem toolStripMenuItem4 = new ToolStripMenuItem();
-			toolStripMenuItem4.Text = "Export EDS File";
-			toolStripMenuItem4.Click += m_portManger.mainForm.menuExportEDSFile_Click;
-			canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem3);
-			canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem4);
-			CanTreeNode canTreeNode3 = new CanTreeNode("Slave Nodes");
-			canTreeNode3.ContextMenuStrip = new ContextMenuStrip();
-			ToolStripMenuItem toolStripMenuItem5 = new ToolStripMenuItem();
-			toolStripMenuItem5.Text = "Add Slave Node";
-			toolStripMenuItem5.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
-			ToolStripMenuItem toolStripMenuItem6 = new ToolStripMenuItem();
-			toolStripMenuItem6.Text = "Add Slave Node From EDS File";
-			toolStripMenuItem6.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-			canTreeNode3.ContextMenuStrip.Items.Add(toolStripMenuItem5);
-			canTreeNode3.ContextMenuStrip.Items.Add(toolStripMenuItem6);
-			canTreeNode3.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
-			canTreeNode.Nodes.Add(canTreeNode2);
-			canTreeNode.Nodes.Add(canTreeNode3);
-			m_portManger.mainForm.treeViewConfiguretion.Nodes.Add(canTreeNode);
+			CANopenNetwork network = new CANopenNetwork();
+			m_CurrentNetWork = network;
+			CanTreeNode networkNode = new CanTreeNode();
+			networkNode.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem runItem = new ToolStripMenuItem("Run");
+			runItem.Click += m_portManger.mainForm.menuRun_Click;
+			ToolStripMenuItem removeItem = new ToolStripMenuItem("Remove the network");
+			removeItem.Click += m_portManger.mainForm.menuRemoveNetwork_Click;
+			networkNode.ContextMenuStrip.Items.Add(runItem);
+			networkNode.ContextMenuStrip.Items.Add(removeItem);
+			networkNode.Text = info.m_netWorkName;
+			networkNode.nodeType = CanTreeNode.treeNodeType.Network;
+			CanTreeNode masterNode = new CanTreeNode("Master Node");
+			masterNode.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem importItem = new ToolStripMenuItem();
+			importItem.Text = "Import EDS File";
+			importItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+			ToolStripMenuItem exportItem = new ToolStripMenuItem();
+			exportItem.Text = "Export EDS File";
+			exportItem.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+			masterNode.ContextMenuStrip.Items.Add(importItem);
+			masterNode.ContextMenuStrip.Items.Add(exportItem);
+			CanTreeNode slavesNode = new CanTreeNode("Slave Nodes");
+			slavesNode.ContextMenuStrip = new ContextMenuStrip();
+			ToolStripMenuItem addSlaveItem = new ToolStripMenuItem();
+			addSlaveItem.Text = "Add Slave Node";
+			addSlaveItem.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
+			ToolStripMenuItem addSlaveFromEDSItem = new ToolStripMenuItem();
+			addSlaveFromEDSItem.Text = "Add Slave Node From EDS File";
+			addSlaveFromEDSItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+			slavesNode.ContextMenuStrip.Items.Add(addSlaveItem);
+			slavesNode.ContextMenuStrip.Items.Add(addSlaveFromEDSItem);
+			slavesNode.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
+			networkNode.Nodes.Add(masterNode);
+			networkNode.Nodes.Add(slavesNode);
+			m_portManger.mainForm.treeViewConfiguretion.Nodes.Add(networkNode);
 			// Only types 0, 1 and 2 assign canPort; any other value leaves it null and the lines
 			// after the switch throw.
 			CanPort canPort = null;
@@ -103,12 +103,12 @@ namespace CANopenNetWork_Utility
 			{
 			case 0:
 			{
-				NewPortInfo info2 = default(NewPortInfo);
-				info2.port_Name = "MasterNode";
-				info2.port_WhoAMI = Objdict.WhoAmI.Master;
-				info2.port_ID = info.m_masterNodeId;
-				info2.baudrate = info.m_baudRate;
-				canPort = m_portManger.CreateCanPort(canTreeNode2, info2);
+				NewPortInfo portInfo = default(NewPortInfo);
+				portInfo.port_Name = "MasterNode";
+				portInfo.port_WhoAMI = Objdict.WhoAmI.Master;
+				portInfo.port_ID = info.m_masterNodeId;
+				portInfo.baudrate = info.m_baudRate;
+				canPort = m_portManger.CreateCanPort(masterNode, portInfo);
 				canPort.m_Device = info.m_masterDevice;
 				// The master EDS path is built from the working directory, e.g. network "Line1"
 				// gives "<cwd>\EDSFiles\Line1_master.EDS".
@@ -117,46 +117,46 @@ namespace CANopenNetWork_Utility
 			}
 			case 1:
 				// The port gets its node ID before the import resolves the file's $NODEID values.
-				canTreeNode2.canPort = new CanPort();
-				canTreeNode2.canPort.m_nodeID = info.m_masterNodeId;
-				canPort = m_portManger.CreateCanPort(canTreeNode2, info.m_EDSFileName);
+				masterNode.canPort = new CanPort();
+				masterNode.canPort.m_nodeID = info.m_masterNodeId;
+				canPort = m_portManger.CreateCanPort(masterNode, info.m_EDSFileName);
 				canPort.m_baudRate = info.m_baudRate;
 				canPort.m_Device = info.m_masterDevice;
 				canPort.m_nodeID = info.m_masterNodeId;
 				break;
 			case 2:
 			{
-				NewPortInfo info2;
-				info2 = default(NewPortInfo);
-				info2.port_Name = "MasterNode";
-				info2.port_WhoAMI = Objdict.WhoAmI.Master;
-				info2.port_ID = info.m_masterNodeId;
-				info2.baudrate = info.m_baudRate;
-				info2.RPDOCount = info.m_receivePDOCount;
-				info2.TPDOCount = info.m_TransPDOCount;
-				info2.SDOClientCount = info.m_sdoClientCount;
-				info2.SDOServerCount = info.m_sdoServerCount;
-				info2.isGenSYNC = info.m_isGenSYNC;
+				NewPortInfo portInfo;
+				portInfo = default(NewPortInfo);
+				portInfo.port_Name = "MasterNode";
+				portInfo.port_WhoAMI = Objdict.WhoAmI.Master;
+				portInfo.port_ID = info.m_masterNodeId;
+				portInfo.baudrate = info.m_baudRate;
+				portInfo.RPDOCount = info.m_receivePDOCount;
+				portInfo.TPDOCount = info.m_TransPDOCount;
+				portInfo.SDOClientCount = info.m_sdoClientCount;
+				portInfo.SDOServerCount = info.m_sdoServerCount;
+				portInfo.isGenSYNC = info.m_isGenSYNC;
 				if (info.m_isNodeGuard)
 				{
-					info2.netWorkManager = Objdict.NetWorkManger.NodeGuard;
+					portInfo.netWorkManager = Objdict.NetWorkManger.NodeGuard;
 				}
 				// canPort is still null here; the assignment after the switch replaces it with the
 				// created port.
-				canTreeNode2.canPort = canPort;
-				canPort = m_portManger.CreateCanPort(canTreeNode2, info2);
+				masterNode.canPort = canPort;
+				canPort = m_portManger.CreateCanPort(masterNode, portInfo);
 				canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + info.m_netWorkName + "_master.EDS";
 				canPort.m_Device = info.m_masterDevice;
-				m_CurrentNetWork = cANopenNetwork;
-				m_CurrentNetWork.m_NetWorkNode = canTreeNode;
+				m_CurrentNetWork = network;
+				m_CurrentNetWork.m_NetWorkNode = networkNode;
 				m_CurrentNetWork.m_NetWorkNode.canPort = canPort;
-				canTreeNode2.canPort.m_CANopenNetWork = cANopenNetwork;
+				masterNode.canPort.m_CANopenNetWork = network;
 				m_CurrentNetWork.MasterCanPort = canPort;
 				m_CurrentNetWork.MasterCanPort.m_rpdoCount = info.m_receivePDOCount;
 				m_CurrentNetWork.MasterCanPort.m_tpdoCount = info.m_TransPDOCount;
 				m_CurrentNetWork.MasterCanPort.sdoClientCount = info.m_sdoClientCount;
 				m_CurrentNetWork.MasterCanPort.sdoServerCount = info.m_sdoServerCount;
-				m_portManger.mainForm.treeViewConfiguretion.SelectedNode = canTreeNode;
+				m_portManger.mainForm.treeViewConfiguretion.SelectedNode = networkNode;
 				break;
 			}
 			}
@@ -165,18 +165,18 @@ namespace CANopenNetWork_Utility
 			canPort.whoAmI = Objdict.WhoAmI.Master;
 			m_portManger.m_MasterCanPort = canPort;
 			canPort.m_CANopenNetWork = m_CurrentNetWork;
-			canTreeNode2.canPort = canPort;
-			m_CurrentNetWork.m_MasterNode = canTreeNode2;
-			m_CurrentNetWork.m_NetWorkNode = canTreeNode;
+			masterNode.canPort = canPort;
+			m_CurrentNetWork.m_MasterNode = masterNode;
+			m_CurrentNetWork.m_NetWorkNode = networkNode;
 			m_CurrentNetWork.MasterCanPort = canPort;
-			m_CurrentNetWork.m_SlavesNode = canTreeNode3;
+			m_CurrentNetWork.m_SlavesNode = slavesNode;
 			m_CurrentNetWork.m_NetWorkName = info.m_netWorkName;
 			m_CurrentNetWork.MasterCanPort.m_Device = info.m_masterDevice;
 			m_CurrentNetWork.MasterCanPort.m_nodeID = info.m_masterNodeId;
 			// The network node is replaced by the port's tree root, which is expected to be set by
 			// CreateCanPort.
 			m_CurrentNetWork.m_NetWorkNode = canPort.CanPortTreeRoot;
-			canTreeNode.canPort = canPort;
+			networkNode.canPort = canPort;
 			// Registers the master's node ID first, so slaves are checked against it later.
 			m_CurrentNetWork.UsedCanPortsHashtable.Add(canPort.m_nodeID, canPort);
 			// Throws if the name is already in use. The tree node has already been added to the
@@ -194,9 +194,9 @@ namespace CANopenNetWork_Utility
 		public bool CreateNetWorks(string XMLFileName)
 		{
 			CanPort canPort = null;
-			CanTreeNode canTreeNode = null;
-			CANopenNetwork cANopenNetwork = null;
-			CanTreeNode canTreeNode2 = null;
+			CanTreeNode node = null;
+			CANopenNetwork network = null;
+			CanTreeNode parentNode = null;
 			XmlTextReader xmlTextReader = null;
 			try
 			{
@@ -210,15 +210,15 @@ namespace CANopenNetWork_Utility
 					case XmlNodeType.Element:
 						if (xmlTextReader.Name == "CANopenNetWork")
 						{
-							cANopenNetwork = new CANopenNetwork();
-							cANopenNetwork.m_NetWorkName = xmlTextReader["name"];
-							cANopenNetwork.m_NetWorkNode = new CanTreeNode(cANopenNetwork.m_NetWorkName);
-							cANopenNetwork.m_NetWorkNode.nodeType = CanTreeNode.treeNodeType.Network;
-							m_CurrentNetWork = cANopenNetwork;
-							m_CurrentNetworkNode = cANopenNetwork.m_NetWorkNode;
+							network = new CANopenNetwork();
+							network.m_NetWorkName = xmlTextReader["name"];
+							network.m_NetWorkNode = new CanTreeNode(network.m_NetWorkName);
+							network.m_NetWorkNode.nodeType = CanTreeNode.treeNodeType.Network;
+							m_CurrentNetWork = network;
+							m_CurrentNetworkNode = network.m_NetWorkNode;
 							// A repeated network name throws here, and the catch turns that into a
 							// false result.
-							m_CANopenNetworks.Add(cANopenNetwork.m_NetWorkName, cANopenNetwork);
+							m_CANopenNetworks.Add(network.m_NetWorkName, network);
 							m_CurrentNetWork.m_MasterNode = new CanTreeNode();
 							m_CurrentNetWork.m_MasterNode.Text = "Master ObjDict";
 							m_CurrentNetWork.m_MasterNode.nodeType = CanTreeNode.treeNodeType.portRoot;
@@ -226,14 +226,14 @@ namespace CANopenNetWork_Utility
 							m_CurrentNetWork.m_SlavesNode.nodeType = CanTreeNode.treeNodeType.SlaveNodes;
 							m_CurrentNetWork.m_SlavesNode.Text = "Slave Nodes";
 							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip = new ContextMenuStrip();
-							ToolStripMenuItem toolStripMenuItem = new ToolStripMenuItem();
-							toolStripMenuItem.Text = "Add Slave Node";
-							toolStripMenuItem.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
-							ToolStripMenuItem toolStripMenuItem2 = new ToolStripMenuItem();
-							toolStripMenuItem2.Text = "Add Slave Node From EDS File";
-							toolStripMenuItem2.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem);
-							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(toolStripMenuItem2);
+							ToolStripMenuItem addSlaveItem = new ToolStripMenuItem();
+							addSlaveItem.Text = "Add Slave Node";
+							addSlaveItem.Click += m_portManger.mainForm.menuAddSlaveNode_Click;
+							ToolStripMenuItem addSlaveFromEDSItem = new ToolStripMenuItem();
+							addSlaveFromEDSItem.Text = "Add Slave Node From EDS File";
+							addSlaveFromEDSItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(addSlaveItem);
+							m_CurrentNetWork.m_SlavesNode.ContextMenuStrip.Items.Add(addSlaveFromEDSItem);
 							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip = new ContextMenuStrip();
 							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip.Items.Add("Run", null, m_portManger.mainForm.menuRun_Click);
 							m_CurrentNetWork.m_NetWorkNode.ContextMenuStrip.Items.Add("Remove the network", null, m_portManger.mainForm.menuRemoveNetwork_Click);
@@ -257,116 +257,116 @@ namespace CANopenNetWork_Utility
 							if (xmlTextReader["who_am_I"] == "Slave")
 							{
 								canPort.whoAmI = Objdict.WhoAmI.Slave;
-								canTreeNode = new CanTreeNode(canPort.m_Name);
-								m_CurrentNetWork.m_SlavesNode.Nodes.Add(canTreeNode);
-								canTreeNode.ContextMenuStrip = new ContextMenuStrip();
-								ToolStripMenuItem toolStripMenuItem3 = new ToolStripMenuItem();
-								toolStripMenuItem3.Text = "Import EDS File";
-								toolStripMenuItem3.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-								ToolStripMenuItem toolStripMenuItem4 = new ToolStripMenuItem();
-								toolStripMenuItem4.Text = "Export EDS File";
-								toolStripMenuItem4.Click += m_portManger.mainForm.menuExportEDSFile_Click;
-								ToolStripMenuItem toolStripMenuItem5 = new ToolStripMenuItem();
-								toolStripMenuItem5.Text = "Remove the selected CAN port";
-								toolStripMenuItem5.Click += m_portManger.mainForm.Menu_Remove_Node_Click;
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem3);
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem4);
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem5);
+								node = new CanTreeNode(canPort.m_Name);
+								m_CurrentNetWork.m_SlavesNode.Nodes.Add(node);
+								node.ContextMenuStrip = new ContextMenuStrip();
+								ToolStripMenuItem importItem = new ToolStripMenuItem();
+								importItem.Text = "Import EDS File";
+								importItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+								ToolStripMenuItem exportItem = new ToolStripMenuItem();
+								exportItem.Text = "Export EDS File";
+								exportItem.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+								ToolStripMenuItem removePortItem = new ToolStripMenuItem();
+								removePortItem.Text = "Remove the selected CAN port";
+								removePortItem.Click += m_portManger.mainForm.Menu_Remove_Node_Click;
+								node.ContextMenuStrip.Items.Add(importItem);
+								node.ContextMenuStrip.Items.Add(exportItem);
+								node.ContextMenuStrip.Items.Add(removePortItem);
 							}
 							else
 							{
 								canPort.whoAmI = Objdict.WhoAmI.Master;
 								m_portManger.m_MasterCanPort = canPort;
-								canTreeNode = m_CurrentNetWork.m_MasterNode;
+								node = m_CurrentNetWork.m_MasterNode;
 								canPort.m_Device = xmlTextReader["device"];
 								canPort.m_baudRate = Convert.ToInt32(xmlTextReader["baudrate"]);
 								m_CurrentNetWork.MasterCanPort = canPort;
-								canTreeNode.ContextMenuStrip = new ContextMenuStrip();
-								ToolStripMenuItem toolStripMenuItem6 = new ToolStripMenuItem();
-								toolStripMenuItem6.Text = "Import EDS File";
-								toolStripMenuItem6.Click += m_portManger.mainForm.menuImportEDSFile_Click;
-								ToolStripMenuItem toolStripMenuItem7 = new ToolStripMenuItem();
-								toolStripMenuItem7.Text = "Export EDS File";
-								toolStripMenuItem7.Click += m_portManger.mainForm.menuExportEDSFile_Click;
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem6);
-								canTreeNode.ContextMenuStrip.Items.Add(toolStripMenuItem7);
+								node.ContextMenuStrip = new ContextMenuStrip();
+								ToolStripMenuItem masterImportItem = new ToolStripMenuItem();
+								masterImportItem.Text = "Import EDS File";
+								masterImportItem.Click += m_portManger.mainForm.menuImportEDSFile_Click;
+								ToolStripMenuItem masterExportItem = new ToolStripMenuItem();
+								masterExportItem.Text = "Export EDS File";
+								masterExportItem.Click += m_portManger.mainForm.menuExportEDSFile_Click;
+								node.ContextMenuStrip.Items.Add(masterImportItem);
+								node.ContextMenuStrip.Items.Add(masterExportItem);
 							}
-							canTreeNode.canPort = canPort;
-							m_portManger.CreateObjDict(canTreeNode);
+							node.canPort = canPort;
+							m_portManger.CreateObjDict(node);
 							canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + canPort.m_Name + ".EDS";
-							canTreeNode.nodeType = CanTreeNode.treeNodeType.portRoot;
-							canTreeNode.Name = canPort.m_Name;
+							node.nodeType = CanTreeNode.treeNodeType.portRoot;
+							node.Name = canPort.m_Name;
 							canPort.m_EDSFileInfor.EDSFilePath = Path.GetFullPath(".\\") + "EDSFiles\\" + canPort.m_Name + ".EDS";
-							canTreeNode.Text = canTreeNode.Name;
+							node.Text = node.Name;
 							// Ports are keyed as name plus node ID, e.g. "Drive1-5". Finding that
 							// key ends the whole load, and the networks read before it stay in the
 							// tree.
-							if (m_portManger.m_ports.ContainsKey(canTreeNode.Name + "-" + canPort.m_nodeID))
+							if (m_portManger.m_ports.ContainsKey(node.Name + "-" + canPort.m_nodeID))
 							{
-								MessageBox.Show("Invalid port name. The port " + canTreeNode.Name + " has been created", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1);
+								MessageBox.Show("Invalid port name. The port " + node.Name + " has been created", "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1);
 								xmlTextReader.Close();
 								return false;
 							}
-							canTreeNode.m_NodeView = m_portManger.mainForm.port_ConfigView;
-							canPort.CanPortTreeRoot = canTreeNode;
+							node.m_NodeView = m_portManger.mainForm.port_ConfigView;
+							canPort.CanPortTreeRoot = node;
 							m_portManger.current_CanPort = canPort;
-							canTreeNode2 = canTreeNode;
-							// Segment 4096 (0x1000) is cleared, so the indexes that follow fill it
+							parentNode = node;
+							// Segment 0x1000 is cleared, so the indexes that follow fill it
 							// only from the file.
-							CanTreeNode segMenetNode = m_portManger.GetSegMenetNode(4096u);
-							segMenetNode.Nodes.Clear();
+							CanTreeNode segmentNode = m_portManger.GetSegMenetNode(0x1000);
+							segmentNode.Nodes.Clear();
 						}
 						else if (xmlTextReader.Name == "index")
 						{
 							// Drops the two-character prefix and parses hex, e.g. "0x1400" gives
 							// 5120.
-							ushort num = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
-							canTreeNode2 = m_portManger.GetSegMenetNode(num);
-							canTreeNode = new CanTreeNode(xmlTextReader["name"]);
-							canTreeNode.nodeType = CanTreeNode.treeNodeType.main_index;
-							canTreeNode.var_Index = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
-							canTreeNode.var_Type = Convert.ToInt32(xmlTextReader["type"]);
-							canTreeNode2.Nodes.Add(canTreeNode);
-							canTreeNode2 = canTreeNode;
-							canTreeNode2.ContextMenuStrip = new ContextMenuStrip();
+							ushort index = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
+							parentNode = m_portManger.GetSegMenetNode(index);
+							node = new CanTreeNode(xmlTextReader["name"]);
+							node.nodeType = CanTreeNode.treeNodeType.main_index;
+							node.var_Index = Convert.ToUInt16(xmlTextReader["value"].Substring(2), 16);
+							node.var_Type = Convert.ToInt32(xmlTextReader["type"]);
+							parentNode.Nodes.Add(node);
+							parentNode = node;
+							parentNode.ContextMenuStrip = new ContextMenuStrip();
 							// 0x1400 to 0x1BFF is the CANopen PDO area. RPDO communication starts
 							// at 0x1400, RPDO mapping at 0x1600, TPDO communication at 0x1800 and
 							// TPDO mapping at 0x1A00.
-							if (canTreeNode2.var_Index >= 5120 && canTreeNode2.var_Index <= 7167)
+							if (parentNode.var_Index >= 0x1400 && parentNode.var_Index <= 0x1BFF)
 							{
 								// The parameter ranges, 0x1400-0x15FF and 0x1800-0x19FF, get the
 								// PDO parameter menu; the mapping ranges get the mapping menu.
-								if (canTreeNode2.var_Index <= 5631 || (canTreeNode2.var_Index >= 6144 && canTreeNode2.var_Index <= 6655))
+								if (parentNode.var_Index <= 0x15FF || (parentNode.var_Index >= 0x1800 && parentNode.var_Index <= 0x19FF))
 								{
-									ToolStripMenuItem toolStripMenuItem8 = new ToolStripMenuItem("PDO Parameter Configuration");
-									toolStripMenuItem8.Click += m_portManger.menu_ConfigPDOParameter_Click;
-									canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem8);
+									ToolStripMenuItem configPDOItem = new ToolStripMenuItem("PDO Parameter Configuration");
+									configPDOItem.Click += m_portManger.menu_ConfigPDOParameter_Click;
+									parentNode.ContextMenuStrip.Items.Add(configPDOItem);
 								}
 								else
 								{
-									ToolStripMenuItem toolStripMenuItem9 = new ToolStripMenuItem("Add Mapping Variable");
-									toolStripMenuItem9.Click += m_portManger.menu_Add_SubIndex_Click;
-									canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem9);
+									ToolStripMenuItem addMappingItem = new ToolStripMenuItem("Add Mapping Variable");
+									addMappingItem.Click += m_portManger.menu_Add_SubIndex_Click;
+									parentNode.ContextMenuStrip.Items.Add(addMappingItem);
 								}
-								ToolStripMenuItem toolStripMenuItem10 = new ToolStripMenuItem("Remove this PDO");
-								toolStripMenuItem10.Click += m_portManger.menu_Remove_Click;
-								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem10);
+								ToolStripMenuItem removePDOItem = new ToolStripMenuItem("Remove this PDO");
+								removePDOItem.Click += m_portManger.menu_Remove_Click;
+								parentNode.ContextMenuStrip.Items.Add(removePDOItem);
 							}
-							else if (canTreeNode2.var_Index >= 4608 && canTreeNode2.var_Index <= 4863)
+							else if (parentNode.var_Index >= 0x1200 && parentNode.var_Index <= 0x12FF)
 							{
-								ToolStripMenuItem toolStripMenuItem11 = new ToolStripMenuItem("Remove this SDO");
-								toolStripMenuItem11.Click += m_portManger.menu_Remove_Click;
-								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem11);
+								ToolStripMenuItem removeSDOItem = new ToolStripMenuItem("Remove this SDO");
+								removeSDOItem.Click += m_portManger.menu_Remove_Click;
+								parentNode.ContextMenuStrip.Items.Add(removeSDOItem);
 							}
-							else if (canTreeNode2.var_Index >= 8192 && canTreeNode2.var_Index < 24576)
+							else if (parentNode.var_Index >= 0x2000 && parentNode.var_Index < 0x6000)
 							{
-								ToolStripMenuItem toolStripMenuItem12 = new ToolStripMenuItem("Remove this Mapping");
-								toolStripMenuItem12.Click += m_portManger.menu_Remove_Click;
-								canTreeNode2.ContextMenuStrip.Items.Add(toolStripMenuItem12);
-								// A datatype is read only for type 9 entries in this area.
-								if (canTreeNode2.var_Type == 9)
+								ToolStripMenuItem removeMappingItem = new ToolStripMenuItem("Remove this Mapping");
+								removeMappingItem.Click += m_portManger.menu_Remove_Click;
+								parentNode.ContextMenuStrip.Items.Add(removeMappingItem);
+								// A datatype is read only for record entries in this area.
+								if (parentNode.var_Type == Objdict.RECORD)
 								{
-									canTreeNode2.var_DataType = Convert.ToInt32(xmlTextReader["datatype"]);
+									parentNode.var_DataType = Convert.ToInt32(xmlTextReader["datatype"]);
 								}
 							}
 							// ConfigPortInfor receives the same parsed index as var_Index.
@@ -374,15 +374,15 @@ namespace CANopenNetWork_Utility
 						}
 						else if (xmlTextReader.Name == "subindex")
 						{
-							canTreeNode = new CanTreeNode(xmlTextReader["name"]);
-							canTreeNode.nodeType = CanTreeNode.treeNodeType.subindex;
-							canTreeNode.var_Index = canTreeNode2.var_Index;
+							node = new CanTreeNode(xmlTextReader["name"]);
+							node.nodeType = CanTreeNode.treeNodeType.subindex;
+							node.var_Index = parentNode.var_Index;
 							// The subindex number is the count of children already under the
 							// index. The order in the file sets the numbering, e.g. the third
 							// subindex gets 2.
-							canTreeNode.var_SubIndex = (byte)canTreeNode2.Nodes.Count;
-							canTreeNode.Name = canTreeNode.var_SubIndex.ToString();
-							canTreeNode2.Nodes.Add(canTreeNode);
+							node.var_SubIndex = (byte)parentNode.Nodes.Count;
+							node.Name = node.var_SubIndex.ToString();
+							parentNode.Nodes.Add(node);
 							// Reads ahead until AccessType, so AccessType must be the last field
 							// of a subindex. If it is missing, the loop consumes the rest of the
 							// document.
@@ -393,38 +393,24 @@ namespace CANopenNetWork_Utility
 									if (xmlTextReader.Name == "DataType")
 									{
 										xmlTextReader.Read();
-										canTreeNode.var_DataType = Convert.ToInt32(xmlTextReader.Value);
+										node.var_DataType = Convert.ToInt32(xmlTextReader.Value);
 									}
 									// Uses "if" and not "else if", so after a DataType element the
 									// same pass still checks for DataValue.
 									if (xmlTextReader.Name == "DataValue")
 									{
 										xmlTextReader.Read();
-										canTreeNode.var_Value = Convert.ToInt64(xmlTextReader.Value);
+										node.var_Value = Convert.ToInt64(xmlTextReader.Value);
 									}
 									else if (xmlTextReader.Name == "AccessType")
 									{
 										xmlTextReader.Read();
-										canTreeNode.var_Access = (Objdict.Access)Convert.ToInt32(xmlTextReader.Value);
+										node.var_Access = (Objdict.Access)Convert.ToInt32(xmlTextReader.Value);
 										break;
 									}
 								}
 							}
 						}
-						break;
-					case XmlNodeType.Attribute:
-					case XmlNodeType.Text:
-					case XmlNodeType.ProcessingInstruction:
-					case XmlNodeType.Comment:
-					case XmlNodeType.Document:
-					case XmlNodeType.DocumentType:
-					case XmlNodeType.DocumentFragment:
-					case XmlNodeType.Notation:
-					case XmlNodeType.Whitespace:
-					case XmlNodeType.SignificantWhitespace:
-					case XmlNodeType.EndElement:
-					case XmlNodeType.EndEntity:
-					case XmlNodeType.XmlDeclaration:
 						break;
 					}
 				}
@@ -462,11 +448,11 @@ namespace CANopenNetWork_Utility
 				xmlTextWriter.WriteStartElement("CANopenNetWorks");
 				foreach (TreeNode networkNode in m_portManger.mainForm.treeViewConfiguretion.Nodes)
 				{
-					CANopenNetwork cANopenNetwork = GetCANopenNetwork(networkNode.Text);
+					CANopenNetwork network = GetCANopenNetwork(networkNode.Text);
 					xmlTextWriter.WriteStartElement("CANopenNetWork");
-					xmlTextWriter.WriteAttributeString("name", cANopenNetwork.m_NetWorkName);
-					WriteCanPort(xmlTextWriter, cANopenNetwork.MasterCanPort);
-					foreach (CanTreeNode slave in cANopenNetwork.m_SlavesNode.Nodes)
+					xmlTextWriter.WriteAttributeString("name", network.m_NetWorkName);
+					WriteCanPort(xmlTextWriter, network.MasterCanPort);
+					foreach (CanTreeNode slave in network.m_SlavesNode.Nodes)
 					{
 						WriteCanPort(xmlTextWriter, slave.canPort);
 					}
@@ -602,20 +588,18 @@ namespace CANopenNetWork_Utility
 
 		/// <summary>
 		/// Starts each node as soon as it reports boot-up, through the network that heard it:
-		/// hNode is the network handle the callback was registered on.
+		/// hNetwork is the network handle the callback was registered on.
 		/// </summary>
-		public void OnBootupCallBack(uint hNode, byte NodeId, IntPtr pvArg)
+		public void OnBootupCallBack(uint hNetwork, byte NodeId, IntPtr pvArg)
 		{
-			uint num = 0u;
-			uint hNetwork = hNode;
 			m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Receive boot up message from Node " + NodeId + "!"); });
-			num = acoapi.acoStartRemoteNode(hNetwork, NodeId);
-			if (num != 0)
+			uint ret = acoapi.acoStartRemoteNode(hNetwork, NodeId);
+			if (ret != 0)
 			{
 				// Assumes every nonzero return code is a key in ErrorCode_Hashtable; otherwise the
 				// message shows an empty text.
-				m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]); });
-				MessageBox.Show("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+				m_portManger.mainForm.UIInvoke(delegate { m_portManger.mainForm.txtInfor.Items.Add("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret]); });
+				MessageBox.Show("Error: Start Node " + NodeId + "Failed!Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 			}
 		}
 
@@ -635,15 +619,15 @@ namespace CANopenNetWork_Utility
 			m_portManger.mainForm.menuProject.Enabled = false;
 			m_portManger.mainForm.menuShowControlView.Enabled = true;
 			m_portManger.mainForm.menuShowNodeStateView.Enabled = true;
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				if (!buildnetwork(value))
+				if (!buildnetwork(network))
 				{
 					return false;
 				}
-				if (!m_portManger.mainForm.treeViewNetwork.Nodes.Contains(value.m_rMasterNode))
+				if (!m_portManger.mainForm.treeViewNetwork.Nodes.Contains(network.m_rMasterNode))
 				{
-					m_portManger.mainForm.treeViewNetwork.Nodes.Insert(0, value.m_rMasterNode);
+					m_portManger.mainForm.treeViewNetwork.Nodes.Insert(0, network.m_rMasterNode);
 				}
 			}
 			m_portManger.mainForm.toolTabControl.Controls.Clear();
@@ -659,10 +643,8 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool opennetwork(CANopenNetwork n)
 		{
-			uint num = 0u;
-			string device = n.MasterCanPort.m_Device;
-			num = acoapi.acoOpenCANPort(n.m_hMaster, device, n.MasterCanPort.m_baudRate);
-			if (num != 0)
+			uint ret = acoapi.acoOpenCANPort(n.m_hMaster, n.MasterCanPort.m_Device, n.MasterCanPort.m_baudRate);
+			if (ret != 0)
 			{
 				n.isNetOpen = false;
 				m_portManger.mainForm.txtInfor.Items.Add("Error: Open the " + n.m_NetWorkName + " master node failed");
@@ -687,16 +669,15 @@ namespace CANopenNetWork_Utility
 				m_CurrentNetWork.m_rMasterNode = (CanTreeNode)n.m_MasterNode.Clone();
 				m_CurrentNetWork.m_rMasterNode.Nodes.Clear();
 				m_CurrentNetWork.m_rMasterNode.Text = n.m_NetWorkName;
-				string text = Application.ExecutablePath;
-				DirectoryInfo directoryInfo = new DirectoryInfo(Path.Combine(Path.GetDirectoryName(text), "EDSFiles"));
+				DirectoryInfo directoryInfo = new DirectoryInfo(Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "EDSFiles"));
 				if (!directoryInfo.Exists)
 				{
 					directoryInfo = Directory.CreateDirectory(directoryInfo.ToString());
 				}
 				// EDS file name example: network "Line1" with master ID 1 gives
 				// "...\EDSFiles\Line1_1.eds", next to the executable.
-				string text2 = Path.Combine(directoryInfo.FullName, m_CurrentNetWork.m_NetWorkName + "_" + m_CurrentNetWork.MasterCanPort.m_nodeID + ".eds");
-				if (!m_portManger.ExportEDSFile(m_CurrentNetWork.MasterCanPort, text2))
+				string edsFileName = Path.Combine(directoryInfo.FullName, m_CurrentNetWork.m_NetWorkName + "_" + m_CurrentNetWork.MasterCanPort.m_nodeID + ".eds");
+				if (!m_portManger.ExportEDSFile(m_CurrentNetWork.MasterCanPort, edsFileName))
 				{
 					return false;
 				}
@@ -705,10 +686,10 @@ namespace CANopenNetWork_Utility
 				if (m_CurrentNetWork.m_hMaster > 0)
 				{
 					// Passed by ref, so the import can change the master's node ID.
-					uint num = acoapi.acoNodeImportEDS(m_CurrentNetWork.m_hMaster, text2, ref m_CurrentNetWork.MasterCanPort.m_nodeID);
-					if (num == 0)
+					uint ret = acoapi.acoNodeImportEDS(m_CurrentNetWork.m_hMaster, edsFileName, ref m_CurrentNetWork.MasterCanPort.m_nodeID);
+					if (ret == 0)
 					{
-						m_CurrentNetWork.MasterCanPort.PDOMsgCount = 0u;
+						m_CurrentNetWork.MasterCanPort.PDOMsgCount = 0;
 						m_CurrentNetWork.m_hNetwork = acoapi.acoCreateNetwork(m_CurrentNetWork.m_hMaster);
 						// Each callback is stored on the network so the delegate stays reachable
 						// for as long as it is registered.
@@ -729,11 +710,8 @@ namespace CANopenNetWork_Utility
 					}
 					else
 					{
-						if (num != 0)
-						{
-							m_portManger.mainForm.txtInfor.Items.Add("Error: Import EDS file failed!Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
-							MessageBox.Show("Error: Import EDS file failed!\nError code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
-						}
+						m_portManger.mainForm.txtInfor.Items.Add("Error: Import EDS file failed!Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret]);
+						MessageBox.Show("Error: Import EDS file failed!\nError code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 						return false;
 					}
 				}
@@ -742,16 +720,15 @@ namespace CANopenNetWork_Utility
 					return false;
 				}
 				m_portManger.buildMappingTable(m_CurrentNetWork.m_MasterNode.canPort);
-				CanTreeNode canTreeNode = null;
 				foreach (CanTreeNode node in n.m_SlavesNode.Nodes)
 				{
 					// Each slave node is cloned, so the configuration tree keeps its own nodes.
-					canTreeNode = (CanTreeNode)node.Clone();
-					m_CurrentNetWork.m_rMasterNode.Nodes.Add(canTreeNode);
-					m_portManger.buildMappingTable(canTreeNode.canPort);
-					canTreeNode.canPort.PDOMsgCount = 0u;
-					text2 = Path.Combine(directoryInfo.FullName, n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds");
-					if (!m_portManger.ExportEDSFile(node.canPort, text2) || acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, text2) == 0)
+					CanTreeNode slaveClone = (CanTreeNode)node.Clone();
+					m_CurrentNetWork.m_rMasterNode.Nodes.Add(slaveClone);
+					m_portManger.buildMappingTable(slaveClone.canPort);
+					slaveClone.canPort.PDOMsgCount = 0;
+					edsFileName = Path.Combine(directoryInfo.FullName, n.m_NetWorkName + "_" + node.canPort.m_nodeID + ".eds");
+					if (!m_portManger.ExportEDSFile(node.canPort, edsFileName) || acoapi.acoNetworkAddSlave(m_CurrentNetWork.m_hNetwork, node.canPort.m_nodeID, edsFileName) == 0)
 					{
 						return false;
 					}
@@ -766,13 +743,12 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool StartNetWork(CANopenNetwork netWork)
 		{
-			uint num = 0u;
 			// CheckNetWorkSetting puts the slave IDs in the used table, where OnRecvPDOEvent finds
 			// the sending slave.
 			if (CheckNetWorkSetting(netWork) && netWork.netState != acoapi.e_acoNodeState.ns_Operational)
 			{
-				num = acoapi.acoStartNetwork(netWork.m_hNetwork);
-				if (num == 0)
+				uint ret = acoapi.acoStartNetwork(netWork.m_hNetwork);
+				if (ret == 0)
 				{
 					m_portManger.mainForm.treeViewNetwork.SelectedNode = netWork.m_rMasterNode;
 					netWork.netState = acoapi.e_acoNodeState.ns_Operational;
@@ -780,11 +756,8 @@ namespace CANopenNetWork_Utility
 					return true;
 				}
 				acoapi.acoFreeNetwork(netWork.m_hNetwork);
-				if (num != 0)
-				{
-					m_portManger.mainForm.txtInfor.Items.Add("Error: Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num]);
-					MessageBox.Show("Error: Error code:0x" + string.Format("{0:X}", num) + "," + Objdict.ErrorCode_Hashtable[num], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
-				}
+				m_portManger.mainForm.txtInfor.Items.Add("Error: Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret]);
+				MessageBox.Show("Error: Error code:0x" + string.Format("{0:X}", ret) + "," + Objdict.ErrorCode_Hashtable[ret], "Advantech CANopen Utility", MessageBoxButtons.OK, MessageBoxIcon.Hand);
 				return false;
 			}
 			return false;
@@ -796,13 +769,13 @@ namespace CANopenNetWork_Utility
 		public bool StartAllNetWork()
 		{
 			bool result = true;
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				if (!opennetwork(value))
+				if (!opennetwork(network))
 				{
 					result = false;
 				}
-				if (!StartNetWork(value))
+				if (!StartNetWork(network))
 				{
 					result = false;
 				}
@@ -843,9 +816,9 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool CloseAllNetWork()
 		{
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				CloseNetWork(value);
+				CloseNetWork(network);
 			}
 			return false;
 		}
@@ -855,12 +828,12 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public bool StopAllNetWork()
 		{
-			foreach (CANopenNetwork value in m_CANopenNetworks.Values)
+			foreach (CANopenNetwork network in m_CANopenNetworks.Values)
 			{
-				if (value.netState != acoapi.e_acoNodeState.ns_Stopped)
+				if (network.netState != acoapi.e_acoNodeState.ns_Stopped)
 				{
-					acoapi.acoStopNetwork(value.m_hNetwork);
-					value.netState = acoapi.e_acoNodeState.ns_Stopped;
+					acoapi.acoStopNetwork(network.m_hNetwork);
+					network.netState = acoapi.e_acoNodeState.ns_Stopped;
 				}
 			}
 			return false;
