@@ -266,26 +266,26 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		private void btnAdd_Click(object sender, System.EventArgs e)
 		{
-			int temp=0;
-			int temp1=0;
+			int itemIndex=0;
+			int pos=0;
 			if(listboxSource.SelectedItem!=null)
 			{
 				// "100A-Manufacturer Software Version" parses to 0x100A = 4106.
-				int i = Convert.ToInt32(listboxSource.SelectedItem.ToString().Substring(0,4),16);
-				// Stops at the first entry with a larger index. If there is none, temp1 ends at
+				int index = Convert.ToInt32(listboxSource.SelectedItem.ToString().Substring(0,4),16);
+				// Stops at the first entry with a larger index. If there is none, pos ends at
 				// Count and the insert appends. Example: with 1000 and 1005 in Destination, moving
 				// 1003 stops at position 1 and lands between them.
-				for(temp1=0;temp1<listboxDestination.Items.Count;temp1++)
+				for(pos=0;pos<listboxDestination.Items.Count;pos++)
 				{
-					temp = Convert.ToInt32(listboxDestination.Items[temp1].ToString().Substring(0,4),16);
-					if(temp>i)
+					itemIndex = Convert.ToInt32(listboxDestination.Items[pos].ToString().Substring(0,4),16);
+					if(itemIndex>index)
 					{
 						break;
 					}
 				}
 				// Insert must run before Remove, because the removal changes what SelectedItem
 				// returns.
-				listboxDestination.Items.Insert(temp1,listboxSource.SelectedItem);
+				listboxDestination.Items.Insert(pos,listboxSource.SelectedItem);
 				listboxSource.Items.Remove(listboxSource.SelectedItem);
 			}
             // Set on every click, whether or not an entry was moved.
@@ -298,22 +298,22 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		private void btnRemove_Click(object sender, System.EventArgs e)
 		{
-			int temp=0;
-			int temp1=0;
+			int itemIndex=0;
+			int pos=0;
 			if(listboxDestination.SelectedItem!=null)
 			{
 				// Same four-hex-digit parse as in btnAdd_Click.
-				int i = Convert.ToInt32(listboxDestination.SelectedItem.ToString().Substring(0,4),16);
-				for(temp1=0;temp1<listboxSource.Items.Count;temp1++)
+				int index = Convert.ToInt32(listboxDestination.SelectedItem.ToString().Substring(0,4),16);
+				for(pos=0;pos<listboxSource.Items.Count;pos++)
 				{
-					temp = Convert.ToInt32(listboxSource.Items[temp1].ToString().Substring(0,4),16);
-					if(temp>i)
+					itemIndex = Convert.ToInt32(listboxSource.Items[pos].ToString().Substring(0,4),16);
+					if(itemIndex>index)
 					{
 						break;
 					}
 				}
 				// Insert before Remove, for the same reason as in btnAdd_Click.
-				listboxSource.Items.Insert(temp1,listboxDestination.SelectedItem);
+				listboxSource.Items.Insert(pos,listboxDestination.SelectedItem);
 				listboxDestination.Items.Remove(listboxDestination.SelectedItem);
 			}
             Objdict.dirty = true;
@@ -369,33 +369,33 @@ namespace CANopenNetWork_Utility
 		/// </summary>
 		public void Add_Communication(ushort nodeIndex)
 		{
-			CanTreeNode xitem = new CanTreeNode();
-			CanTreeNode item1 , item2, item3, item4, item5;
-			item1 = item2= item3=item4 = item5 =null;
-			xitem.nodeType = CanTreeNode.treeNodeType.main_index;
-            xitem.var_Index = nodeIndex;
+			CanTreeNode indexNode = new CanTreeNode();
+			CanTreeNode sub0 , sub1, sub2, sub3, sub4;
+			sub0 = sub1= sub2=sub3 = sub4 =null;
+			indexNode.nodeType = CanTreeNode.treeNodeType.main_index;
+            indexNode.var_Index = nodeIndex;
             // Decimal Name is the lookup key used by Load and btnOK_Click.
-            xitem.Name = nodeIndex.ToString();
+            indexNode.Name = nodeIndex.ToString();
 			// The cast to int is required to hit the boxed-int key. "1018-Identity" yields
 			// var_Name "Identity".
-			xitem.var_Name = serviceItems[(int)nodeIndex].ToString().Substring(5);
+			indexNode.var_Name = serviceItems[(int)nodeIndex].ToString().Substring(5);
 			// The display text is in hex even though Name is decimal. For 0x100A the Name is
 			// "4106" and the Text is "100A-Manufacturer Software Version".
-			xitem.Text = String.Format("{0:X4}",nodeIndex)+"-"+xitem.var_Name.ToString();
+			indexNode.Text = String.Format("{0:X4}",nodeIndex)+"-"+indexNode.var_Name.ToString();
 
 			// An index without a case here gets an index node with no sub-entries.
 			switch((ushort)nodeIndex)
 			{
 				#region Communition Service 1000 --------------------  device type
 				case 0x1000:
-					item1 = new CanTreeNode("000-Device Type");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Only;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Name = "Device Type";
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Device Type");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Only;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Name = "Device Type";
+					indexNode.Nodes.Add(sub0);
 					break;
 
 				#endregion  ---------------------------------------------------------------
@@ -403,30 +403,30 @@ namespace CANopenNetWork_Utility
 				#region Communition Service 1001 -------------  error register
 
 				case 0x1001:
-					item1 = new CanTreeNode("000-Error Register");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Only;
-                    item1.var_Name = "Error Register";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Error Register");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Only;
+                    sub0.var_Name = "Error Register";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+					indexNode.Nodes.Add(sub0);
 					break;
 
 				#endregion  ---------------------------------------------------------------
 			
 				#region Communition Service 1002 ---------------------  Manufacture status register
 				case 0x1002:
-					item1 = new CanTreeNode("000-Manufauture Status Register");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Only;
-                    item1.var_Name = "Manufauture Status Register";
-                    item1.var_Index = nodeIndex;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_SubIndex = 0;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Manufauture Status Register");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Only;
+                    sub0.var_Name = "Manufauture Status Register";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_SubIndex = 0;
+					indexNode.Nodes.Add(sub0);
 					break;
 
 				#endregion  ------------------------------------------------------------
@@ -435,353 +435,353 @@ namespace CANopenNetWork_Utility
 				case 0x1003:
                     // Marks the parent as an array. Sub-index 0 then holds the count of the
                     // entries that follow.
-                    xitem.var_Type = (UInt16)Data_Type.ARRAY;
-                    xitem.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-					item1 = new CanTreeNode("000-Number of Errors");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-					item1.var_Name = "Number of Errors";
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Number of Errors";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
+                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					sub0 = new CanTreeNode("000-Number of Errors");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+					sub0.var_Name = "Number of Errors";
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Number of Errors";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
 					// Count of 1 matches the single Standard Error Field added below. Change it
 					// together with the number of sub-entries.
-					item1.var_Value = 1;
-					item2 = new CanTreeNode("001-Standard Error Field");
-					item2.var_Name = "Standard Error Field";
-					item2.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item2.var_Access = Objdict.Access.Read_Only;
-                    item2.var_Name = "Standard Error Field";
-                    item2.var_Index = nodeIndex;
-                    item2.var_SubIndex = 1;
-                    item2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					sub0.var_Value = 1;
+					sub1 = new CanTreeNode("001-Standard Error Field");
+					sub1.var_Name = "Standard Error Field";
+					sub1.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub1.var_Access = Objdict.Access.Read_Only;
+                    sub1.var_Name = "Standard Error Field";
+                    sub1.var_Index = nodeIndex;
+                    sub1.var_SubIndex = 1;
+                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
 					// Children are added in sub-index order, so the tree shows 000 before 001.
-					xitem.Nodes.Add(item1);
-					xitem.Nodes.Add(item2);
+					indexNode.Nodes.Add(sub0);
+					indexNode.Nodes.Add(sub1);
 
 					break;
 				#endregion  -------------------------------------------------------
 			
 				#region Communition Service 1005  ---------------------  SYNC cob id
 				case 0x1005:
-					item1 = new CanTreeNode("000-SYNC Cob ID");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "SYNC Cob ID";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_Value = 0x80;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-SYNC Cob ID");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "SYNC Cob ID";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Value = 0x80;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion -------------------------------------------------------
 
 				#region Communition Service 1006  ---------------------  communition period
 				case 0x1006:
-					item1 = new CanTreeNode("000-Communication Cycle Period");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Communication Cycle Period";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_Value = 0;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Communication Cycle Period");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Communication Cycle Period";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Value = 0;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion -------------------------------------------------------
 
 				#region Communition Service 1007  ------------------------  synchronize window length
 				case 0x1007:
-					item1 = new CanTreeNode("000-Synchronous Window Length");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Synchronous Window Length";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_Value = 0;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Synchronous Window Length");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Synchronous Window Length";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Value = 0;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion  ------------------------------------------------------------
 
 				#region Communition Service 1008  ------------------ manufacure device name
 				case 0x1008:
-					item1 = new CanTreeNode("000-Manufacture Device Name");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Constant;
-                    item1.var_Name = "Manufacture Device Name";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
-                    item1.var_Value = 0;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Manufacture Device Name");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Constant;
+                    sub0.var_Name = "Manufacture Device Name";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
+                    sub0.var_Value = 0;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion -------------------------------------------------------
 
 				#region Communition Service  1009 --------------------  manufacture hardware version
 				case 0x1009:
-					item1 = new CanTreeNode("000-Manufacture Hardware Version");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Constant;
-                    item1.var_Name = "Manufacture Hardware Version";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Manufacture Hardware Version");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Constant;
+                    sub0.var_Name = "Manufacture Hardware Version";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion -------------------------------------------------------
 
 				#region Communition Service 100A=----------------- manufacture software version
 				case 0x100A:
-					item1 = new CanTreeNode("000-Manufacture Software Version");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Constant;
-                    item1.var_Name = "Manufacture Software Version";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Manufacture Software Version");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Constant;
+                    sub0.var_Name = "Manufacture Software Version";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion  ------------------------------------------------------------
 
 				#region Communition Service 100C ----------------- guard time
 				case 0x100C:
-					item1 = new CanTreeNode("000-Guard Time");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Guard Time";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED16;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Guard Time");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Guard Time";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED16;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
 
 				#region Communition Service 100D  ---------------------  life time factor
 				case 0x100D:
-					item1 = new CanTreeNode("000-Life Time Factor");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Life Time Factor";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Life Time Factor");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Life Time Factor";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
 
 				#region Communition Service 1014 ----------------- COB ID EMCY
 				case 0x1014:
-					item1 = new CanTreeNode("000-COB-ID EMCY");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Only;
-                    item1.var_Name = "COB-ID EMCY";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_Value = 0x80;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-COB-ID EMCY");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Only;
+                    sub0.var_Name = "COB-ID EMCY";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Value = 0x80;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
 
 				#region Communition Service 1015 ----------------- Inhibit Time Emergency
 				case 0x1015:
-					item1 = new CanTreeNode("000-Inhibit Time Emergency");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Inhibit Time Emergency";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED16;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Inhibit Time Emergency");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Inhibit Time Emergency";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED16;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
 
 				#region Communition Service 1016 ----------------- Heartbeat time
 				case 0x1016:
-                    xitem.var_Type = (UInt16)Data_Type.ARRAY;
-                    xitem.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-					item1 = new CanTreeNode("000-Number of Errors");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Only;
-                    item1.var_Name = "Number of Errors";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
+                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					sub0 = new CanTreeNode("000-Number of Errors");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Only;
+                    sub0.var_Name = "Number of Errors";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
                     // Count of 1 matches the single Consumer Heartbeat Time entry added below.
-                    item1.var_Value = 1;
-					item2 = new CanTreeNode("001-Consumer Heartbeat Time");
-					item2.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item2.var_Access = Objdict.Access.Read_Write;
-                    item2.var_Name = "Consumer Heartbeat Time";
-                    item2.var_Index = nodeIndex;
-                    item2.var_SubIndex = 1;
-                    item2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-					xitem.Nodes.Add(item1);
-					xitem.Nodes.Add(item2);				
+                    sub0.var_Value = 1;
+					sub1 = new CanTreeNode("001-Consumer Heartbeat Time");
+					sub1.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub1.var_Access = Objdict.Access.Read_Write;
+                    sub1.var_Name = "Consumer Heartbeat Time";
+                    sub1.var_Index = nodeIndex;
+                    sub1.var_SubIndex = 1;
+                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					indexNode.Nodes.Add(sub0);
+					indexNode.Nodes.Add(sub1);				
 					break;
 				#endregion ------------------------------------------------------------
 
 				#region Communition Service 1017 ----------------- Producer heartbeat time
 				case 0x1017:
-					item1 = new CanTreeNode("000-Producer Heartbeat Time");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Producer Heartbeat Time";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED16;
-                    item1.var_Value = 0;
-					xitem.Nodes.Add(item1);
+					sub0 = new CanTreeNode("000-Producer Heartbeat Time");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Producer Heartbeat Time";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED16;
+                    sub0.var_Value = 0;
+					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
 
 				#region Communition Service 1018  ---------------------- identity
 				case 0x1018:
-					item1 = new CanTreeNode("000-Number of Entries");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Write;
-                    item1.var_Name = "Number of Entries";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+					sub0 = new CanTreeNode("000-Number of Entries");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Write;
+                    sub0.var_Name = "Number of Entries";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
                     // Count of 4 matches the four entries (sub-indexes 1 to 4) built below.
-                    item1.var_Value = 4;
+                    sub0.var_Value = 4;
 
-					item2 = new CanTreeNode("001-Vendor ID");
-					item2.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item2.var_Access = Objdict.Access.Read_Write;
-                    item2.var_Name = "Vendor ID";
-                    item2.var_Index = nodeIndex;
-                    item2.var_SubIndex = 1;
-					item2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-					item2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-
-
-					item3 = new CanTreeNode("002-Product Code");
-					item3.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item3.var_Access = Objdict.Access.Read_Write;
-                    item3.var_Name = "Product Code";
-                    item3.var_Index = nodeIndex;
-                    item3.var_SubIndex = 2;
-                    item3.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item3.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					sub1 = new CanTreeNode("001-Vendor ID");
+					sub1.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub1.var_Access = Objdict.Access.Read_Write;
+                    sub1.var_Name = "Vendor ID";
+                    sub1.var_Index = nodeIndex;
+                    sub1.var_SubIndex = 1;
+					sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
+					sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
 
 
-					item4 = new CanTreeNode("003-Revision Number");
-					item4.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item4.var_Access = Objdict.Access.Read_Write;
-                    item4.var_Name = "Revision Number";
-                    item4.var_Index = nodeIndex;
-                    item4.var_SubIndex = 3;
-                    item4.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item4.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					sub2 = new CanTreeNode("002-Product Code");
+					sub2.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub2.var_Access = Objdict.Access.Read_Write;
+                    sub2.var_Name = "Product Code";
+                    sub2.var_Index = nodeIndex;
+                    sub2.var_SubIndex = 2;
+                    sub2.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
 
-					item5 = new CanTreeNode("004-Serial Number");
-					item5.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item5.var_Access = Objdict.Access.Read_Write;
-                    item5.var_Name = "Serial Number";
-                    item5.var_Index = nodeIndex;
-                    item5.var_SubIndex = 4;
-                    item5.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item5.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+
+					sub3 = new CanTreeNode("003-Revision Number");
+					sub3.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub3.var_Access = Objdict.Access.Read_Write;
+                    sub3.var_Name = "Revision Number";
+                    sub3.var_Index = nodeIndex;
+                    sub3.var_SubIndex = 3;
+                    sub3.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub3.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+
+					sub4 = new CanTreeNode("004-Serial Number");
+					sub4.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub4.var_Access = Objdict.Access.Read_Write;
+                    sub4.var_Name = "Serial Number";
+                    sub4.var_Index = nodeIndex;
+                    sub4.var_SubIndex = 4;
+                    sub4.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub4.var_DataType = (UInt16)Data_Type.UNSIGNED32;
 
 					// Added in sub-index order 0 to 4.
-					xitem.Nodes.Add(item1);
-					xitem.Nodes.Add(item2);
-					xitem.Nodes.Add(item3);
-					xitem.Nodes.Add(item4);
-					xitem.Nodes.Add(item5);
+					indexNode.Nodes.Add(sub0);
+					indexNode.Nodes.Add(sub1);
+					indexNode.Nodes.Add(sub2);
+					indexNode.Nodes.Add(sub3);
+					indexNode.Nodes.Add(sub4);
 					break;
 
 				#endregion	-------------------------------------------------------
 
 				#region Communition Service 1020  ---------------------- verify configuration
 				case 0x1020:
-                    xitem.var_Type = (UInt16)Data_Type.ARRAY;
-                    xitem.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
+                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED32;
 
-					item1 = new CanTreeNode("000-Number of Entries");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Only;
-                    item1.var_Name = "Number of Entries";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+					sub0 = new CanTreeNode("000-Number of Entries");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Only;
+                    sub0.var_Name = "Number of Entries";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
                     // Count of 2 matches the Date and Time entries at sub-indexes 1 and 2.
-                    item1.var_Value = 2;
-					item2 = new CanTreeNode("001-Configuration Date");
-					item2.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item2.var_Access = Objdict.Access.Read_Write;
-                    item2.var_Name = "Configuration Date";
-                    item2.var_Index = nodeIndex;
-                    item2.var_SubIndex = 1;
-                    item2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-					item3 = new CanTreeNode("002-Configuration Time");
-					item3.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item3.var_Access = Objdict.Access.Read_Write;
-                    item3.var_Name = "Configuration Time";
-                    item3.var_Index = nodeIndex;
-                    item3.var_SubIndex = 2;
-                    item3.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item3.var_DataType = (UInt16)Data_Type.UNSIGNED32;
-					xitem.Nodes.Add(item1);
-					xitem.Nodes.Add(item2);
-					xitem.Nodes.Add(item3);
+                    sub0.var_Value = 2;
+					sub1 = new CanTreeNode("001-Configuration Date");
+					sub1.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub1.var_Access = Objdict.Access.Read_Write;
+                    sub1.var_Name = "Configuration Date";
+                    sub1.var_Index = nodeIndex;
+                    sub1.var_SubIndex = 1;
+                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					sub2 = new CanTreeNode("002-Configuration Time");
+					sub2.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub2.var_Access = Objdict.Access.Read_Write;
+                    sub2.var_Name = "Configuration Time";
+                    sub2.var_Index = nodeIndex;
+                    sub2.var_SubIndex = 2;
+                    sub2.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					indexNode.Nodes.Add(sub0);
+					indexNode.Nodes.Add(sub1);
+					indexNode.Nodes.Add(sub2);
 					break;
 				#endregion ----------------------------------------------------
 
 				#region Communition Service 1029  ------------------------  error behavior
 				case 0x1029:
-                    xitem.var_Type = (UInt16)Data_Type.ARRAY;
-                    xitem.var_DataType = (UInt16)Data_Type.UNSIGNED8;
-					item1 = new CanTreeNode("000-Number of Error Classes");
-					item1.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item1.var_Access = Objdict.Access.Read_Only;
-                    item1.var_Name = "Number of Error Classes";
-                    item1.var_Index = nodeIndex;
-                    item1.var_SubIndex = 0;
-                    item1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
+                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+					sub0 = new CanTreeNode("000-Number of Error Classes");
+					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub0.var_Access = Objdict.Access.Read_Only;
+                    sub0.var_Name = "Number of Error Classes";
+                    sub0.var_Index = nodeIndex;
+                    sub0.var_SubIndex = 0;
+                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
                     // Count of 2 matches the two error-class entries at sub-indexes 1 and 2.
-                    item1.var_Value = 2;
-					item2 = new CanTreeNode("001-Communication Error");
-					item2.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item2.var_Access = Objdict.Access.Read_Write;
-                    item2.var_Name = "Communication Error";
-                    item2.var_Index = nodeIndex;
-                    item2.var_SubIndex = 1;
-                    item2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item2.var_DataType = (UInt16)Data_Type.UNSIGNED8;
-					item3 = new CanTreeNode("002-Device Profile");
-					item3.nodeType = CanTreeNode.treeNodeType.subindex;
-                    item3.var_Access = Objdict.Access.Read_Write;
-                    item3.var_Name = "Device Profile";
-                    item3.var_Index = nodeIndex;
-                    item3.var_SubIndex = 2;
-                    item3.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    item3.var_DataType = (UInt16)Data_Type.UNSIGNED8;
-					xitem.Nodes.Add(item1);
-					xitem.Nodes.Add(item2);
-					xitem.Nodes.Add(item3);
+                    sub0.var_Value = 2;
+					sub1 = new CanTreeNode("001-Communication Error");
+					sub1.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub1.var_Access = Objdict.Access.Read_Write;
+                    sub1.var_Name = "Communication Error";
+                    sub1.var_Index = nodeIndex;
+                    sub1.var_SubIndex = 1;
+                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+					sub2 = new CanTreeNode("002-Device Profile");
+					sub2.nodeType = CanTreeNode.treeNodeType.subindex;
+                    sub2.var_Access = Objdict.Access.Read_Write;
+                    sub2.var_Name = "Device Profile";
+                    sub2.var_Index = nodeIndex;
+                    sub2.var_SubIndex = 2;
+                    sub2.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub2.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+					indexNode.Nodes.Add(sub0);
+					indexNode.Nodes.Add(sub1);
+					indexNode.Nodes.Add(sub2);
 					break;
 				#endregion   -----------------------------------------------------
 
@@ -792,7 +792,7 @@ namespace CANopenNetWork_Utility
 			// appended.
 			if(nodeIndex>(m_CommuNode.Nodes[m_CommuNode.Nodes.Count-1] as CanTreeNode).var_Index)
 			{
-				m_CommuNode.Nodes.Add(xitem);
+				m_CommuNode.Nodes.Add(indexNode);
 			}
 			else
 			{
@@ -803,7 +803,7 @@ namespace CANopenNetWork_Utility
 				{
 					if(nodeIndex<(m_CommuNode.Nodes[p] as CanTreeNode).var_Index)
 					{
-						m_CommuNode.Nodes.Insert(p,xitem);
+						m_CommuNode.Nodes.Insert(p,indexNode);
 						break;
 					}
 				}
