@@ -381,17 +381,17 @@ namespace CANopenNetWork_Utility
 			indexNode.var_Name = serviceItems[(int)nodeIndex].ToString().Substring(5);
 			// The display text is in hex even though Name is decimal. For 0x100A the Name is
 			// "4106" and the Text is "100A-Manufacturer Software Version".
-			indexNode.Text = String.Format("{0:X4}",nodeIndex)+"-"+indexNode.var_Name.ToString();
+			indexNode.Text = String.Format("{0:X4}",nodeIndex)+"-"+indexNode.var_Name;
 
 			// An index without a case here gets an index node with no sub-entries.
-			switch((ushort)nodeIndex)
+			switch(nodeIndex)
 			{
 				#region Communition Service 1000 --------------------  device type
 				case 0x1000:
 					sub0 = new CanTreeNode("000-Device Type");
 					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
                     sub0.var_Access = Objdict.Access.Read_Only;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Type = Objdict.VAR;
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
                     sub0.var_Name = "Device Type";
@@ -409,8 +409,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Error Register";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED8;
 					indexNode.Nodes.Add(sub0);
 					break;
 
@@ -423,8 +423,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Access = Objdict.Access.Read_Only;
                     sub0.var_Name = "Manufauture Status Register";
                     sub0.var_Index = nodeIndex;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED32;
                     sub0.var_SubIndex = 0;
 					indexNode.Nodes.Add(sub0);
 					break;
@@ -435,8 +435,8 @@ namespace CANopenNetWork_Utility
 				case 0x1003:
                     // Marks the parent as an array. Sub-index 0 then holds the count of the
                     // entries that follow.
-                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
-                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    indexNode.var_Type = Objdict.ARRAY;
+                    indexNode.var_DataType = (int)Data_Type.UNSIGNED32;
 					sub0 = new CanTreeNode("000-Number of Errors");
 					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
 					sub0.var_Name = "Number of Errors";
@@ -444,8 +444,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Number of Errors";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED8;
 					// Count of 1 matches the single Standard Error Field added below. Change it
 					// together with the number of sub-entries.
 					sub0.var_Value = 1;
@@ -456,8 +456,8 @@ namespace CANopenNetWork_Utility
                     sub1.var_Name = "Standard Error Field";
                     sub1.var_Index = nodeIndex;
                     sub1.var_SubIndex = 1;
-                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub1.var_Type = Objdict.VAR;
+                    sub1.var_DataType = (int)Data_Type.UNSIGNED32;
 					// Children are added in sub-index order, so the tree shows 000 before 001.
 					indexNode.Nodes.Add(sub0);
 					indexNode.Nodes.Add(sub1);
@@ -473,8 +473,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "SYNC Cob ID";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED32;
                     sub0.var_Value = 0x80;
 					indexNode.Nodes.Add(sub0);
 					break;
@@ -488,8 +488,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Communication Cycle Period";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED32;
                     sub0.var_Value = 0;
 					indexNode.Nodes.Add(sub0);
 					break;
@@ -503,8 +503,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Synchronous Window Length";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED32;
                     sub0.var_Value = 0;
 					indexNode.Nodes.Add(sub0);
 					break;
@@ -518,8 +518,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Manufacture Device Name";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.VISIBLE_STRING;
                     sub0.var_Value = 0;
 					indexNode.Nodes.Add(sub0);
 					break;
@@ -533,8 +533,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Manufacture Hardware Version";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.VISIBLE_STRING;
 					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion -------------------------------------------------------
@@ -547,8 +547,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Manufacture Software Version";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.VISIBLE_STRING;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.VISIBLE_STRING;
 					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion  ------------------------------------------------------------
@@ -561,8 +561,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Guard Time";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED16;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED16;
 					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
@@ -575,8 +575,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Life Time Factor";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED8;
 					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
@@ -589,8 +589,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "COB-ID EMCY";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED32;
                     sub0.var_Value = 0x80;
 					indexNode.Nodes.Add(sub0);
 					break;
@@ -604,24 +604,24 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Inhibit Time Emergency";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED16;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED16;
 					indexNode.Nodes.Add(sub0);
 					break;
 				#endregion ------------------------------------------------------------
 
 				#region Communition Service 1016 ----------------- Heartbeat time
 				case 0x1016:
-                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
-                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    indexNode.var_Type = Objdict.ARRAY;
+                    indexNode.var_DataType = (int)Data_Type.UNSIGNED32;
 					sub0 = new CanTreeNode("000-Number of Errors");
 					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
                     sub0.var_Access = Objdict.Access.Read_Only;
                     sub0.var_Name = "Number of Errors";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED8;
                     // Count of 1 matches the single Consumer Heartbeat Time entry added below.
                     sub0.var_Value = 1;
 					sub1 = new CanTreeNode("001-Consumer Heartbeat Time");
@@ -630,8 +630,8 @@ namespace CANopenNetWork_Utility
                     sub1.var_Name = "Consumer Heartbeat Time";
                     sub1.var_Index = nodeIndex;
                     sub1.var_SubIndex = 1;
-                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub1.var_Type = Objdict.VAR;
+                    sub1.var_DataType = (int)Data_Type.UNSIGNED32;
 					indexNode.Nodes.Add(sub0);
 					indexNode.Nodes.Add(sub1);				
 					break;
@@ -645,7 +645,7 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Producer Heartbeat Time";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED16;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED16;
                     sub0.var_Value = 0;
 					indexNode.Nodes.Add(sub0);
 					break;
@@ -659,8 +659,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Number of Entries";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED8;
                     // Count of 4 matches the four entries (sub-indexes 1 to 4) built below.
                     sub0.var_Value = 4;
 
@@ -670,8 +670,8 @@ namespace CANopenNetWork_Utility
                     sub1.var_Name = "Vendor ID";
                     sub1.var_Index = nodeIndex;
                     sub1.var_SubIndex = 1;
-					sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-					sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+					sub1.var_Type = Objdict.VAR;
+					sub1.var_DataType = (int)Data_Type.UNSIGNED32;
 
 
 					sub2 = new CanTreeNode("002-Product Code");
@@ -680,8 +680,8 @@ namespace CANopenNetWork_Utility
                     sub2.var_Name = "Product Code";
                     sub2.var_Index = nodeIndex;
                     sub2.var_SubIndex = 2;
-                    sub2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub2.var_Type = Objdict.VAR;
+                    sub2.var_DataType = (int)Data_Type.UNSIGNED32;
 
 
 					sub3 = new CanTreeNode("003-Revision Number");
@@ -690,8 +690,8 @@ namespace CANopenNetWork_Utility
                     sub3.var_Name = "Revision Number";
                     sub3.var_Index = nodeIndex;
                     sub3.var_SubIndex = 3;
-                    sub3.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub3.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub3.var_Type = Objdict.VAR;
+                    sub3.var_DataType = (int)Data_Type.UNSIGNED32;
 
 					sub4 = new CanTreeNode("004-Serial Number");
 					sub4.nodeType = CanTreeNode.treeNodeType.subindex;
@@ -699,8 +699,8 @@ namespace CANopenNetWork_Utility
                     sub4.var_Name = "Serial Number";
                     sub4.var_Index = nodeIndex;
                     sub4.var_SubIndex = 4;
-                    sub4.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub4.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub4.var_Type = Objdict.VAR;
+                    sub4.var_DataType = (int)Data_Type.UNSIGNED32;
 
 					// Added in sub-index order 0 to 4.
 					indexNode.Nodes.Add(sub0);
@@ -714,8 +714,8 @@ namespace CANopenNetWork_Utility
 
 				#region Communition Service 1020  ---------------------- verify configuration
 				case 0x1020:
-                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
-                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    indexNode.var_Type = Objdict.ARRAY;
+                    indexNode.var_DataType = (int)Data_Type.UNSIGNED32;
 
 					sub0 = new CanTreeNode("000-Number of Entries");
 					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
@@ -723,8 +723,8 @@ namespace CANopenNetWork_Utility
                     sub0.var_Name = "Number of Entries";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED8;
                     // Count of 2 matches the Date and Time entries at sub-indexes 1 and 2.
                     sub0.var_Value = 2;
 					sub1 = new CanTreeNode("001-Configuration Date");
@@ -733,16 +733,16 @@ namespace CANopenNetWork_Utility
                     sub1.var_Name = "Configuration Date";
                     sub1.var_Index = nodeIndex;
                     sub1.var_SubIndex = 1;
-                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub1.var_Type = Objdict.VAR;
+                    sub1.var_DataType = (int)Data_Type.UNSIGNED32;
 					sub2 = new CanTreeNode("002-Configuration Time");
 					sub2.nodeType = CanTreeNode.treeNodeType.subindex;
                     sub2.var_Access = Objdict.Access.Read_Write;
                     sub2.var_Name = "Configuration Time";
                     sub2.var_Index = nodeIndex;
                     sub2.var_SubIndex = 2;
-                    sub2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub2.var_DataType = (UInt16)Data_Type.UNSIGNED32;
+                    sub2.var_Type = Objdict.VAR;
+                    sub2.var_DataType = (int)Data_Type.UNSIGNED32;
 					indexNode.Nodes.Add(sub0);
 					indexNode.Nodes.Add(sub1);
 					indexNode.Nodes.Add(sub2);
@@ -751,16 +751,16 @@ namespace CANopenNetWork_Utility
 
 				#region Communition Service 1029  ------------------------  error behavior
 				case 0x1029:
-                    indexNode.var_Type = (UInt16)Data_Type.ARRAY;
-                    indexNode.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    indexNode.var_Type = Objdict.ARRAY;
+                    indexNode.var_DataType = (int)Data_Type.UNSIGNED8;
 					sub0 = new CanTreeNode("000-Number of Error Classes");
 					sub0.nodeType = CanTreeNode.treeNodeType.subindex;
                     sub0.var_Access = Objdict.Access.Read_Only;
                     sub0.var_Name = "Number of Error Classes";
                     sub0.var_Index = nodeIndex;
                     sub0.var_SubIndex = 0;
-                    sub0.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub0.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub0.var_Type = Objdict.VAR;
+                    sub0.var_DataType = (int)Data_Type.UNSIGNED8;
                     // Count of 2 matches the two error-class entries at sub-indexes 1 and 2.
                     sub0.var_Value = 2;
 					sub1 = new CanTreeNode("001-Communication Error");
@@ -769,16 +769,16 @@ namespace CANopenNetWork_Utility
                     sub1.var_Name = "Communication Error";
                     sub1.var_Index = nodeIndex;
                     sub1.var_SubIndex = 1;
-                    sub1.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub1.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub1.var_Type = Objdict.VAR;
+                    sub1.var_DataType = (int)Data_Type.UNSIGNED8;
 					sub2 = new CanTreeNode("002-Device Profile");
 					sub2.nodeType = CanTreeNode.treeNodeType.subindex;
                     sub2.var_Access = Objdict.Access.Read_Write;
                     sub2.var_Name = "Device Profile";
                     sub2.var_Index = nodeIndex;
                     sub2.var_SubIndex = 2;
-                    sub2.var_Type = (UInt16)Data_Type.UNSIGNED32;
-                    sub2.var_DataType = (UInt16)Data_Type.UNSIGNED8;
+                    sub2.var_Type = Objdict.VAR;
+                    sub2.var_DataType = (int)Data_Type.UNSIGNED8;
 					indexNode.Nodes.Add(sub0);
 					indexNode.Nodes.Add(sub1);
 					indexNode.Nodes.Add(sub2);
