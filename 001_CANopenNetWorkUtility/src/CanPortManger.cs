@@ -3329,7 +3329,7 @@ namespace CANopenNetWork_Utility
                     mainForm.main_IndexView.label4.Visible = true;
 
                       
-                    mainForm.main_IndexView.CanPortManger = this;
+                    mainForm.main_IndexView.portManager = this;
                     mainForm.main_IndexView.current_Node = CurrentTreeNode;
                     mainForm.main_IndexView.varIndex = CurrentTreeNode.var_Index;
                     mainForm.main_IndexView.varTpye = CurrentTreeNode.var_Type;

@@ -159,7 +159,7 @@ namespace CANopenNetWork_Utility
         private System.Windows.Forms.Label label2;
         private System.Windows.Forms.Label label1;
         public CanTreeNode current_Node;
-        public CanPortManger CanPortManger;
+        public CanPortManger portManager;
 
         public int varIndex
         {
@@ -217,11 +217,11 @@ namespace CANopenNetWork_Utility
                     this.cmTpye.SelectedIndex = 1;
                     if (this.current_Node.Nodes.Count > 1)
                     {
-                        this.cmDataType.Text = CanPortManger.GetSegMenetNode(0u).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[1])).var_DataType.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(0u).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[1])).var_DataType.ToString()).var_Name;
                     }
                     else
                     {
-                        this.cmDataType.Text = CanPortManger.GetSegMenetNode(0u).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[0])).var_DataType.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(0u).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[0])).var_DataType.ToString()).var_Name;
                     }
                 }
                 if (value == 9)
@@ -229,11 +229,11 @@ namespace CANopenNetWork_Utility
                     this.cmTpye.SelectedIndex = 2;
                     if (current_Node.var_Index < 0x0FFF)
                     {
-                        this.cmDataType.Text = CanPortManger.GetSegMenetNode(1u).GetChildNodeByName(current_Node.var_Index.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(1u).GetChildNodeByName(current_Node.var_Index.ToString()).var_Name;
                     }
-                    else if (CanPortManger.CurrentTreeNode.nodeType == CanTreeNode.treeNodeType.subindex)
+                    else if (portManager.CurrentTreeNode.nodeType == CanTreeNode.treeNodeType.subindex)
                     {
-                        this.cmDataType.Text = CanPortManger.GetSegMenetNode(1u).GetChildNodeByName(current_Node.var_DataType.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(1u).GetChildNodeByName(current_Node.var_DataType.ToString()).var_Name;
 
                     }
 
@@ -288,7 +288,7 @@ namespace CANopenNetWork_Utility
                 }
                 else if (current_Node.var_Type == 9)
                 {
-                    foreach (CanTreeNode t_node in this.CanPortManger.getCurrentPort(current_Node).CanPortTreeRoot.GetChildNodeByName("Data_Type").Nodes)
+                    foreach (CanTreeNode t_node in this.portManager.getCurrentPort(current_Node).CanPortTreeRoot.GetChildNodeByName("Data_Type").Nodes)
                     {
                         DataInfor dina = t_node.m_DataInfor;
                         if (dina.var_Type == 9)
@@ -309,9 +309,9 @@ namespace CANopenNetWork_Utility
         private void cmDataType_SelectedIndexChanged(object sender, EventArgs e)
         {
 
-            if (CanPortManger.GetSegMenetNode(((uint)(this.current_Node.var_Index))) != CanPortManger.GetSegMenetNode(0u))
+            if (portManager.GetSegMenetNode(((uint)(this.current_Node.var_Index))) != portManager.GetSegMenetNode(0u))
             {
-                CanPortManger.CurrentTreeNode.var_DataType = CanPortManger.GetDataType(cmDataType.Text);
+                portManager.CurrentTreeNode.var_DataType = portManager.GetDataType(cmDataType.Text);
                 for (int i = 1; i < current_Node.Nodes.Count; i++)
                 {
                     ((CanTreeNode)(current_Node.Nodes[i])).var_DataType = current_Node.var_DataType;
