@@ -177,29 +177,29 @@ namespace CANopenNetWork_Utility
         }
         public string varName
         {
-            get { return this.txtVarName.Text.ToString(); }
+            get { return this.txtVarName.Text; }
             set
             {
                 if (value == null)
                     value = current_Node.Text.Substring(5);
-                this.txtVarName.Text = value.ToString();
-                if ((((CanTreeNode)this.current_Node.Parent)).var_Type == 8 && this.current_Node.Name=="0")
+                this.txtVarName.Text = value;
+                if (((CanTreeNode)this.current_Node.Parent).var_Type == Objdict.ARRAY && this.current_Node.Name=="0")
                     this.txtVarName.ReadOnly = true;
             }
         }
         public int varTpye
         {
             get { 
-                if (this.cmTpye.SelectedIndex == 0) return 7;
-                if (this.cmTpye.SelectedIndex == 1) return 8;
-                if (this.cmTpye.SelectedIndex == 2) return 9;
-                return 2;
+                if (this.cmTpye.SelectedIndex == 0) return Objdict.VAR;
+                if (this.cmTpye.SelectedIndex == 1) return Objdict.ARRAY;
+                if (this.cmTpye.SelectedIndex == 2) return Objdict.RECORD;
+                return Objdict.DOMAIN;
             }
             set
             {
 
                 this.cmDataType.Items.Clear();
-                if (value == 7)
+                if (value == Objdict.VAR)
                 {
                     this.cmTpye.SelectedIndex = 0;
                     for (int i = 0; i < Objdict.baseVarDataType.Length; i++)
@@ -208,7 +208,7 @@ namespace CANopenNetWork_Utility
                     }
                     this.cmDataType.Text = current_Node.var_Name;
                 }
-                if (value == 8)
+                if (value == Objdict.ARRAY)
                 {
                     for (int i = 0; i < Objdict.baseVarDataType.Length; i++)
                     {
@@ -217,28 +217,28 @@ namespace CANopenNetWork_Utility
                     this.cmTpye.SelectedIndex = 1;
                     if (this.current_Node.Nodes.Count > 1)
                     {
-                        this.cmDataType.Text = portManager.GetSegMenetNode(0u).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[1])).var_DataType.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(0).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[1])).var_DataType.ToString()).var_Name;
                     }
                     else
                     {
-                        this.cmDataType.Text = portManager.GetSegMenetNode(0u).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[0])).var_DataType.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(0).GetChildNodeByName(((CanTreeNode)(current_Node.Nodes[0])).var_DataType.ToString()).var_Name;
                     }
                 }
-                if (value == 9)
+                if (value == Objdict.RECORD)
                 {
                     this.cmTpye.SelectedIndex = 2;
                     if (current_Node.var_Index < 0x0FFF)
                     {
-                        this.cmDataType.Text = portManager.GetSegMenetNode(1u).GetChildNodeByName(current_Node.var_Index.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(1).GetChildNodeByName(current_Node.var_Index.ToString()).var_Name;
                     }
                     else if (portManager.CurrentTreeNode.nodeType == CanTreeNode.treeNodeType.subindex)
                     {
-                        this.cmDataType.Text = portManager.GetSegMenetNode(1u).GetChildNodeByName(current_Node.var_DataType.ToString()).var_Name;
+                        this.cmDataType.Text = portManager.GetSegMenetNode(1).GetChildNodeByName(current_Node.var_DataType.ToString()).var_Name;
 
                     }
 
                 }
-                if (value == 2)
+                if (value == Objdict.DOMAIN)
                 {
                     this.cmTpye.SelectedIndex = 3;
                 }
@@ -264,10 +264,10 @@ namespace CANopenNetWork_Utility
                 CanTreeNode child = new CanTreeNode("000-Number of Entries");
                 child.var_Index = this.current_Node.var_Index;
                 child.nodeType = CanTreeNode.treeNodeType.subindex;
-                child.var_DataType = 5;
+                child.var_DataType = (int)Objdict.DataType.UNSIGNED8;
                 child.var_SubIndex = 0;
                 current_Node.Nodes.Add(child);
-                if (current_Node.var_Type == 8)
+                if (current_Node.var_Type == Objdict.ARRAY)
                 {
                     child.var_Name = "000-Number of Entries";
                     for (int i = 0; i < Objdict.baseVarDataType.Length; i++)
@@ -277,7 +277,7 @@ namespace CANopenNetWork_Utility
                     this.cmDataType.SelectedIndex = 3;
                 
                 }
-                else if (current_Node.var_Type == 7)
+                else if (current_Node.var_Type == Objdict.VAR)
                 {
                     child.var_Name = current_Node.var_Name;
                     for (int i = 0; i < Objdict.baseVarDataType.Length; i++)
@@ -286,13 +286,12 @@ namespace CANopenNetWork_Utility
                     }
                     this.cmDataType.SelectedIndex = 3;
                 }
-                else if (current_Node.var_Type == 9)
+                else if (current_Node.var_Type == Objdict.RECORD)
                 {
-                    foreach (CanTreeNode t_node in this.portManager.getCurrentPort(current_Node).CanPortTreeRoot.GetChildNodeByName("Data_Type").Nodes)
+                    foreach (CanTreeNode typeNode in this.portManager.getCurrentPort(current_Node).CanPortTreeRoot.GetChildNodeByName("Data_Type").Nodes)
                     {
-                        DataInfor dina = t_node.m_DataInfor;
-                        if (dina.var_Type == 9)
-                            this.cmDataType.Items.Add(t_node.var_Name);
+                        if (typeNode.var_Type == Objdict.RECORD)
+                            this.cmDataType.Items.Add(typeNode.var_Name);
                         if (this.cmDataType.Items.Count > 0)
                             this.cmDataType.SelectedIndex = 0;
                     }
@@ -309,7 +308,7 @@ namespace CANopenNetWork_Utility
         private void cmDataType_SelectedIndexChanged(object sender, EventArgs e)
         {
 
-            if (portManager.GetSegMenetNode(((uint)(this.current_Node.var_Index))) != portManager.GetSegMenetNode(0u))
+            if (portManager.GetSegMenetNode(this.current_Node.var_Index) != portManager.GetSegMenetNode(0))
             {
                 portManager.CurrentTreeNode.var_DataType = portManager.GetDataType(cmDataType.Text);
                 for (int i = 1; i < current_Node.Nodes.Count; i++)
