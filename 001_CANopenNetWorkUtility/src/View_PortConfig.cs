@@ -1,8 +1,6 @@
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
-#region using
-#endregion
 
 namespace CANopenNetWork_Utility
 {
@@ -198,7 +196,7 @@ namespace CANopenNetWork_Utility
             else
             {
                 string strDialog = "Error: The Node ID " + this.txtPortID.Text.Trim() + " is invalid for "
-                    + portManager.CurrentTreeNode.canPort.m_Name.ToString() + ", restore to the orig Node ID";
+                    + portManager.CurrentTreeNode.canPort.m_Name + ", restore to the orig Node ID";
                 portManager.mainForm.txtInfor.Items.Add(strDialog);
             }
         }
@@ -282,32 +280,31 @@ namespace CANopenNetWork_Utility
                                 tmpNode = portManager.GetIndexNode(0x1200);
                                 if (tmpNode != null)
                                 {
-                                    ((CanTreeNode)tmpNode.Nodes[1]).var_Value = (int)(0x600 + portManager.CurrentTreeNode.canPort.m_nodeID);
-                                    ((CanTreeNode)tmpNode.Nodes[2]).var_Value = (int)(0x580 + portManager.CurrentTreeNode.canPort.m_nodeID);
+                                    ((CanTreeNode)tmpNode.Nodes[1]).var_Value = 0x600 + portManager.CurrentTreeNode.canPort.m_nodeID;
+                                    ((CanTreeNode)tmpNode.Nodes[2]).var_Value = 0x580 + portManager.CurrentTreeNode.canPort.m_nodeID;
                                 }
 
                                 // Child 0 under 0x1014 becomes 0x80 + ID, so ID 5 gives 0x85.
                                 tmpNode = portManager.GetIndexNode(0x1014);
                                 if (tmpNode != null)
                                 {
-                                    ((CanTreeNode)tmpNode.Nodes[0]).var_Value = (int)(0x80 + portManager.CurrentTreeNode.canPort.m_nodeID);
+                                    ((CanTreeNode)tmpNode.Nodes[0]).var_Value = 0x80 + portManager.CurrentTreeNode.canPort.m_nodeID;
                                 }
                                 if (portManager.current_CanPort.whoAmI == Objdict.WhoAmI.Master)
                                 {
-                                    // 5120 is 0x1400. Each entry's child 1 becomes 0x200 + 256 ×
-                                    // (index − 0x1400) + ID. For index 0x1401 and ID 5 that is
-                                    // 0x200 + 0x100 + 5 = 0x305.
-                                    tmpNode = portManager.GetSegMenetNode(5120);
+                                    // Each entry's child 1 becomes 0x200 + 256 × (index − 0x1400) + ID. For index
+                                    // 0x1401 and ID 5 that is 0x200 + 0x100 + 5 = 0x305.
+                                    tmpNode = portManager.GetSegMenetNode(0x1400);
                                     foreach (CanTreeNode treeNode in tmpNode.Nodes)
                                     {
-                                        ((CanTreeNode)treeNode.Nodes[1]).var_Value = (int)(0x200 + 256 * (treeNode.var_Index - 5120) + portManager.CurrentTreeNode.canPort.m_nodeID);
+                                        ((CanTreeNode)treeNode.Nodes[1]).var_Value = 0x200 + 256 * (treeNode.var_Index - 0x1400) + portManager.CurrentTreeNode.canPort.m_nodeID;
                                     }
                                     // Same rule with base 0x180. For index 0x1802 and ID 5 that is
                                     // 0x180 + 0x200 + 5 = 0x385.
                                     tmpNode = portManager.GetSegMenetNode(0x1800);
                                     foreach (CanTreeNode treeNode in tmpNode.Nodes)
                                     {
-                                        ((CanTreeNode)treeNode.Nodes[1]).var_Value = (int)(0x180 + 256 * (treeNode.var_Index - 0x1800) + portManager.CurrentTreeNode.canPort.m_nodeID);
+                                        ((CanTreeNode)treeNode.Nodes[1]).var_Value = 0x180 + 256 * (treeNode.var_Index - 0x1800) + portManager.CurrentTreeNode.canPort.m_nodeID;
                                     }
                                 }
 
