@@ -15,8 +15,8 @@ namespace CANopenNetWork_Utility
         public System.Windows.Forms.TextBox txtVendorNum;
         public System.Windows.Forms.TextBox txtVendorName;
         private System.Windows.Forms.Label labDescription;
-        private System.Windows.Forms.Label txtFileReversion1;
-        private System.Windows.Forms.Label lab10;
+        private System.Windows.Forms.Label labFileReversion;
+        private System.Windows.Forms.Label labFileVersion;
         private System.Windows.Forms.TabPage GeneralPage;
         public System.Windows.Forms.ComboBox cmbaudrate;
         public System.Windows.Forms.Label labBaudrate;
@@ -62,8 +62,8 @@ namespace CANopenNetWork_Utility
             this.txtVendorNum = new System.Windows.Forms.TextBox();
             this.txtVendorName = new System.Windows.Forms.TextBox();
             this.labDescription = new System.Windows.Forms.Label();
-            this.txtFileReversion1 = new System.Windows.Forms.Label();
-            this.lab10 = new System.Windows.Forms.Label();
+            this.labFileReversion = new System.Windows.Forms.Label();
+            this.labFileVersion = new System.Windows.Forms.Label();
             this.GeneralPage = new System.Windows.Forms.TabPage();
             this.cmbaudrate = new System.Windows.Forms.ComboBox();
             this.labBaudrate = new System.Windows.Forms.Label();
@@ -156,23 +156,23 @@ namespace CANopenNetWork_Utility
             this.labDescription.Text = "Description";
             this.labDescription.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
-            // txtFileReversion1
+            // labFileReversion
             // 
-            this.txtFileReversion1.Location = new System.Drawing.Point(57, 154);
-            this.txtFileReversion1.Name = "txtFileReversion1";
-            this.txtFileReversion1.Size = new System.Drawing.Size(100, 20);
-            this.txtFileReversion1.TabIndex = 17;
-            this.txtFileReversion1.Text = "File Reversion";
-            this.txtFileReversion1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.labFileReversion.Location = new System.Drawing.Point(57, 154);
+            this.labFileReversion.Name = "labFileReversion";
+            this.labFileReversion.Size = new System.Drawing.Size(100, 20);
+            this.labFileReversion.TabIndex = 17;
+            this.labFileReversion.Text = "File Reversion";
+            this.labFileReversion.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
-            // lab10
+            // labFileVersion
             // 
-            this.lab10.Location = new System.Drawing.Point(57, 129);
-            this.lab10.Name = "lab10";
-            this.lab10.Size = new System.Drawing.Size(100, 20);
-            this.lab10.TabIndex = 18;
-            this.lab10.Text = "File Version";
-            this.lab10.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
+            this.labFileVersion.Location = new System.Drawing.Point(57, 129);
+            this.labFileVersion.Name = "labFileVersion";
+            this.labFileVersion.Size = new System.Drawing.Size(100, 20);
+            this.labFileVersion.TabIndex = 18;
+            this.labFileVersion.Text = "File Version";
+            this.labFileVersion.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             // 
             // GeneralPage
             // 
@@ -321,8 +321,8 @@ namespace CANopenNetWork_Utility
             this.EDSSetting.Controls.Add(this.txtVendorNum);
             this.EDSSetting.Controls.Add(this.txtVendorName);
             this.EDSSetting.Controls.Add(this.labDescription);
-            this.EDSSetting.Controls.Add(this.txtFileReversion1);
-            this.EDSSetting.Controls.Add(this.lab10);
+            this.EDSSetting.Controls.Add(this.labFileReversion);
+            this.EDSSetting.Controls.Add(this.labFileVersion);
             this.EDSSetting.Controls.Add(this.label7);
             this.EDSSetting.Controls.Add(this.label6);
             this.EDSSetting.Controls.Add(this.label5);
