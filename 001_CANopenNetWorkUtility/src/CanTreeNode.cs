@@ -207,7 +207,7 @@ namespace CANopenNetWork_Utility
 
                     // With no text yet, it is built from the subindex, e.g. 0 with name "Number of
                     // Entries" gives "000-Number of Entries".
-                    Text = string.Format("{0:X3}", (int)value) + "-" + m_DataInfor.var_Name;
+                    Text = string.Format("{0:X3}", value) + "-" + m_DataInfor.var_Name;
 
                 }
                 else
@@ -261,11 +261,11 @@ namespace CANopenNetWork_Utility
                     {
                         // A hex value is rewritten as decimal text so formatValue can range-check
                         // it, e.g. "0x1F" becomes "31".
-                        sValue = Convert.ToUInt64(sValue.TrimEnd(new char[0]), 0x10).ToString();
+                        sValue = Convert.ToUInt64(sValue.TrimEnd(), 16).ToString();
                     }
                     else if ((datatype.StartsWith("I")) || (datatype.StartsWith("B")))
                     {
-                        sValue = Convert.ToInt64(sValue.TrimEnd(new char[0]), 0x10).ToString();
+                        sValue = Convert.ToInt64(sValue.TrimEnd(), 16).ToString();
                     }
                 }
                 else if (CanPortManger.IsNumber(sValue) == false)

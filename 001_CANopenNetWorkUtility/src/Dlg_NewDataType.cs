@@ -130,7 +130,7 @@ namespace CANopenNetWork_Utility
                 {
                     error = "Input index is invalid!";
                 }
-                else if (m_PortManger.GetSegMenetNode(0u).GetChildNodeByName(newIndex.ToString()) != null)
+                else if (m_PortManger.GetSegMenetNode(0).GetChildNodeByName(newIndex.ToString()) != null)
                 {
                     error = "Input index is used!";
                 }

@@ -269,11 +269,11 @@ namespace CANopenNetWork_Utility
             set
             {
                 this.cmDataType.Items.Clear();
-                foreach (CanTreeNode node in portManager.GetSegMenetNode(0u).Nodes)
+                foreach (CanTreeNode node in portManager.GetSegMenetNode(0).Nodes)
                 {
                     this.cmDataType.Items.Add(node.var_Name);
                 }
-                CanTreeNode typeNode = portManager.GetSegMenetNode(0u).GetChildNodeByName(value.ToString());
+                CanTreeNode typeNode = portManager.GetSegMenetNode(0).GetChildNodeByName(value.ToString());
                 this.cmDataType.SelectedIndex = (typeNode == null) ? -1 : typeNode.Index;
             }
         }
