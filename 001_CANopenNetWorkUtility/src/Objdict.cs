@@ -169,7 +169,6 @@ namespace CANopenNetWork_Utility
             }
             // The range checks below use the double form, but the bytes are produced by parsing
             // the original text again.
-            int pLength = str.Length;
             double dValue = Convert.ToDouble(str);
             try
             {
@@ -428,8 +427,7 @@ namespace CANopenNetWork_Utility
                     {
                         ASCIIEncoding Asc = new ASCIIEncoding();
                         // Every byte is decoded as ASCII text, including any trailing zero bytes.
-                        string sHandle = Asc.GetString(databuffer, 0, (int)pdatalen);
-                        return sHandle;
+                        return Asc.GetString(databuffer, 0, (int)pdatalen);
 
 
                     }
