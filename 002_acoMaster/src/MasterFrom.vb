@@ -567,40 +567,40 @@ L0:
     Private Function GetReturnValueString(ByVal pdata As IntPtr, ByVal datatype As Byte) As String
         Dim returnValueData As Byte()
         Select Case datatype
-            Case 2 'SBYTE
+            Case acoapi.ACODT_INT8
                 returnValueData = New Byte(1) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 1)
                 Return Convert.ToSByte(returnValueData(0).ToString("X2"), 16).ToString()
-            Case 3
+            Case acoapi.ACODT_INT16
                 Return Runtime.InteropServices.Marshal.ReadInt16(pdata).ToString()
-            Case 4
+            Case acoapi.ACODT_INT32
                 Return Runtime.InteropServices.Marshal.ReadInt32(pdata).ToString()
-            Case 5 'byte
+            Case acoapi.ACODT_UINT8
                 Return Runtime.InteropServices.Marshal.ReadByte(pdata).ToString()
-            Case 6
+            Case acoapi.ACODT_UINT16
                 returnValueData = New Byte(2) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 2)
-                Return BitConverter.ToUInt16(returnValueData, &H0).ToString()
-            Case 7
+                Return BitConverter.ToUInt16(returnValueData, 0).ToString()
+            Case acoapi.ACODT_UINT32
                 returnValueData = New Byte(4) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 4)
-                Return BitConverter.ToUInt32(returnValueData, &H0).ToString()
-            Case 8
+                Return BitConverter.ToUInt32(returnValueData, 0).ToString()
+            Case acoapi.ACODT_REAL32
                 returnValueData = New Byte(4) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 4)
-                Return BitConverter.ToSingle(returnValueData, &H0).ToString()
-            Case 27 'UINT64
+                Return BitConverter.ToSingle(returnValueData, 0).ToString()
+            Case acoapi.ACODT_UINT64
                 returnValueData = New Byte(8) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 8)
-                Return BitConverter.ToUInt64(returnValueData, &H0).ToString()
-            Case 21 'INT64
+                Return BitConverter.ToUInt64(returnValueData, 0).ToString()
+            Case acoapi.ACODT_INT64
                 returnValueData = New Byte(8) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 8)
-                Return BitConverter.ToInt64(returnValueData, &H0).ToString()
-            Case 17 'double
+                Return BitConverter.ToInt64(returnValueData, 0).ToString()
+            Case acoapi.ACODT_REAL64
                 returnValueData = New Byte(8) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 8)
-                Return BitConverter.ToDouble(returnValueData, &H0).ToString()
+                Return BitConverter.ToDouble(returnValueData, 0).ToString()
             Case Else
                 Return vbNullString
         End Select
@@ -617,25 +617,25 @@ L0:
 
         Select Case selectIndex
             Case 0
-                dt = 2
+                dt = acoapi.ACODT_INT8
             Case 1
-                dt = 3
+                dt = acoapi.ACODT_INT16
             Case 2
-                dt = 4
+                dt = acoapi.ACODT_INT32
             Case 3
-                dt = 21
+                dt = acoapi.ACODT_INT64
             Case 4
-                dt = 5
+                dt = acoapi.ACODT_UINT8
             Case 5
-                dt = 6
+                dt = acoapi.ACODT_UINT16
             Case 6
-                dt = 7
+                dt = acoapi.ACODT_UINT32
             Case 7
-                dt = 27
+                dt = acoapi.ACODT_UINT64
             Case 8
-                dt = 8
+                dt = acoapi.ACODT_REAL32
             Case 9
-                dt = 17
+                dt = acoapi.ACODT_REAL64
         End Select
 
         Return dt
@@ -649,28 +649,28 @@ L0:
         Dim returnValueData As Byte() = New Byte(8) {}
 
         Select Case datatype
-            Case 2
+            Case acoapi.ACODT_INT8
                 ' sbyte and byte are widened to two bytes; for a one-byte entry only the first
                 ' byte is copied. For example, "-5" gives {FBh, FFh} and "200" as byte gives {C8h,
                 ' 00h}.
                 returnValueData = BitConverter.GetBytes(CType(Convert.ToSByte(Str), Int16))
-            Case 3
+            Case acoapi.ACODT_INT16
                 returnValueData = BitConverter.GetBytes(Convert.ToInt16(Str))
-            Case 4
+            Case acoapi.ACODT_INT32
                 returnValueData = BitConverter.GetBytes(Convert.ToInt32(Str))
-            Case 21
+            Case acoapi.ACODT_INT64
                 returnValueData = BitConverter.GetBytes(Convert.ToInt64(Str))
-            Case 5
+            Case acoapi.ACODT_UINT8
                 returnValueData = BitConverter.GetBytes(CType(Convert.ToByte(Str), Int16))
-            Case 6
+            Case acoapi.ACODT_UINT16
                 returnValueData = BitConverter.GetBytes(Convert.ToUInt16(Str))
-            Case 7
+            Case acoapi.ACODT_UINT32
                 returnValueData = BitConverter.GetBytes(Convert.ToUInt32(Str))
-            Case 27
+            Case acoapi.ACODT_UINT64
                 returnValueData = BitConverter.GetBytes(Convert.ToUInt64(Str))
-            Case 8
+            Case acoapi.ACODT_REAL32
                 returnValueData = BitConverter.GetBytes(Convert.ToSingle(Str))
-            Case 17
+            Case acoapi.ACODT_REAL64
                 returnValueData = BitConverter.GetBytes(Convert.ToDouble(Str))
         End Select
 

@@ -100,7 +100,7 @@ Public Class MasterFromTests
     Sub SetSlave(ByVal v As Byte)
         Dim p = Runtime.InteropServices.Marshal.AllocHGlobal(8)
         Runtime.InteropServices.Marshal.WriteByte(p, v)
-        Assert.Equal(0UI, acoSetODentry(hSlave, &H2000, 1, 5, 1, p))
+        Assert.Equal(0UI, acoSetODentry(hSlave, &H2000, 1, ACODT_UINT8, 1, p))
     End Sub
 
     Function Read(ByVal index As String) As String
