@@ -128,8 +128,8 @@ Public Class MasterFrom
         MessageThread = New Threading.Thread(AddressOf ExchangeMessage)
         MessageThread.Start()
 
-        Dim ret1 As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
-        Select Case ret1
+        Dim masterNodeState As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
+        Select Case masterNodeState
             Case acoapi.e_acoNodeState.ns_Operational
                 treeViewNetwork.Nodes(0).ImageIndex = 0
                 treeViewNetwork.Nodes(0).SelectedImageIndex = 0
@@ -270,7 +270,7 @@ Public Class MasterFrom
         nodeId = 1
 
         Dim treeNode As New TreeNode
-        treeNode.Text = cbDevice.Text.ToString
+        treeNode.Text = cbDevice.Text
         ' The root tree node must exist before cbDevice.SelectedIndex is set, because that handler
         ' writes Nodes(0).Text.
         treeViewNetwork.Nodes.Add(treeNode)
@@ -298,13 +298,13 @@ Public Class MasterFrom
 
             menu = New ContextMenu
 
-            Dim menuit2 As New MenuItem("PreOperation", AddressOf menuPreOperation_Clicked)
-            Dim menuit1 As New MenuItem("Operation", AddressOf menuOperation_Clicked)
-            Dim menuit3 As New MenuItem("Stop", AddressOf menuStop_Clicked)
+            Dim menuItemPreOperation As New MenuItem("PreOperation", AddressOf menuPreOperation_Clicked)
+            Dim menuItemOperation As New MenuItem("Operation", AddressOf menuOperation_Clicked)
+            Dim menuItemStop As New MenuItem("Stop", AddressOf menuStop_Clicked)
 
-            menu.MenuItems.AddRange(New MenuItem() {menuit2, menuit1, menuit3})
+            menu.MenuItems.AddRange(New MenuItem() {menuItemPreOperation, menuItemOperation, menuItemStop})
             treeNode.ContextMenu = menu
-            treeNode.Text = slave.cbDevice.Text.ToString
+            treeNode.Text = slave.cbDevice.Text
             ' Name carries the node ID as text. Every lookup later parses it with Convert.ToByte.
             treeNode.Name = slave.txtNodeId.Text
             menu.Name = treeNode.Name
@@ -335,8 +335,8 @@ Public Class MasterFrom
     Private Sub btnStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStop.Click
         ' Only the network is stopped. Handles stay open, so the next Start skips creation.
         acoapi.acoStopNetwork(hNetwork)
-        Dim ret As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
-        Select Case ret
+        Dim masterNodeState As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
+        Select Case masterNodeState
             Case acoapi.e_acoNodeState.ns_Operational
                 treeViewNetwork.Nodes(0).ImageIndex = 0
                 treeViewNetwork.Nodes(0).SelectedImageIndex = 0
@@ -385,7 +385,6 @@ Public Class MasterFrom
     Private Sub btnReadValue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadValue.Click
         Dim pData As IntPtr
         Try
-            Dim valueData As Byte() = New Byte(8) {}
             Dim wIndex As UInt16 = 0
             Dim SubIndex As Byte = 0
             Dim ret As UInteger = 0
@@ -407,7 +406,6 @@ Public Class MasterFrom
                 Datatype = readdatetype
             End If
 
-            pData = IntPtr.Zero
             pData = Runtime.InteropServices.Marshal.AllocHGlobal(8)
             'read sdo
             If ckIsAsyncRead.Checked And acoapi.acoGetNodeRole(hDevice) = acoapi.e_nodeRole.RemoteNode Then
@@ -451,8 +449,6 @@ Public Class MasterFrom
         Dim hDevice As UInteger = 0
         Dim writeValueData As Byte()
 
-        pData = IntPtr.Zero
-
         pData = Runtime.InteropServices.Marshal.AllocHGlobal(8)
 
         If txtWriteValue.Text = "" Or txtWriteIndex.Text = "" Or txtWriteSubIndex.Text = "" Then
@@ -475,7 +471,6 @@ Public Class MasterFrom
             acoapi.acoGetODentry(hDevice, wIndex, SubIndex, Datatype, DataLen, pData)
 
             'get the write value data
-            writeValueData = New Byte(8) {}
             writeValueData = GetWriteValue(txtWriteValue.Text, Datatype)
             If writeValueData Is Nothing Then
                 Return
@@ -516,11 +511,10 @@ Public Class MasterFrom
 
         ' Any failure below, in the length, the COB ID or a data byte, jumps to the "Invalid input!"
         ' message.
-        On Error GoTo L0
+        On Error GoTo InvalidInput
         data = Runtime.InteropServices.Marshal.AllocHGlobal(lengh)
         cobId = Convert.ToUInt32(txtCobID.Text, 16)
 
-        Dim t As Integer
         Dim texts() As TextBox = New TextBox() {txtdata0, txtdata1, txtdata2, txtdata3, txtdata4, txtdata5, txtdata6, txtdata7}
         Dim tx As String
         ' Only the first lengh boxes are read, each as a hex byte, so "FF" gives 255.
@@ -533,7 +527,7 @@ Public Class MasterFrom
         acoapi.acoSendData(hDevice, cobId, ckIsRTR.Checked, lengh, data)
         Runtime.InteropServices.Marshal.FreeHGlobal(data)
         Exit Sub
-L0:
+InvalidInput:
         Runtime.InteropServices.Marshal.FreeHGlobal(data)
         MessageBox.Show("Invalid input!", "Error")
     End Sub
