@@ -83,7 +83,7 @@ Partial Class MasterFrom
         Me.cbDevice = New System.Windows.Forms.ComboBox()
         Me.label3 = New System.Windows.Forms.Label()
         Me.groupBox1 = New System.Windows.Forms.GroupBox()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnOpen = New System.Windows.Forms.Button()
         Me.masterState = New System.Windows.Forms.Label()
         Me.label2 = New System.Windows.Forms.Label()
         Me.label1 = New System.Windows.Forms.Label()
@@ -678,7 +678,7 @@ Partial Class MasterFrom
         '
         'groupBox1
         '
-        Me.groupBox1.Controls.Add(Me.Button1)
+        Me.groupBox1.Controls.Add(Me.btnOpen)
         Me.groupBox1.Controls.Add(Me.masterState)
         Me.groupBox1.Controls.Add(Me.label5)
         Me.groupBox1.Controls.Add(Me.label4)
@@ -696,14 +696,14 @@ Partial Class MasterFrom
         Me.groupBox1.TabStop = False
         Me.groupBox1.Text = "Master Node"
         '
-        'Button1
+        'btnOpen
         '
-        Me.Button1.Location = New System.Drawing.Point(189, 90)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(42, 21)
-        Me.Button1.TabIndex = 26
-        Me.Button1.Text = "Open"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnOpen.Location = New System.Drawing.Point(189, 90)
+        Me.btnOpen.Name = "btnOpen"
+        Me.btnOpen.Size = New System.Drawing.Size(42, 21)
+        Me.btnOpen.TabIndex = 26
+        Me.btnOpen.Text = "Open"
+        Me.btnOpen.UseVisualStyleBackColor = True
         '
         'masterState
         '
@@ -848,7 +848,7 @@ Partial Class MasterFrom
     Private WithEvents label17 As System.Windows.Forms.Label
     Private WithEvents label18 As System.Windows.Forms.Label
     Private WithEvents label19 As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnOpen As System.Windows.Forms.Button
     Private WithEvents stateImage As System.Windows.Forms.ImageList
     Friend WithEvents Label20 As System.Windows.Forms.Label
 

@@ -265,7 +265,7 @@ Public Class MasterFrom
         End While
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MasterFrom_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         edsFileName = "../../EDS/MasterDict-1-OK.EDS"
         nodeId = 1
 
@@ -714,7 +714,7 @@ InvalidInput:
         readdatetype = GetDataType(CType(cbDataType.SelectedIndex, Byte))
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         Dim fileDialog As New OpenFileDialog()
         fileDialog.Filter = "EDS File (*.EDS)|*.EDS"
         If Windows.Forms.DialogResult.OK = fileDialog.ShowDialog() Then

@@ -288,7 +288,7 @@ Public Class MasterFromTests
                      all.OfType(Of ComboBox)().First(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = other
                      all.OfType(Of Button)().First(Function(x) x.Text.Replace("&", "") = "Open").PerformClick()
                  End Sub)
-        Click("Button1")
+        Click("btnOpen")
         Assert.EndsWith("NotAnEds.EDS", C("lbEdsFile").Text)
         Click("btnStart")
         Assert.Equal("Create node successes!|Import EDS file failed!", Log())
