@@ -2,12 +2,12 @@ Namespace acoMaster
 Public Class MasterFrom
 
 
-    ''' <summary>
-    ''' readdatetype and writedatetype hold type codes from GetDataType, not combo positions.
-    ''' </summary>
     Dim portName As String
     Dim baudRate As Integer
     Dim nodeId As Byte
+    ''' <summary>
+    ''' readdatetype and writedatetype hold type codes from GetDataType, not combo positions.
+    ''' </summary>
     Dim readdatetype As Byte
     Dim writedatetype As Byte
 
@@ -67,7 +67,7 @@ Public Class MasterFrom
                 m_list.Items.Add("Import EDS file successes!")
             End If
 
-            'open CAN1 as master node
+            'open the CAN port as master node
             ret = acoapi.acoOpenCANPort(hMaster, portName, baudRate)
             If ret <> 0 Then
                 m_list.Items.Add("Open CAN1 failed!")
