@@ -49,7 +49,7 @@ namespace acoMaster
         private void masterNode_Load(object sender, EventArgs e)
         {
             TreeNode tn = new TreeNode();
-            tn.Text = cbDevice.Text.ToString();
+            tn.Text = cbDevice.Text;
             tn.SelectedImageIndex = 3;
             tn.ImageIndex = 3;
             cbWriteDataType.SelectedIndex = 4;
@@ -125,7 +125,7 @@ namespace acoMaster
                 RecvPDOEvent = new TCOnRecvPDOEvent(OnRecvPDOEvent);
 
                 //注册回调函数
-                acoRegODDataChangedEvent(hMaster, 8193, 1, ODDataChangedEvent, System.IntPtr.Zero);
+                acoRegODDataChangedEvent(hMaster, 0x2001, 1, ODDataChangedEvent, System.IntPtr.Zero);
                 acoRegHeartbeatErrorEvent(hMaster, HearbeatErrorCallback, System.IntPtr.Zero);
                 acoRegBootupEvent(hNetwork, BootupCallback, System.IntPtr.Zero);
                 acoRegEmcyEvent(hMaster, PostEmcyEvent, System.IntPtr.Zero);
@@ -238,9 +238,9 @@ namespace acoMaster
         {
             portName = cbDevice.Text;
 
-            treeViewNetwork.Nodes[0].Text = (string)portName;
-            grpRead.Text = (string)portName;
-            grpWrite.Text = (string)portName;
+            treeViewNetwork.Nodes[0].Text = portName;
+            grpRead.Text = portName;
+            grpWrite.Text = portName;
         }
 
         private void cbBaudRate_SelectedIndexChanged(object sender, EventArgs e)
@@ -341,7 +341,7 @@ namespace acoMaster
                     acoFreeNode(hMaster);       //释放当前节点
                 }
             }
-            catch (Exception ex) { }
+            catch (Exception) { }
         }
 
         private void btnAddSlave_Click(object sender, EventArgs e)
@@ -367,7 +367,7 @@ namespace acoMaster
 											menuItemStop});
                 operateModeMenu.Name = tn.Name;
                 tn.ContextMenu = operateModeMenu;
-                tn.Text = (string)sf.cbDevice.Text.ToString();
+                tn.Text = sf.cbDevice.Text;
                 tn.ImageIndex = 3;
                 tn.SelectedImageIndex = 3;
                 treeViewNetwork.Nodes[0].Nodes.Add(tn);
@@ -484,7 +484,7 @@ namespace acoMaster
                 long value = 0;
                 txtValue.Text = text == null || long.TryParse(text, out value) ? "0x" + Convert.ToString(value, 16) : text;
             }
-            catch (Exception ex) { m_list.Items.Add("Read OD entry failed!"); }
+            catch (Exception) { m_list.Items.Add("Read OD entry failed!"); }
             finally { Marshal.FreeHGlobal(pValue); }
         }
 
@@ -671,7 +671,7 @@ namespace acoMaster
                 for (i = 0; i < length; i++)
                 {
                     txtvalue = tbArray[i].Text.Trim();
-                    data[i] = (byte)Convert.ToByte(txtvalue, 16);
+                    data[i] = Convert.ToByte(txtvalue, 16);
                 }
                 Marshal.Copy(data, 0, pValue, length);
                 acoSendData(hNode, cobId, ckIsRTR.Checked, length, pValue);
@@ -768,7 +768,7 @@ namespace acoMaster
             openEDSFileDlg.Filter = "EDS File (*.EDS)|*.EDS";
             if(openEDSFileDlg.ShowDialog() == DialogResult.OK)
             {
-                edsFileName =(string)openEDSFileDlg.FileName;
+                edsFileName = openEDSFileDlg.FileName;
                 lbEdsFile.Text = edsFileName.Substring(edsFileName.LastIndexOf(@"\")+1);
             }
         }
