@@ -32,8 +32,8 @@ namespace acoMaster
         private TCOnRecvPDOEvent RecvPDOEvent;
 
         public bool m_bExitFlag = false;
-        Thread ThreadStart;
-        ThreadStart MessageThread;
+        Thread MessageThread;
+        ThreadStart MessageThreadStart;
 
         public masterNode()
         {
@@ -154,13 +154,13 @@ namespace acoMaster
 
 
             m_bExitFlag = false;
-            MessageThread = new ThreadStart(ExchangeMessage);    //新建线程监测设备状态
-            ThreadStart = new Thread(MessageThread);
-            ThreadStart.Priority = ThreadPriority.Normal;
-            ThreadStart.Start();
+            MessageThreadStart = new ThreadStart(ExchangeMessage);    //新建线程监测设备状态
+            MessageThread = new Thread(MessageThreadStart);
+            MessageThread.Priority = ThreadPriority.Normal;
+            MessageThread.Start();
 
-            e_acoNodeState nodeState = acoGetNodeState(hMaster);
-            switch (nodeState)
+            e_acoNodeState masterNodeState = acoGetNodeState(hMaster);
+            switch (masterNodeState)
             {
                 case e_acoNodeState.ns_Operational:
                     treeViewNetwork.Nodes[0].ImageIndex = 0;
@@ -197,8 +197,8 @@ namespace acoMaster
         {
             uint nRetVal = acoStopNetwork(hNetwork);
 
-            e_acoNodeState nodeState = acoGetNodeState(hMaster);
-            switch (nodeState)
+            e_acoNodeState masterNodeState = acoGetNodeState(hMaster);
+            switch (masterNodeState)
             {
                 case e_acoNodeState.ns_Operational:
                     treeViewNetwork.Nodes[0].ImageIndex = 0;
@@ -230,7 +230,7 @@ namespace acoMaster
             cbBaudRate.Enabled = true;
             updateTime.Enabled = false;
             m_bExitFlag = true;
-            ThreadStart.Join();
+            MessageThread.Join();
             UpdataSlaveNodesState();
         }
 
@@ -286,9 +286,9 @@ namespace acoMaster
                 return;
             }
 
-            string text = GetReturnValueString(pData, dataType);
+            string valueText = GetReturnValueString(pData, dataType);
             long value = 0;
-            txtValue.Text = text == null || long.TryParse(text, out value) ? "0x" +  Convert.ToString(value, 16) : text;
+            txtValue.Text = valueText == null || long.TryParse(valueText, out value) ? "0x" +  Convert.ToString(value, 16) : valueText;
         }
        
         private void ExchangeMessage()
@@ -446,7 +446,7 @@ namespace acoMaster
                 byte subIndex = 0;
                 byte type = 0;
                 uint dataLen = 0;
-                uint nodeId = 0;
+                uint hNode = 0;
                 uint nRetVal = 0;
                 txtValue.Text = "";
 
@@ -455,34 +455,34 @@ namespace acoMaster
             
                 if (treeViewNetwork.SelectedNode == treeViewNetwork.Nodes[0])
                 {
-                    nodeId = hMaster;
+                    hNode = hMaster;
                 }
                 else
                 {
-                    nodeId = acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name));
+                    hNode = acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name));
                     type = readdatetype;
                 }
                 // You must allocate the buffer space first.
                 pValue = Marshal.AllocHGlobal(8);  // You don't konw how many bytes
                 // you need to read.
 
-                if (ckIsAsyncRead.Checked && (acoGetNodeRole(nodeId) == e_nodeRole.RemoteNode))
+                if (ckIsAsyncRead.Checked && (acoGetNodeRole(hNode) == e_nodeRole.RemoteNode))
                 {
                     acoReadSDO(hMaster, Convert.ToByte(treeViewNetwork.SelectedNode.Name), index, subIndex, readdatetype, ReadSDOResult, System.IntPtr.Zero);
                     return;
                 }
 
 
-                nRetVal = acoGetODentry(nodeId, index, subIndex, ref type, ref dataLen, pValue);
+                nRetVal = acoGetODentry(hNode, index, subIndex, ref type, ref dataLen, pValue);
 
                 if (nRetVal != 0)
                 {
                     m_list.Items.Add("Read OD entry failed!");
                     return;
                 }
-                string text = GetReturnValueString(pValue, type);
+                string valueText = GetReturnValueString(pValue, type);
                 long value = 0;
-                txtValue.Text = text == null || long.TryParse(text, out value) ? "0x" + Convert.ToString(value, 16) : text;
+                txtValue.Text = valueText == null || long.TryParse(valueText, out value) ? "0x" + Convert.ToString(value, 16) : valueText;
             }
             catch (Exception) { m_list.Items.Add("Read OD entry failed!"); }
             finally { Marshal.FreeHGlobal(pValue); }
@@ -602,11 +602,10 @@ namespace acoMaster
             byte subIndex = 0;
             byte type = 0;
             uint dataLen = 0;
-            uint nodeId = 0;
+            uint hNode = 0;
             uint nRetVal = 0;
             byte[] data = null;
-            IntPtr pValue = IntPtr.Zero;
-            pValue = Marshal.AllocHGlobal(8);
+            IntPtr pValue = Marshal.AllocHGlobal(8);
           
             if (txtWriteValue.Text == "" || txtWriteIndex.Text == "" || txtWriteSubIndex.Text == "")
                 return;
@@ -614,16 +613,16 @@ namespace acoMaster
             {
                 if (treeViewNetwork.SelectedNode == treeViewNetwork.Nodes[0])
                 {
-                    nodeId = hMaster;
+                    hNode = hMaster;
                 }
                 else
                 {
-                    nodeId = acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name));
+                    hNode = acoGetRemoteNode(hNetwork, Convert.ToByte(treeViewNetwork.SelectedNode.Name));
                 }
                 index = Convert.ToUInt16(txtWriteIndex.Text, 16);
                 subIndex = Convert.ToByte(txtWriteSubIndex.Text, 16);
                 type = writedatetype;
-                acoGetODentry(nodeId, index, subIndex, ref type, ref dataLen, pValue);
+                acoGetODentry(hNode, index, subIndex, ref type, ref dataLen, pValue);
 
                 data = GetWriteValue(txtWriteValue.Text , type);
                 if (data == null)
@@ -636,14 +635,14 @@ namespace acoMaster
                 return;
             }
 
-            if (ckIsAsyncWrite.Checked && (acoGetNodeRole(nodeId) == e_nodeRole.RemoteNode))
+            if (ckIsAsyncWrite.Checked && (acoGetNodeRole(hNode) == e_nodeRole.RemoteNode))
             {
                 acoWriteSDO(hMaster, Convert.ToByte(treeViewNetwork.SelectedNode.Name), index, subIndex, writedatetype, dataLen, pValue, WriteSDOResult, IntPtr.Zero);
                 return;
             }
             else
             {
-                nRetVal = acoSetODentry(nodeId, index, subIndex, type, dataLen, pValue);
+                nRetVal = acoSetODentry(hNode, index, subIndex, type, dataLen, pValue);
             }
 
             if (nRetVal != 0)
@@ -660,8 +659,7 @@ namespace acoMaster
             byte[] data = new byte[8];
             uint hNode = hMaster;
             length = (byte)cmlength.SelectedIndex;
-            IntPtr pValue = IntPtr.Zero;
-            pValue = Marshal.AllocHGlobal(length);
+            IntPtr pValue = Marshal.AllocHGlobal(length);
             try
             {
                 cobId = Convert.ToUInt32(txtCobID.Text, 16);
