@@ -113,7 +113,7 @@ Public Class MasterFromTests
         Tree.SelectedNode = If(slave, Tree.Nodes(0).Nodes(0), Tree.Nodes(0))
     End Sub
 
-    <Fact> Sub Job1_StartCreatesNetworkAndStartsTheBootedSlave()
+    <Fact> Sub StartCreatesNetworkAndStartsTheBootedSlave()
         AddSlave("200")
         Click("btnStart")
         Assert.EndsWith("Add slave failed!", Log())
@@ -125,7 +125,7 @@ Public Class MasterFromTests
         Assert.Equal(0, Tree.Nodes(0).ImageIndex)
     End Sub
 
-    <Fact> Sub Job2_AddSlaveFillsTheTree_RemoveTakesOnlyASlave()
+    <Fact> Sub AddSlaveFillsTheTree_RemoveTakesOnlyASlave()
         OnDialog(Sub(d) d.DialogResult = DialogResult.Cancel)
         Click("btnAddSlave")
         Assert.Equal(0, Tree.Nodes(0).Nodes.Count)
@@ -141,7 +141,7 @@ Public Class MasterFromTests
         Assert.Equal(0, Tree.Nodes(0).Nodes.Count)
     End Sub
 
-    <Fact> Sub Job3_SlaveIconFollowsItsState_MenuSetsIt()
+    <Fact> Sub SlaveIconFollowsItsState_MenuSetsIt()
         Running(3)
         Dim n = Tree.Nodes(0).Nodes(0)
         Assert.True(Wait(Function() n.ImageIndex = 0))
@@ -156,7 +156,7 @@ Public Class MasterFromTests
         Assert.True(Wait(Function() n.ImageIndex = 3))
     End Sub
 
-    <Fact> Sub Job4_ReadLocalBySdoAndAsync_MissingEntryFails()
+    <Fact> Sub ReadLocalBySdoAndAsync_MissingEntryFails()
         Running()
         Pick(False)
         Assert.Equal("0x0", Read("2001"))
@@ -179,7 +179,7 @@ Public Class MasterFromTests
         Assert.True(Wait(Function() Log().EndsWith("Read OD entry failed!")))
     End Sub
 
-    <Fact> Sub Job5_WriteToSlaveAndMasterIsReadBack()
+    <Fact> Sub WriteToSlaveAndMasterIsReadBack()
         Click("btnWriteValue") ' no node selected yet
         Assert.Equal("Write OD entry failed!", Log())
         Running()
@@ -215,7 +215,7 @@ Public Class MasterFromTests
         Assert.True(Wait(Function() failed() = 3))
     End Sub
 
-    <Fact> Sub Job6_SendPutsARawFrameOnTheBus_BadInputIsRefused()
+    <Fact> Sub SendPutsARawFrameOnTheBus_BadInputIsRefused()
         Running()
         CType(C("cmlength"), ComboBox).SelectedIndex = 2
         C("txtdata0").Text = "80"
@@ -244,13 +244,13 @@ Public Class MasterFromTests
         Assert.Equal("Invalid input!", shown)
     End Sub
 
-    <Fact> Sub Job7_SlaveEmcyIsLogged()
+    <Fact> Sub SlaveEmcyIsLogged()
         Running()
         Assert.Equal(0UI, acoSendEmcy(hSlave, &H4200, 0, 0, Text.Encoding.ASCII.GetBytes("ERROR")))
         Assert.True(Wait(Function() Log().Contains("Receive a emergency event from node 2!")))
     End Sub
 
-    <Fact> Sub Job8_SlaveTpdoLandsInMaster2001()
+    <Fact> Sub SlaveTpdoLandsInMaster2001()
         Running()
         SetSlave(42)
         Assert.True(Wait(Function() Log().Contains("The Data in [2001sub01] is Changed")))
@@ -258,7 +258,7 @@ Public Class MasterFromTests
         Assert.Equal("0x2a", Read("2001"))
     End Sub
 
-    <Fact> Sub Job9_StopThenStartReusesTheNetwork_CloseFreesIt()
+    <Fact> Sub StopThenStartReusesTheNetwork_CloseFreesIt()
         Running()
         Click("btnStop")
         Assert.Equal("Stop", C("masterState").Text)
@@ -276,7 +276,7 @@ Public Class MasterFromTests
         Assert.Equal(e_nodeRole.UnknownRole, acoGetNodeRole(hMaster))
     End Sub
 
-    <Fact> Sub Job10_OpenedEdsFileIsUsedAtNextStart()
+    <Fact> Sub OpenedEdsFileIsUsedAtNextStart()
         Dim other = Path.Combine(Path.GetTempPath(), "NotAnEds.EDS")
         File.WriteAllText(other, "not an EDS")
         OnDialog(Sub(d)
