@@ -2,12 +2,12 @@ Namespace acoMaster
 Public Class MasterFrom
 
 
-    ''' <summary>
-    ''' readdatetype and writedatetype hold type codes from GetDataType, not combo positions.
-    ''' </summary>
     Dim portName As String
     Dim baudRate As Integer
     Dim nodeId As Byte
+    ''' <summary>
+    ''' readdatetype and writedatetype hold type codes from GetDataType, not combo positions.
+    ''' </summary>
     Dim readdatetype As Byte
     Dim writedatetype As Byte
 
@@ -67,7 +67,7 @@ Public Class MasterFrom
                 m_list.Items.Add("Import EDS file successes!")
             End If
 
-            'open CAN1 as master node
+            'open the CAN port as master node
             ret = acoapi.acoOpenCANPort(hMaster, portName, baudRate)
             If ret <> 0 Then
                 m_list.Items.Add("Open CAN1 failed!")
@@ -128,8 +128,8 @@ Public Class MasterFrom
         MessageThread = New Threading.Thread(AddressOf ExchangeMessage)
         MessageThread.Start()
 
-        Dim ret1 As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
-        Select Case ret1
+        Dim masterNodeState As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
+        Select Case masterNodeState
             Case acoapi.e_acoNodeState.ns_Operational
                 treeViewNetwork.Nodes(0).ImageIndex = 0
                 treeViewNetwork.Nodes(0).SelectedImageIndex = 0
@@ -265,12 +265,12 @@ Public Class MasterFrom
         End While
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MasterFrom_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         edsFileName = "../../EDS/MasterDict-1-OK.EDS"
         nodeId = 1
 
         Dim treeNode As New TreeNode
-        treeNode.Text = cbDevice.Text.ToString
+        treeNode.Text = cbDevice.Text
         ' The root tree node must exist before cbDevice.SelectedIndex is set, because that handler
         ' writes Nodes(0).Text.
         treeViewNetwork.Nodes.Add(treeNode)
@@ -298,13 +298,13 @@ Public Class MasterFrom
 
             menu = New ContextMenu
 
-            Dim menuit2 As New MenuItem("PreOperation", AddressOf menuPreOperation_Clicked)
-            Dim menuit1 As New MenuItem("Operation", AddressOf menuOperation_Clicked)
-            Dim menuit3 As New MenuItem("Stop", AddressOf menuStop_Clicked)
+            Dim menuItemPreOperation As New MenuItem("PreOperation", AddressOf menuPreOperation_Clicked)
+            Dim menuItemOperation As New MenuItem("Operation", AddressOf menuOperation_Clicked)
+            Dim menuItemStop As New MenuItem("Stop", AddressOf menuStop_Clicked)
 
-            menu.MenuItems.AddRange(New MenuItem() {menuit2, menuit1, menuit3})
+            menu.MenuItems.AddRange(New MenuItem() {menuItemPreOperation, menuItemOperation, menuItemStop})
             treeNode.ContextMenu = menu
-            treeNode.Text = slave.cbDevice.Text.ToString
+            treeNode.Text = slave.cbDevice.Text
             ' Name carries the node ID as text. Every lookup later parses it with Convert.ToByte.
             treeNode.Name = slave.txtNodeId.Text
             menu.Name = treeNode.Name
@@ -335,8 +335,8 @@ Public Class MasterFrom
     Private Sub btnStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStop.Click
         ' Only the network is stopped. Handles stay open, so the next Start skips creation.
         acoapi.acoStopNetwork(hNetwork)
-        Dim ret As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
-        Select Case ret
+        Dim masterNodeState As acoapi.e_acoNodeState = acoapi.acoGetNodeState(hMaster)
+        Select Case masterNodeState
             Case acoapi.e_acoNodeState.ns_Operational
                 treeViewNetwork.Nodes(0).ImageIndex = 0
                 treeViewNetwork.Nodes(0).SelectedImageIndex = 0
@@ -385,7 +385,6 @@ Public Class MasterFrom
     Private Sub btnReadValue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadValue.Click
         Dim pData As IntPtr
         Try
-            Dim valueData As Byte() = New Byte(8) {}
             Dim wIndex As UInt16 = 0
             Dim SubIndex As Byte = 0
             Dim ret As UInteger = 0
@@ -407,7 +406,6 @@ Public Class MasterFrom
                 Datatype = readdatetype
             End If
 
-            pData = IntPtr.Zero
             pData = Runtime.InteropServices.Marshal.AllocHGlobal(8)
             'read sdo
             If ckIsAsyncRead.Checked And acoapi.acoGetNodeRole(hDevice) = acoapi.e_nodeRole.RemoteNode Then
@@ -451,8 +449,6 @@ Public Class MasterFrom
         Dim hDevice As UInteger = 0
         Dim writeValueData As Byte()
 
-        pData = IntPtr.Zero
-
         pData = Runtime.InteropServices.Marshal.AllocHGlobal(8)
 
         If txtWriteValue.Text = "" Or txtWriteIndex.Text = "" Or txtWriteSubIndex.Text = "" Then
@@ -475,7 +471,6 @@ Public Class MasterFrom
             acoapi.acoGetODentry(hDevice, wIndex, SubIndex, Datatype, DataLen, pData)
 
             'get the write value data
-            writeValueData = New Byte(8) {}
             writeValueData = GetWriteValue(txtWriteValue.Text, Datatype)
             If writeValueData Is Nothing Then
                 Return
@@ -516,11 +511,10 @@ Public Class MasterFrom
 
         ' Any failure below, in the length, the COB ID or a data byte, jumps to the "Invalid input!"
         ' message.
-        On Error GoTo L0
+        On Error GoTo InvalidInput
         data = Runtime.InteropServices.Marshal.AllocHGlobal(lengh)
         cobId = Convert.ToUInt32(txtCobID.Text, 16)
 
-        Dim t As Integer
         Dim texts() As TextBox = New TextBox() {txtdata0, txtdata1, txtdata2, txtdata3, txtdata4, txtdata5, txtdata6, txtdata7}
         Dim tx As String
         ' Only the first lengh boxes are read, each as a hex byte, so "FF" gives 255.
@@ -533,7 +527,7 @@ Public Class MasterFrom
         acoapi.acoSendData(hDevice, cobId, ckIsRTR.Checked, lengh, data)
         Runtime.InteropServices.Marshal.FreeHGlobal(data)
         Exit Sub
-L0:
+InvalidInput:
         Runtime.InteropServices.Marshal.FreeHGlobal(data)
         MessageBox.Show("Invalid input!", "Error")
     End Sub
@@ -567,40 +561,40 @@ L0:
     Private Function GetReturnValueString(ByVal pdata As IntPtr, ByVal datatype As Byte) As String
         Dim returnValueData As Byte()
         Select Case datatype
-            Case 2 'SBYTE
+            Case acoapi.ACODT_INT8
                 returnValueData = New Byte(1) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 1)
                 Return Convert.ToSByte(returnValueData(0).ToString("X2"), 16).ToString()
-            Case 3
+            Case acoapi.ACODT_INT16
                 Return Runtime.InteropServices.Marshal.ReadInt16(pdata).ToString()
-            Case 4
+            Case acoapi.ACODT_INT32
                 Return Runtime.InteropServices.Marshal.ReadInt32(pdata).ToString()
-            Case 5 'byte
+            Case acoapi.ACODT_UINT8
                 Return Runtime.InteropServices.Marshal.ReadByte(pdata).ToString()
-            Case 6
+            Case acoapi.ACODT_UINT16
                 returnValueData = New Byte(2) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 2)
-                Return BitConverter.ToUInt16(returnValueData, &H0).ToString()
-            Case 7
+                Return BitConverter.ToUInt16(returnValueData, 0).ToString()
+            Case acoapi.ACODT_UINT32
                 returnValueData = New Byte(4) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 4)
-                Return BitConverter.ToUInt32(returnValueData, &H0).ToString()
-            Case 8
+                Return BitConverter.ToUInt32(returnValueData, 0).ToString()
+            Case acoapi.ACODT_REAL32
                 returnValueData = New Byte(4) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 4)
-                Return BitConverter.ToSingle(returnValueData, &H0).ToString()
-            Case 27 'UINT64
+                Return BitConverter.ToSingle(returnValueData, 0).ToString()
+            Case acoapi.ACODT_UINT64
                 returnValueData = New Byte(8) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 8)
-                Return BitConverter.ToUInt64(returnValueData, &H0).ToString()
-            Case 21 'INT64
+                Return BitConverter.ToUInt64(returnValueData, 0).ToString()
+            Case acoapi.ACODT_INT64
                 returnValueData = New Byte(8) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 8)
-                Return BitConverter.ToInt64(returnValueData, &H0).ToString()
-            Case 17 'double
+                Return BitConverter.ToInt64(returnValueData, 0).ToString()
+            Case acoapi.ACODT_REAL64
                 returnValueData = New Byte(8) {}
                 Runtime.InteropServices.Marshal.Copy(pdata, returnValueData, 0, 8)
-                Return BitConverter.ToDouble(returnValueData, &H0).ToString()
+                Return BitConverter.ToDouble(returnValueData, 0).ToString()
             Case Else
                 Return vbNullString
         End Select
@@ -617,25 +611,25 @@ L0:
 
         Select Case selectIndex
             Case 0
-                dt = 2
+                dt = acoapi.ACODT_INT8
             Case 1
-                dt = 3
+                dt = acoapi.ACODT_INT16
             Case 2
-                dt = 4
+                dt = acoapi.ACODT_INT32
             Case 3
-                dt = 21
+                dt = acoapi.ACODT_INT64
             Case 4
-                dt = 5
+                dt = acoapi.ACODT_UINT8
             Case 5
-                dt = 6
+                dt = acoapi.ACODT_UINT16
             Case 6
-                dt = 7
+                dt = acoapi.ACODT_UINT32
             Case 7
-                dt = 27
+                dt = acoapi.ACODT_UINT64
             Case 8
-                dt = 8
+                dt = acoapi.ACODT_REAL32
             Case 9
-                dt = 17
+                dt = acoapi.ACODT_REAL64
         End Select
 
         Return dt
@@ -649,28 +643,28 @@ L0:
         Dim returnValueData As Byte() = New Byte(8) {}
 
         Select Case datatype
-            Case 2
+            Case acoapi.ACODT_INT8
                 ' sbyte and byte are widened to two bytes; for a one-byte entry only the first
                 ' byte is copied. For example, "-5" gives {FBh, FFh} and "200" as byte gives {C8h,
                 ' 00h}.
                 returnValueData = BitConverter.GetBytes(CType(Convert.ToSByte(Str), Int16))
-            Case 3
+            Case acoapi.ACODT_INT16
                 returnValueData = BitConverter.GetBytes(Convert.ToInt16(Str))
-            Case 4
+            Case acoapi.ACODT_INT32
                 returnValueData = BitConverter.GetBytes(Convert.ToInt32(Str))
-            Case 21
+            Case acoapi.ACODT_INT64
                 returnValueData = BitConverter.GetBytes(Convert.ToInt64(Str))
-            Case 5
+            Case acoapi.ACODT_UINT8
                 returnValueData = BitConverter.GetBytes(CType(Convert.ToByte(Str), Int16))
-            Case 6
+            Case acoapi.ACODT_UINT16
                 returnValueData = BitConverter.GetBytes(Convert.ToUInt16(Str))
-            Case 7
+            Case acoapi.ACODT_UINT32
                 returnValueData = BitConverter.GetBytes(Convert.ToUInt32(Str))
-            Case 27
+            Case acoapi.ACODT_UINT64
                 returnValueData = BitConverter.GetBytes(Convert.ToUInt64(Str))
-            Case 8
+            Case acoapi.ACODT_REAL32
                 returnValueData = BitConverter.GetBytes(Convert.ToSingle(Str))
-            Case 17
+            Case acoapi.ACODT_REAL64
                 returnValueData = BitConverter.GetBytes(Convert.ToDouble(Str))
         End Select
 
@@ -720,7 +714,7 @@ L0:
         readdatetype = GetDataType(CType(cbDataType.SelectedIndex, Byte))
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         Dim fileDialog As New OpenFileDialog()
         fileDialog.Filter = "EDS File (*.EDS)|*.EDS"
         If Windows.Forms.DialogResult.OK = fileDialog.ShowDialog() Then
