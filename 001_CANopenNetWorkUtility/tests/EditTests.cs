@@ -8,7 +8,7 @@ using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
-    // Editing object dictionaries (issue 5), through MainForm's handlers, the nodes' menus and CanPortManger.
+    // Editing object dictionaries, through MainForm's handlers, the nodes' menus and CanPortManger.
     public class EditTests
     {
         const string IoEDS = "[FileInfo]\nFileName=Io.eds\n\n[DeviceInfo]\nVendorName=Test\n\n"

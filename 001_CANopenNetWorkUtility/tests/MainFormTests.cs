@@ -7,7 +7,7 @@ using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
-    // Start, new network and node views (issue 4), through MainForm and the managers it joins.
+    // Start, new network and node views, through MainForm and the managers it joins.
     public class MainFormTests
     {
         const string MasterEDS = "[FileInfo]\nFileName=UtilMaster.eds\n\n[DeviceInfo]\nVendorName=Test\n\n"

@@ -8,7 +8,7 @@ using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
-    // Open and save the project file, ask to save, remove a network (issue 6).
+    // Open and save the project file, ask to save, remove a network.
     public class ProjectFileTests
     {
         // Every network as lines: its menu, its ports, their indexes and sub-indexes with values.

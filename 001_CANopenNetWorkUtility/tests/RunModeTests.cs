@@ -10,7 +10,7 @@ using static CANopenNetWork_Utility.Tests.TestSupport;
 
 namespace CANopenNetWork_Utility.Tests
 {
-    // Run mode (issue 7) through MainForm's Run and Stop, with slave node 2 of the slave program's
+    // Run mode through MainForm's Run and Stop, with slave node 2 of the slave program's
     // EDS on the stand-in bus in this process.
     public class RunModeTests : IDisposable
     {
